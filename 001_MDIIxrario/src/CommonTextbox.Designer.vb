@@ -1,0 +1,12 @@
+Partial Class CommonTextBox
+    Inherits PrinterClass
+
+    Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        '
+        'CommonTextBox
+        '
+        Me.ResumeLayout(False)
+
+    End Sub
+End Class

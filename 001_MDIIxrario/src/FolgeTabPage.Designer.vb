@@ -1,0 +1,9 @@
+Partial Class FolgeTabPage
+
+    Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class

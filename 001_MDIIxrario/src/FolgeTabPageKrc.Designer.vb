@@ -1,0 +1,10 @@
+Partial Public Class FolgeTabPageKrc
+
+    Private Sub InitializeComponent()
+        Me.SuspendLayout()
+
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class

@@ -1,0 +1,43 @@
+Public MustInherit Class SrcUnitBase
+    Public mStartLine As String
+    Public mEndLine As String
+    Public mTPVW_Version As String = ""
+    Public mArchivType As Globals.ArchivTypes
+    Public mSrcUnits As New List(Of SrcUnitBase)
+
+    Public MustOverride Sub createSrcUnits()
+
+    Public MustOverride Function copySrcUnit() As SrcUnitBase
+
+    ''' <summary>
+    ''' Uppercases the first FOLD keyword so the case-sensitive fold patterns match, e.g. "; fold x"
+    ''' becomes "; FOLD x". When ENDFOLD occurs, only that replacement is returned, and it is built
+    ''' from the original row.
+    ''' </summary>
+    Public Function makeFoldUp(ByVal aRow As String) As String
+        Dim result As String = ""
+        Dim schon As Integer = aRow.ToUpper.IndexOf("FOLD")
+        Dim hatGewandelt As Boolean = False
+
+        If schon > -1 Then
+            hatGewandelt = True
+            result = aRow.Substring(0, schon) & "FOLD"
+            result &= aRow.Substring(schon + 4)
+        End If
+
+        schon = aRow.ToUpper.IndexOf("ENDFOLD")
+        If schon > -1 Then
+            hatGewandelt = True
+            result = aRow.Substring(0, schon) & "ENDFOLD"
+            result &= aRow.Substring(schon + 7)
+        End If
+
+        If hatGewandelt Then
+            Return result
+        Else
+            Return aRow
+        End If
+
+    End Function
+
+End Class
