@@ -45,21 +45,107 @@ Public MustInherit Class PrinterClass
 	Public mCommentChar As Char = Nothing		 ' Kommentarzeichen
 	Public mRtf As String				' Kopfdaten für Formatieren von Programmzeilen
 
-    <System.Runtime.InteropServices.DllImport("EditorHelper.dll", EntryPoint:="highlightText", CallingConvention:=System.Runtime.InteropServices.CallingConvention.Cdecl)> _
+    ''' <summary>
+    ''' Keywords as the editors' mrxBlau lists have them, each between blanks.
+    ''' </summary>
+    Private Const mKrlWorte As String = " GOTO TRUE FALSE DEFDAT EXT ENDDAT EXTFCT UNTIL LOOP ENDLOOP REPEAT BOOL CHAR ELSE AND OR DEF CASE SWITCH ENDSWITCH IF NOT THEN DEFAULT ENDIF CONTINUE WHILE ENDWHILE WAIT SEC DECL END FOR TO ENDFOR INT REAL FRAME DEFFCT WHEN DO ENDFCT GLOBAL RETURN STRUC ENUM SIGNAL DEFSCRIPT ENDSCRIPT DEFTP ENDTP "
+    Private Const mAbbWorte As String = " ENDFUNC FUNC RETURN VAR ENDRECORD RECORD PERS ENDMODULE ENDPROC PROC CONST LOCAL MODULE GOTO TRUE FALSE DEFDAT EXT ENDDAT EXTFCT UNTIL LOOP ENDLOOP REPEAT BOOL CHAR ELSE ELSEIF AND OR DEF CASE TEST ENDTEST IF NOT THEN DEFAULT ENDIF CONTINUE WHILE ENDWHILE WAIT SEC DECL END FOR TO ENDFOR INT REAL FRAME DEFFCT WHEN DO ALIAS TRAP ENDTRAP EXIT "
+    Private Const mVkrcWorte As String = " PTP LIN CIRC KLIN KCIRC SUCHEN WARTE BIS ZEIT ONL GOTO SPSLABEL REPEAT UP MAKRO SPSMAKRO N STOP EIN AUS FB PSPS PULS VERR PRIO DANN ZANGE SERVOZANGE PENDELN SCHRITT TRIGGER IBGN VEXPERT "
+    Private Const mFanucWorte As String = " J L C P PR R DI DO RI RO GI GO AI AO SI SO UI UO F M ON OFF PULSE WAIT IF SELECT ELSE ENDIF FOR ENDFOR TO DOWNTO CALL JMP LBL END FINE CNT ACC SKIP OFFSET TOOL_OFFSET CONDITION TIMER START STOP RESET UFRAME UTOOL UFRAME_NUM UTOOL_NUM PAYLOAD AND OR DIV MOD THEN TIMEOUT RUN PAUSE ABORT MESSAGE OVERRIDE "
+
+    ''' <summary>
+    ''' Two passes: with lenBuf 0 only the length of the RTF body is returned, with that length buf
+    ''' gets the body for the header of initializeRtf. KRL and plain text: ";" comments, FOLD lines.
+    ''' </summary>
     Public Shared Function highlightText(ByVal text As String, ByVal buf As System.Text.StringBuilder, ByVal lenBuf As Integer) As Integer
+        Return highlight(text, buf, lenBuf, "^([^"";]|""[^""]*"")*(?=;)", "^\s*;\s*(END)?FOLD\b", mKrlWorte, ".0123456789", "[],()=+-*{}\/<>#&!$")
     End Function
 
-
-    <System.Runtime.InteropServices.DllImport("EditorHelper.dll", EntryPoint:="highlightAbb", CallingConvention:=System.Runtime.InteropServices.CallingConvention.Cdecl)> _
     Public Shared Function highlightAbb(ByVal text As String, ByVal buf As System.Text.StringBuilder, ByVal lenBuf As Integer) As Integer
-    End Function
-    <System.Runtime.InteropServices.DllImport("EditorHelper.dll", EntryPoint:="highlightVkrc", CallingConvention:=System.Runtime.InteropServices.CallingConvention.Cdecl)> _
-    Public Shared Function highlightVkrc(ByVal text As String, ByVal buf As System.Text.StringBuilder, ByVal lenBuf As Integer) As Integer
+        Return highlight(text, buf, lenBuf, "^([^""!]|""[^""]*"")*(?=!)", "", mAbbWorte, ";.0123456789", "[],()=+-*{}\/<>#&$:")
     End Function
 
-    <System.Runtime.InteropServices.DllImport("EditorHelper.dll", EntryPoint:="highlightFanuc", CallingConvention:=System.Runtime.InteropServices.CallingConvention.Cdecl)> _
-    Public Shared Function highlightFanuc(ByVal text As String, ByVal buf As System.Text.StringBuilder, ByVal lenBuf As Integer) As Integer
+    ''' <summary>
+    ''' VKRC rows: a comment runs from the first "--", expert folds show as "VEXPERT".
+    ''' </summary>
+    Public Shared Function highlightVkrc(ByVal text As String, ByVal buf As System.Text.StringBuilder, ByVal lenBuf As Integer) As Integer
+        Return highlight(text, buf, lenBuf, "^.*?(?=--)", "^[\s\d:]*VEXPERT\b", mVkrcWorte, ".0123456789", "[],()=+-*{}\/<>#&!$")
     End Function
+
+    ''' <summary>
+    ''' Fanuc rows: "!" or "//" right after the row number starts a comment; "/PROG", "/MN" and the
+    ''' other section lines are marked like folds.
+    ''' </summary>
+    Public Shared Function highlightFanuc(ByVal text As String, ByVal buf As System.Text.StringBuilder, ByVal lenBuf As Integer) As Integer
+        Return highlight(text, buf, lenBuf, "^\s*\d*\s*:\s*(?=!|//)", "^/", mFanucWorte, ".0123456789", "[],()=+-*{}\/<>#&!$")
+    End Function
+
+    ''' <summary>
+    ''' Splits each row as zeileFaerben does and colours with the entries of mRtfColors: the match
+    ''' length of rxKommentar is where the comment (\cf5) starts, a row matching rxFold is \cf7.
+    ''' </summary>
+    Private Shared Function highlight(ByVal text As String, ByVal buf As System.Text.StringBuilder, ByVal lenBuf As Integer, ByVal rxKommentar As String, ByVal rxFold As String, ByVal worte As String, ByVal ziffern As String, ByVal rechenzeichen As String) As Integer
+        Dim rtf As New System.Text.StringBuilder("\cf1 ")
+        Dim farbe As Integer = 1
+        Dim trenner As String = ziffern & rechenzeichen & """ " & vbTab
+        Dim zeilen() As String = text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(CChar(vbLf))
+        For z As Integer = 0 To zeilen.Length - 1
+            Dim s As String = zeilen(z)
+            Dim ende As Integer = s.Length
+            Dim restFarbe As Integer = 5
+            Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(s, rxKommentar)
+            If rxFold <> "" AndAlso System.Text.RegularExpressions.Regex.IsMatch(s, rxFold, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                ende = 0
+                restFarbe = 7
+            ElseIf m.Success Then
+                ende = m.Length
+            End If
+            Dim i As Integer = 0
+            While i < ende
+                Dim j As Integer = i + 1
+                Dim f As Integer = farbe
+                If ziffern.Contains(s(i)) Then
+                    While j < ende AndAlso ziffern.Contains(s(j)) : j += 1 : End While
+                    f = 3
+                ElseIf rechenzeichen.Contains(s(i)) Then
+                    While j < ende AndAlso rechenzeichen.Contains(s(j)) : j += 1 : End While
+                    f = 2
+                ElseIf s(i) = """"c Then
+                    j = s.IndexOf(""""c, j) + 1
+                    If j = 0 OrElse j > ende Then j = ende
+                    f = 6
+                ElseIf s(i) <> " "c AndAlso s(i) <> vbTab Then
+                    While j < ende AndAlso Not trenner.Contains(s(j)) : j += 1 : End While
+                    f = If(worte.Contains(" " & s.Substring(i, j - i).ToUpper & " "), 4, 1)
+                End If
+                rtfAnhaengen(rtf, farbe, f, s.Substring(i, j - i))
+                i = j
+            End While
+            If ende < s.Length Then rtfAnhaengen(rtf, farbe, restFarbe, s.Substring(ende))
+            If z < zeilen.Length - 1 Then rtf.Append("\par" & vbCrLf)
+        Next
+        rtf.Append("}")
+        If lenBuf > 0 Then buf.Append(rtf.ToString, 0, Math.Min(lenBuf, rtf.Length))
+        Return rtf.Length
+    End Function
+
+    Private Shared Sub rtfAnhaengen(ByVal rtf As System.Text.StringBuilder, ByRef farbe As Integer, ByVal f As Integer, ByVal teil As String)
+        If f <> farbe Then
+            rtf.Append("\cf" & f & " ")
+            farbe = f
+        End If
+        For Each c As Char In teil
+            If c = "\"c OrElse c = "{"c OrElse c = "}"c Then
+                rtf.Append("\"c).Append(c)
+            ElseIf c = vbTab Then
+                rtf.Append("\tab ")
+            ElseIf AscW(c) > 127 Then
+                rtf.Append("\u" & CShort(AscW(c) - If(AscW(c) > 32767, 65536, 0)) & "?")
+            Else
+                rtf.Append(c)
+            End If
+        Next
+    End Sub
 
 	Private SCF_SELECTION As Integer = &H1
 	Private SCF_WORD As Integer = &H2

@@ -101,6 +101,7 @@ Public Class RenderForm
     ''' </summary>
     Private Function getPNoIndex(ByVal aPNo As Int32) As Int32
         Dim i As Int32 = 0
+        If Me.mPointData Is Nothing Then Return -1
         For i = 0 To Me.mPointData.Count - 1
             If Me.mPointData(i).n = aPNo Then
                 Return i
@@ -297,7 +298,7 @@ Public Class RenderForm
 
     End Sub
 
-    Private Sub pic3d_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub pic3d_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseWheel
         ' A standard wheel notch of 120 moves the eye 24 units. A positive delta raises mEyeZ
         ' and moves the eye away.
         zoom(e.Delta * 0.2)
@@ -468,6 +469,12 @@ Public Class RenderForm
         Me.m_Device.Lights(3).Enabled = True
 
 
+    End Sub
+
+    Private Sub SetupMaterial()
+        Me.mMaterialDefault.Diffuse = Color.White
+        Me.mMaterialDefault.Ambient = Color.White
+        Me.m_Device.Material = Me.mMaterialDefault
     End Sub
 
     Public Sub createLines(ByRef i As Int32, ByVal vertices() As CustomVertex.PositionNormalColored)
@@ -803,12 +810,46 @@ Public Class RenderForm
 
 #Region "Events"
 
+    Private Sub RenderForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim args = My.Application.CommandLineArgs
+        Me.startView(If(args.Count > 0, args(0), Nothing))
+    End Sub
+
+    ''' <summary>
+    ''' Sizes, colours and the view, then the point file (when one is named), the base points and the
+    ''' device.
+    ''' </summary>
+    Friend Sub startView(ByVal aFilename As String)
+        Me.mPointData = New List(Of PointData)
+        Me.mBasePoints = New List(Of PointData)
+        Me.mPresentParameters = New PresentParameters
+        Me.nLocVertices = 6
+        Me.nBasePointVertices = 54
+        Me.aF = 10
+        Me.mLineLength = 1000
+        Me.mGridWidth = 100
+        Me.mXColor = Color.FromArgb(255, 180, 0, 0)
+        Me.mYColor = Color.FromArgb(255, 0, 180, 0)
+        Me.mZColor = Color.FromArgb(255, 0, 0, 180)
+        Me.mPathColor = Color.FromArgb(255, 255, 255, 0)
+        Me.mEyeZ = 1000
+        Me.mEyePt = New Vector3(0, 0, Me.mEyeZ)
+        Me.mLookatPt = New Vector3(0, 0, 0)
+        Me.mUpVec = New Vector3(0, 1, 0)
+        Me.mMatrixWorld = Matrix.Identity
+        Me.mMatrixView = Matrix.LookAtRH(Me.mEyePt, Me.mLookatPt, Me.mUpVec)
+        Me.KeyPreview = True
+        If aFilename IsNot Nothing Then Me.loadFile(aFilename)
+        Me.createBasePoints()
+        Me.InitializeGraphics()
+    End Sub
+
     Private Sub setAppTitle(ByVal aLine As String)
         Dim i As Int32
         i = aLine.LastIndexOf("\")
         ' Without a backslash after the first character, the title stays unchanged.
         If i > 0 Then
-            Me.Text = "FendaLor [" + aLine.Substring(i + 1) + "]"
+            Me.Text = "Ixrario Visual [" + aLine.Substring(i + 1) + "]"
         End If
 
     End Sub
@@ -1129,7 +1170,7 @@ Public Class RenderForm
 
     End Sub
 
-    Private Sub RenderForm_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub RenderForm_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Me.Render()
     End Sub
 
@@ -1143,7 +1184,7 @@ Public Class RenderForm
     End Sub
 
 
-    Private Sub RenderForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub RenderForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Me.moveView(e)
 
     End Sub
@@ -1163,7 +1204,7 @@ Public Class RenderForm
 
 #End Region
 
-    Private Sub OnSize(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSize(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Resize
 
         ' pic3d keeps a 217-pixel strip on the right for the labels, which are placed 211
         ' pixels from the right edge.
