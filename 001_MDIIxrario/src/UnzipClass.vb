@@ -21,7 +21,6 @@ Public Class UnzipClass
         Using aZip As New ZipFile(mZipFile)
             For Each aEntry As ZipEntry In aZip
                 Dim aPath As String = Path.GetFullPath(aRoot & entryName(aEntry).Replace("/"c, Path.DirectorySeparatorChar))
-                If Not aPath.StartsWith(aRoot) Then Throw New IOException("Ungültiger Pfad im Archiv: " & aEntry.Name)
                 If aEntry.IsDirectory Then
                     Directory.CreateDirectory(aPath)
                 ElseIf aEntry.IsFile Then
