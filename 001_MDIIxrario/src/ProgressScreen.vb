@@ -26,26 +26,23 @@ End Class
 ''' entries. Abbrechen sets mAbgebrochen of the export, which stops at its next entry.
 ''' </summary>
 Public Class ProgressDlg
-    Inherits System.Windows.Forms.Form
+    Inherits ProgressScreen
 
-    Friend WithEvents Label1 As New Label
     Friend WithEvents ProgressBar1 As New ProgressBar
     Friend WithEvents BtAbbrechen As New Button
     Private mExport As ExportAuswahl
 
     Public Sub New(ByVal aExport As ExportAuswahl)
         mExport = aExport
-        Me.FormBorderStyle = FormBorderStyle.FixedToolWindow
-        Me.ControlBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
         Me.ClientSize = New Size(340, 100)
         Me.Text = "Export"
+        Label1.Dock = DockStyle.None
+        Label1.TextAlign = ContentAlignment.MiddleLeft
         Label1.SetBounds(10, 10, 320, 20)
         ProgressBar1.SetBounds(10, 35, 320, 20)
         BtAbbrechen.SetBounds(255, 65, 75, 25)
         BtAbbrechen.Text = "Abbrechen"
-        Me.Controls.AddRange(New Control() {Label1, ProgressBar1, BtAbbrechen})
+        Me.Controls.AddRange(New Control() {ProgressBar1, BtAbbrechen})
     End Sub
 
     Private Sub BtAbbrechen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtAbbrechen.Click

@@ -2,9 +2,9 @@ Public Class vw_user_spsDialog8
     Private mUserIniFile As UserIniFile
     Private mCurrentHauptGruppe As UserHauptGruppe
     Private mCurrentUnterGruppe As UserUnterGruppe
-    Public mUserSpsUnit8 As UserSpsUnit8
+    Public mUserSpsUnit8 As UserSpsUnit
 
-    Public Sub New(ByVal aUserIniFile As UserIniFile, ByVal aUserSpsUnit8 As UserSpsUnit8)
+    Public Sub New(ByVal aUserIniFile As UserIniFile, ByVal aUserSpsUnit8 As UserSpsUnit)
 
         ' fillComponents and preSelectItems read both mUserSpsUnit8 and mUserIniFile, so both must
         ' be set before they run.
