@@ -1341,7 +1341,7 @@ Public Class AbbTextBox
         Else
             mIsHighlighting = True
             ' Scroll position and caret are saved because assigning Rtf resets both.
-            Dim ipos As UInt32 = GetScrollPos(Me.Handle, SBPos.SB_VERT)
+            Dim ipos As UInt32 = GetScrollPos(Me.Handle, SB_VERT)
             Dim savesellength As Integer = Me.SelectionStart
             initializeRtf()
             Dim z As New StringBuilder()
@@ -1365,7 +1365,7 @@ Public Class AbbTextBox
                 ' position. Example: position 120 gives 4 + 120 * 65536 = 7864324.
                 Dim wParam As UInt32 = 4 + 65536UI * ipos
 
-                If SetScrollPos(Me.Handle, SBPos.SB_VERT, ipos, True) <> -1 Then PostMessageA(Me.Handle, WM_VSCROLL, wParam, 0)
+                If SetScrollPos(Me.Handle, SB_VERT, ipos, True) <> -1 Then PostMessageA(Me.Handle, WM_VSCROLL, wParam, 0)
                 Me.SelectionStart = savesellength
                 SendMessage(Me.Handle, WM_SETREDRAW, 1, 0)      '$
                 Me.Refresh()
@@ -1455,7 +1455,7 @@ Public Class AbbTextBox
         Try
             Cursor = Cursors.WaitCursor
             Dim sc As New SearchClassAbb(Me, mMainForm.mUnzippedPath, lLookForword.Trim)
-            If sc.mSuccess = SearchClassAbb.defresult.found Then
+            If sc.mSuccess = SearchClassAbb.defresult.local Then
                 mMainForm.addTabofDefinition(sc.mResPath, sc.mResNr, sc.mResWord, -1)
             Else
                 If sc.mSuccess = SearchClassAbb.defresult.abbreference Then
@@ -1581,13 +1581,13 @@ Public Class AbbTextBox
             Me.setDirtyFlag()
             Dim scrollPos As Integer
             Dim mySelectStart As Integer
-            scrollPos = GetScrollPos(Handle, SBPos.SB_VERT)
+            scrollPos = GetScrollPos(Handle, SB_VERT)
             mySelectStart = Me.SelectionStart
             mRtf = CType(mUndoBuffer.Pop, String)
             SendMessage(Handle, WM_SETREDRAW, 0, 0)
             Rtf = mRtf
 
-            If SetScrollPos(Handle, SBPos.SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536 * scrollPos), 0)
+            If SetScrollPos(Handle, SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536 * scrollPos), 0)
             If mySelectStart >= Text.Length Then mySelectStart = Text.Length
             Me.SelectionStart = mySelectStart
             SendMessage(Handle, WM_SETREDRAW, 1, 0)
@@ -1608,13 +1608,13 @@ Public Class AbbTextBox
             Dim scrollPos As Integer
             Dim mySelectStart As Integer
 
-            scrollPos = GetScrollPos(Handle, SBPos.SB_VERT)
+            scrollPos = GetScrollPos(Handle, SB_VERT)
             mySelectStart = Me.SelectionStart
             SendMessage(Handle, WM_SETREDRAW, 0, 0)
             Rtf = mRtf
 
 
-            If SetScrollPos(Handle, SBPos.SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536 * scrollPos), 0)
+            If SetScrollPos(Handle, SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536 * scrollPos), 0)
             If mySelectStart >= Text.Length Then mySelectStart = Text.Length
             Me.SelectionStart = mySelectStart
             SendMessage(Handle, WM_SETREDRAW, 1, 0)

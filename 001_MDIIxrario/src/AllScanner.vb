@@ -841,7 +841,7 @@ Public Class AllScanner
                         End If
                     End If
 
-                ElseIf xMovUnit.mMovType = MotionTypes.comm Then
+                ElseIf xMovUnit.mMovType = MovUnit.movTypes.Comment Then
                     xLangtext = getComment(xMovUnit)
                 End If
             End If
@@ -887,7 +887,7 @@ Public Class AllScanner
                 Next
             Else
                 Select Case mProgUnit.getRowType(xSrcItem.mStartLine)
-                    Case RowTypes.macremComment
+                    Case ProgUnit.RowTypes.CommentType
                         xComment = getCommentF(xSrcItem.mStartLine)
                 End Select
             End If
@@ -989,7 +989,7 @@ Public Class AllScanner
                             xMakroFound = False
                         End If
                     End If
-                ElseIf xMovUnit.mMovType = MotionTypes.comm Then
+                ElseIf xMovUnit.mMovType = MovUnit.movTypes.Comment Then
                     xLangtext = getComment(xMovUnit)
                 End If
             End If
@@ -1050,7 +1050,7 @@ Public Class AllScanner
 
             Else
                 Select Case mProgUnit.getRowType(xSrcItem.mStartLine)
-                    Case RowTypes.macremComment
+                    Case ProgUnit.RowTypes.CommentType
                         xLangtext = getCommentF(xSrcItem.mStartLine)
                 End Select
             End If
@@ -1075,7 +1075,7 @@ Public Class AllScanner
             If mFolgeUnit.isMov(xFolgeItem.mStartLine) Then
                 With xFolgeItem
                     Dim xMovUnit As MovUnit = Globals.createMovUnit(xFolgeItem, mMainForm, mSrcUnit.mArchivType)
-                    If xMovUnit.mMovType = MotionTypes.comm Then
+                    If xMovUnit.mMovType = MovUnit.movTypes.Comment Then
                         If xFolgeItem.mStartLine.Contains(Globals.mMDIParent.mSettings.ExportKommentarTeil) Then
                             xCommentFound = True
                             xComment = Globals.mMDIParent.mSettings.ExprotRobname

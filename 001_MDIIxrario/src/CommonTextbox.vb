@@ -34,7 +34,7 @@ Public Class CommonTextBox
         Dim SearchToolStripMenuItem As New ToolStripMenuItem
         SearchToolStripMenuItem.Text = "Suchen"
         ContextMenuStrip.Items.Add(SearchToolStripMenuItem)
-        AddHandler SearchToolStripMenuItem.Click, AddressOf Me.suchen
+        AddHandler SearchToolStripMenuItem.Click, Sub(sender As Object, e As EventArgs) Me.suchen()
 
         ' The file must be read into mText before highlightAll, which renders from mText.
         openFile()

@@ -9,7 +9,7 @@ Imports System.Text.RegularExpressions
 Public Class FolgeTextBox
     Inherits EditorBase
     Public mFolgeUnit As FolgeUnit
-    Public mCoordUnit As New CoordUnit
+    Public mCoordUnit As New CoordUnit(Nothing)
     Private mMovUnit As MovUnit
 
     ''' <summary>
@@ -757,7 +757,7 @@ Public Class FolgeTextBox
                 Case SpsUnit.SpsTypes.warteOnlPrioType
                     lRetval.mHasSpsTrig = True
                     lRetval.mHasP = True
-                Case SpsUnit.SpsTypes.pendelType
+                Case SpsUnit.SpsTypes.pendelnType
                     lRetval.mHasSpsTrig = True
                     lRetval.mHasP = True
                     lRetval.mHasPendeln = True
@@ -776,10 +776,10 @@ Public Class FolgeTextBox
                     lRetval.mHasSpsTrig = True
                     lRetval.mHasP = True
                     lRetval.mHasNotVeEnabled = True
-                Case SpsUnit.SpsTypes.servoZangeType
+                Case SpsUnit.SpsTypes.servozange
                     lRetval.mHasP = True
                     lRetval.mHasServozange = True
-                Case SpsUnit.SpsTypes.IbgnType
+                Case SpsUnit.SpsTypes.ibgn
                     lRetval.mHasIbgn = True
                 Case SpsUnit.SpsTypes.leerType
                 Case Else
@@ -934,7 +934,7 @@ Public Class FolgeTextBox
                     ' A movement that has only one child after the rebuild gets an exit SPS unit
                     ' appended.
                     If lMovUnit.mSrcUnit.mSrcUnits.Count = 1 Then
-                        lMovUnit.insertSpsUnit(SpsUnit.SpsTypes.ExitType)
+                        lMovUnit.insertSpsUnit(SpsUnit.SpsTypes.leerType, 1)
                     End If
                 End If
             End If
@@ -2339,7 +2339,7 @@ Public Class FolgeTextBox
     Overridable Function movEditDialog(ByVal aMovUnit As MovUnit) As Boolean
         Dim lPt1 As String = ""
         Dim lpt2 As String = aMovUnit.getPoints(lPt1)
-        Dim lmovType As MovUnit.movTypes = aMovUnit.mMovType()
+        Dim lmovType As MovUnit.movTypes = aMovUnit.mMovType
         Dim ldlg As New MovEditDlg(aMovUnit)
         If ldlg.ShowDialog = DialogResult.OK Then
             Try

@@ -55,7 +55,7 @@ Public Class FolgeTextBoxF
         If mErrClass Is Nothing Then
             BaseTextBox.mIsHighlighting = True
 
-            Dim pos As UInt32 = GetScrollPos(Handle, SBOrientations.SB_VERT)
+            Dim pos As UInt32 = GetScrollPos(Handle, SB_VERT)
             Dim selStart As Integer = SelectionStart
 
             ' The text always comes from the model, so edits not yet parsed are replaced.
@@ -70,7 +70,7 @@ Public Class FolgeTextBoxF
                 ' The low word 4 is SB_THUMBPOSITION and the high word is the position. For
                 ' example, pos 10 gives 4 + 655360 = 655364.
                 Dim lngPos As UInt32 = CType(4 + 65536 * pos, UInt32)
-                If SetScrollPos(Handle, SBOrientations.SB_VERT, CType(pos, Integer), True) <> -1 Then
+                If SetScrollPos(Handle, SB_VERT, CType(pos, Integer), True) <> -1 Then
                     PostMessageA(Handle, CType(WM_VSCROLL, UInt32), lngPos, 0)
                 End If
             End If
@@ -942,7 +942,7 @@ Public Class FolgeTextBoxF
     End Sub
 
     Sub insertFanucRow(ByVal spsText As String)
-        Dim pos As Integer = GetScrollPos(Handle, SBOrientations.SB_VERT)
+        Dim pos As Integer = GetScrollPos(Handle, SB_VERT)
         If mErrClass IsNot Nothing Then
             MsgBox("Funktion nur möglich wenn Bereit")
             Exit Sub
@@ -1001,14 +1001,14 @@ Public Class FolgeTextBoxF
             SelectionStart = i
             SelectionLength = Lines(mLastModifiedRow + 1).Length
         End If
-        If SetScrollPos(Handle, SBOrientations.SB_VERT, pos, True) <> -1 Then
+        If SetScrollPos(Handle, SB_VERT, pos, True) <> -1 Then
             PostMessageA(Handle, CType(WM_VSCROLL, UInt32), CType(4 + 65536 * pos, UInt32), 0)
         End If
 
     End Sub
 
     Public Sub insertSpsBst(ByVal aSrcUnit As SrcUnit)
-        Dim pos As Integer = GetScrollPos(Handle, SBOrientations.SB_VERT)
+        Dim pos As Integer = GetScrollPos(Handle, SB_VERT)
         Try
 
             Dim alines() As String = Lines
@@ -1050,7 +1050,7 @@ Public Class FolgeTextBoxF
 
             mDatListCtrl.updateView()
             setDirtyFlag()
-            If SetScrollPos(Handle, SBOrientations.SB_VERT, pos, True) <> -1 Then
+            If SetScrollPos(Handle, SB_VERT, pos, True) <> -1 Then
                 PostMessageA(Handle, CType(WM_VSCROLL, UInt32), CType(4 + 65536 * pos, UInt32), 0)
             End If
             MyBase.Select()

@@ -490,8 +490,8 @@ Public Class FolgeTextBoxKrc
             Dim folgeIndex As Integer
             ' Spline moves go into a spline block. All other moves are inserted as a top-level
             ' unit after the caret's unit.
-            If aMovType >= MovUnitKrc.movTypes.movTypeSPL And _
-               aMovType <= MovUnitKrc.movTypes.movTypeSCIRC Then
+            If aMovType >= MovUnitKrc.movTypes.Spl And _
+               aMovType <= MovUnitKrc.movTypes.Scirc Then
 
                 insertSplMov(aMovType)
 
@@ -831,11 +831,11 @@ Public Class FolgeTextBoxKrc
                 mMovUnit.parse(mMovUnit.getShortMovRow(-1))
 
                 Select Case mMovUnit.mMovType
-                    Case MovUnitKrc.movTypes.movTypePTP
+                    Case MovUnitKrc.movTypes.Ptp
                         PtpEditDialog(mMovUnit)
-                    Case MovUnitKrc.movTypes.movTypeLIN
+                    Case MovUnitKrc.movTypes.Lin
                         LinEditDialog(mMovUnit)
-                    Case MovUnitKrc.movTypes.movTypeCIRC
+                    Case MovUnitKrc.movTypes.Circ
                         CircEditDialog(mMovUnit)
                     ' Type 3 rows open the spline dialog. Any type not listed here ignores the
                     ' double-click.

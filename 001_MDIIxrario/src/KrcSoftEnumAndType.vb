@@ -154,3 +154,52 @@ End Structure
 Public Interface ITextBoxInterface
     Sub replaceAll(ByVal aRegExpression As String, ByVal replacetext As String)
 End Interface
+
+''' <summary>
+''' How CalDlg changes a coordinate: the dialog's list position of a mode is its value.
+''' </summary>
+Public Enum CalMode
+    cmNone
+    cmAbs
+    cmPlus
+    cmNeg
+End Enum
+
+''' <summary>
+''' CalMode under the names Kuka.vb uses.
+''' </summary>
+Public Enum CalcMode
+    none
+    [set]
+    add
+    switchsign
+End Enum
+
+''' <summary>
+''' Move types as MovUnit.movTypes numbers them.
+''' </summary>
+Public Enum MTEnum
+    MTPtp = 1
+    MTLin = 2
+    MTCirc = 4
+    MTKlin = 16
+    MTKcirc = 32
+    MTBckLin = 64
+End Enum
+
+Public Enum EnumEvents
+    formInitialized = 1
+    treeElementAdded
+    formClosed
+    mainGotFocus
+    mainLostFocus
+End Enum
+
+''' <summary>
+''' SpsFlags.mSchaltpktErlaubt: whether a switching point may follow the move.
+''' </summary>
+Public Enum schaltpktTypes
+    keine
+    moeglich
+    erlaubt
+End Enum

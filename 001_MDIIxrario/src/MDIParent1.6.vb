@@ -7,7 +7,7 @@ Imports Microsoft.Win32
 Imports ICSharpCode
 
 Imports MDIIxrario.MyLocals
-Imports MDIIxrario.MconStringConst
+Imports MDIIxrario.ProgUnit
 
 Partial Public Class MDIParent1
     Inherits System.Windows.Forms.Form

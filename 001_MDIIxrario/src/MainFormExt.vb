@@ -75,7 +75,6 @@ Partial Public Class MainFormExt
     Public mToolNames As ArrayList
     Public mIbusNames As List(Of String)
     Public mStructTypes As New List(Of String) 'Stores the recent used structs
-    Public mGlobals As New Globals
     'Property for different versions of FanucFiles
 
 

@@ -17,7 +17,7 @@ Public Class MakroTextBox
     Dim ziffern As String = "0123456789"
     Dim dziffern As String = "-0123456789"
 
-    Private mTimes As New List(Of timertime)
+    Private mTimes As New List(Of FanucVkrcTranslator.timertime)
 
     Public Function loadMakroFile() As Boolean
         isDirty = False
@@ -420,11 +420,11 @@ Public Class MakroTextBox
             Dim type As Integer = mSpsUnit.getSpsTypeM(lines(i))
             If type <> -1 Then
 
-                If type = SpsUnit.SpsTypes.label Then
+                If type = SpsUnit.SpsTypes.labelType Then
                     Dim settor As Integer = getSpsLabel(lines(i))
                     ' Row numbers are stored 1-based to match the error rows.
                     mSpsLabels.Add(New SprungLabel(settor, i + 1))
-                ElseIf type = SpsUnit.SpsTypes.Jump Then
+                ElseIf type = SpsUnit.SpsTypes.gotoType Then
                     Dim savesub As String = getSpsSprungZiel(lines(i))
                     mSpsSpruenge.Add(New SprungLabel(savesub, i + 1))
                 End If

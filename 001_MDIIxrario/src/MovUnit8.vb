@@ -424,7 +424,7 @@ Public Class MovUnit8
         ' later entry then sits one place lower.
         If mMovType = MovUnit.movTypes.Lin Then
             newList.Add("2") ' für PTP value=1 usw.
-        ElseIf mMovType = MovUnit.movTypes.Cir Then
+        ElseIf mMovType = MovUnit.movTypes.Circ Then
             newList.Add("3")
         End If
 
@@ -1038,7 +1038,7 @@ Public Class MovUnit8
         ' entries.
         If mMovType = MovUnit.movTypes.Klin Then
             newList.Add("4") ' für PTP value=1 usw.
-        ElseIf mMovType = MovUnit.movTypes.Kcir Then
+        ElseIf mMovType = MovUnit.movTypes.Kcirc Then
             newList.Add("5")
         End If
 
@@ -1316,7 +1316,7 @@ Public Class MovUnit8
     ''' MUPara12.
     ''' </summary>
     Public Overrides Function handleInterrupt12Row() As Boolean
-        If mMovType = movTypes.SucheLin Then
+        If mMovType = movTypes.LinSuchen Then
             ' =================================
             ' INTERRUPT DECL 12 WHEN .....
             ' =================================
@@ -1341,7 +1341,7 @@ Public Class MovUnit8
     Public Overrides Function handleSpsTrigCallRow(ByVal spsCallCounter As Integer) As Boolean
         ' Search moves never get a trigger row here, even when mHasSpsTrig is set. For them,
         ' handleLinSuchenRows writes SEARCH_END = TRUE instead.
-        If mSrcUnit.mSpsFlags.mHasSpsTrig AndAlso Not mMovType = movTypes.SucheLin Then
+        If mSrcUnit.mSpsFlags.mHasSpsTrig AndAlso Not mMovType = movTypes.LinSuchen Then
             Dim trigNrStr As String
             ' There are three numbering forms. With the VE flag and a macro that is not a repeat
             ' macro, the number stays an expression for the controller: counter 3 gives
@@ -1830,7 +1830,7 @@ Public Class MovUnit8
     Overrides Function setSpsCallCounterPara(ByRef spsCallCounter As Integer) As Boolean
         Dim retVal As Boolean
         Dim errFlag As Integer = 0
-        If mMovType = movTypes.SucheLin Then
+        If mMovType = movTypes.LinSuchen Then
             errFlag = 1
         End If
 

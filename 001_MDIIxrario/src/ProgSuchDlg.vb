@@ -17,6 +17,7 @@ Public Class ProgSuchDlg
         all = 16
         currentF = 32
         currentcommon = 64
+        fileContentSearch = 7
 
     End Enum
 

@@ -478,14 +478,14 @@ Partial Public Class ProgUnit
             For j = j To mMovSrcUnit.mSrcUnits.Count - 1
                 Dim suf As SrcUnitF = CType(mMovSrcUnit.mSrcUnits(j), SrcUnitF)
                 Dim typ As Int32 = getRowType(suf.mStartLine)
-                If typ = RowTypes.ufCol Then
+                If typ = RowTypes.UframeNumType Then
                     ' TypeOf ... Is is False for Nothing, so this also serves as the null test for
                     ' the pending frame line.
                     If TypeOf (uf) Is SrcUnitF Then
                         res.Remove(uf)
                     End If
                     uf = suf : res.Add(uf)
-                ElseIf typ = RowTypes.utCol Then
+                ElseIf typ = RowTypes.UtoolNumType Then
                     If TypeOf (ut) Is SrcUnitF Then
                         res.Remove(ut)
                     End If
@@ -549,7 +549,7 @@ Partial Public Class ProgUnit
             _value += para.Chars(i)
         Next
         If _value = "" Then _value = "0"
-        Return FtoString(parseDouble(_value) + val)
+        Return FtoString(Globals.parseDouble(_value) + val)
     End Function
     ''' <summary>
     ''' A zero value returns para unchanged. Otherwise the text up to and including "=" is kept and

@@ -404,12 +404,12 @@ Public Class SchrittTextBox
 		For i As Integer = 1 To Lines.Length - 1
 			Dim spstyp As SpsUnit.SpsTypes = mSpsUnit.getSpsTypeM(x(i))
 			If (spstyp <> -1) Then
-				If (spstyp = SpsUnit.SpsTypes.label) Then
+				If (spstyp = SpsUnit.SpsTypes.labelType) Then
 					' CInt of "" throws; checkLabels then reports the error at row -1 because no
 					' label is current yet.
 					mSpsLabels.Add(New SprungLabel(CInt(getSpsLabel(x(i))), i + 1))
 				Else
-					If (spstyp = SpsUnit.SpsTypes.sprunge) Then
+					If (spstyp = SpsUnit.SpsTypes.gotoType) Then
 						mSpsSpruenge.Add(New SprungLabel(CInt(getSpsSprungZiel(x(i))), i + 1))
 					End If
 

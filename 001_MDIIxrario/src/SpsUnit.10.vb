@@ -340,6 +340,55 @@ Partial Public Class SpsUnit
         expertfold
 
         endfold
+
+        UserPara_10
+        anadelType
+        aproDefType
+        ausrColType
+        automvlType
+        bahnEndType
+        bahnStartType
+        exports
+        genKonstType
+        ioStartType
+        notVeEnabledType
+        notVeZustType
+        oszillType
+        podaType
+        resType
+        sAnaType
+        unknownType
+        upDaemonType
+        verriegelnOnType
+        vsETtype
+        warte3OnlType
+        warte3Type
+        warteOnlPrioType
+        warteZeitVeType
+        warteZust3Type
+        warteZustType
+        wcoStartType
+
+        ' The USER rows under the names of the user definition files.
+        VW_USER = userType
+        VW_USR_S_Makro = users
+        VW_USR_R_Makro = userr
+        Makro_User_S = users
+        Makro_User_R = userr
+        ' getSpsType's answer for a row of no known type.
+        Undefined = -1
+    End Enum
+
+    ''' <summary>
+    ''' What handleSpsRow's answer (the row's SpsTypes value) asks of the caller.
+    ''' </summary>
+    Public Enum Actions
+        unknown = SpsTypes.Undefined
+        none = SpsTypes.OutType
+        label = SpsTypes.gotoType
+        sprungLabel = SpsTypes.labelType
+        OnlRow = SpsTypes.fbOnlType
+        IbgnTrig = SpsTypes.ibgn
     End Enum
 
 

@@ -116,7 +116,7 @@ Public Class TriggerTextBox
         Dim keepList As New List(Of SrcUnitBase)
         For Each aSrcUnit As SrcUnit In mSrcUnit.mSrcUnits
             Dim aTyp As Integer = mSpsUnit.getSpsType(aSrcUnit.mStartLine)
-            If aTyp = -1 Or aTyp = SpsUnit.SpsTypes.exports Or aTyp = SpsUnit.SpsTypes.comment Then
+            If aTyp = -1 Or aTyp = SpsUnit.SpsTypes.exports Or aTyp = SpsUnit.SpsTypes.commentType Then
                 keepList.Add(aSrcUnit)
             End If
         Next

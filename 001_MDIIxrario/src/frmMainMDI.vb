@@ -143,3 +143,14 @@ Public Class FolgeTextBox85
     End Sub
 
 End Class
+
+''' <summary>
+''' The editor of VKRC 8 programs (FolgeTabPage8), base of the 8.3 and 8.5 editors.
+''' </summary>
+Public Class FolgeTextBox8
+    Inherits FolgeTextBox
+
+    Public Sub New(ByVal aMainForm As MainFormExt, ByVal aPath As String)
+        MyBase.New(aMainForm, aPath)
+    End Sub
+End Class
