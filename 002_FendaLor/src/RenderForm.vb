@@ -114,10 +114,11 @@ Public Class RenderForm
         Dim sel As Int32
         Select Case m.Msg
             ' WParam carries a point number from the file, not a list index. Numbers that are
-            ' not found are ignored, and the message still goes on to the base handler.
+            ' not found are ignored, and the message still goes on to the base handler. Mono posts
+            ' its own mouse-enter as the same number with WParam 0, which selects nothing.
             Case WM_USER + 1
                 sel = getPNoIndex(m.WParam)
-                If sel <> -1 Then
+                If sel <> -1 And m.WParam <> IntPtr.Zero Then
                     setSelpoint(sel)
                 End If
         End Select
