@@ -33,7 +33,7 @@ Public Class RenderForm
         Public c As Single
     End Structure
 
-    Private mPointData As List(Of PointData)
+    Friend mPointData As List(Of PointData)
 
     Private mBasePoints As List(Of PointData)
 
