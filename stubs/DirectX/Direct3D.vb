@@ -13,7 +13,7 @@ Namespace Microsoft.DirectX.Direct3D
     Public Enum SwapEffect : Discard = 1 : End Enum
     Public Enum DepthFormat : D16 = 80 : End Enum
     <Flags> Public Enum ClearFlags : Target = 1 : ZBuffer = 2 : End Enum
-    Public Enum ColorSource : Material = 0 : Color1 = 1 : End Enum
+    Public Enum ColorSource : Color1 = 1 : End Enum
     Public Enum FillMode : Solid = 3 : End Enum
     Public Enum PrimitiveType : LineList = 2 : LineStrip = 3 : TriangleStrip = 5 : End Enum
     Public Enum LightType : Directional = 3 : End Enum
@@ -40,7 +40,6 @@ Namespace Microsoft.DirectX.Direct3D
     Public Class CustomVertex
         Public Structure PositionNormal
             Public Const Format As VertexFormats = VertexFormats.Position Or VertexFormats.Normal
-            Public X, Y, Z, Nx, Ny, Nz As Single
         End Structure
 
         Public Structure PositionNormalColored
