@@ -1,10 +1,11 @@
 /*
  * Stand-in for the Windows user32.dll functions that the main program calls through P/Invoke
  * (BaseTextBox.vb: SendMessage, PostMessageA, FindWindowA, GetScrollPos, SetScrollPos,
- * GetScrollInfo). Under Mono, MDIIxrario.exe.config maps user32.dll to this library.
+ * GetScrollInfo; KeyStates.vb: GetKeyState). Under Mono, MDIIxrario.exe.config maps user32.dll
+ * to this library; the project build compiles it into the output folder.
  * It answers as a desktop with no other windows: FindWindow finds none, every message is
- * accepted and has nothing to report, and every scroll bar stands at position 0 with nothing
- * scrolled. Painting and scrolling stay with Mono's own Windows Forms.
+ * accepted and has nothing to report, every scroll bar stands at position 0 with nothing
+ * scrolled, and no key is held down. Painting and scrolling stay with Mono's own Windows Forms.
  */
 #include <stdint.h>
 
@@ -32,3 +33,5 @@ int32_t GetScrollInfo(void *hWnd, int32_t bar, SCROLLINFO *si)
     si->nPos = si->nTrackPos = 0;
     return 1;
 }
+
+int32_t GetKeyState(int32_t virtKey) { return 0; }
