@@ -67,7 +67,7 @@ Public MustInherit Class BaseTextBox
                                        ByVal lParam As IntPtr) As Integer
     End Function
 
-    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpClassName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpWindowName As String) As IntPtr
     Public Declare Function IsWindow Lib "user32.dll" (ByVal hWnd As IntPtr) As Boolean
 
     Public Declare Function GetScrollPos Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal nBar As Int32) As UInt32
