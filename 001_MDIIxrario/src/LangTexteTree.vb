@@ -219,6 +219,10 @@ Public Class LangTexteTree
     ''' "OUT_12", "A12") gives that IO the last other non-empty text field of the row.
     ''' </summary>
     Private Sub readMdb(ByVal aFilename As String)
+        ' Without the provider (64-bit process, Mono) OleDbConnection may throw from its finalizer.
+        If Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("Microsoft.Jet.OLEDB.4.0") Is Nothing Then
+            Throw New Exception("Microsoft.Jet.OLEDB.4.0: nicht installiert / not installed")
+        End If
         Using aCon As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & aFilename)
             aCon.Open()
             Dim aTables As DataTable = aCon.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
