@@ -7,7 +7,7 @@ Imports Microsoft.Win32
 Imports ICSharpCode
 
 Imports MDIIxrario.MyLocals
-Imports MDIIxrario.ProgUnit
+Imports MDIIxrario.MconStringConst
 
 Partial Public Class MDIParent1
     Inherits System.Windows.Forms.Form
