@@ -1,0 +1,8 @@
+Public Class SplineDlg
+
+    Public Sub New(ByVal aDat As FolgeTextBoxKrc.tKrcMovDlgDat)
+        InitializeComponent()
+        KrcPtpDlg.fill(Me, aDat)
+    End Sub
+
+End Class
