@@ -419,6 +419,19 @@ Gref:   updateAll()
         ToolBaseVerschiebung(mFolgeTextBox.mMainForm)
     End Sub
 
+    Private Sub ToolBaseVerschiebung(ByVal aMainForm As MainFormExt)
+        If aMainForm.Text = MyLocals.StrKeinArchiv Then
+            MsgBox("Tool-Base Verschiebung nur mit Archiv")
+            Exit Sub
+        End If
+        Dim aBaseToolDlg As New BaseToolDlgAbb(aMainForm)
+        If aBaseToolDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim aSrcUnits As List(Of SrcUnitBase) = getSelectedSrcUnits(aBaseToolDlg.getToolNr(), aBaseToolDlg.getBaseNr(), 0)
+        RaiseEvent BeforeDatFileChanged()
+        aBaseToolDlg.getMatrix().RecalcList(New ArrayList(aSrcUnits))
+        replaceCoordData(aSrcUnits)
+    End Sub
+
 
     Private Sub tsDif_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim xDat As DistDat = getDistdat()

@@ -700,6 +700,27 @@ Public Class DatListCtrlF
 
 	End Sub
 
+	Private Sub ToolBaseVerschiebungF(ByVal aMainForm As MainFormExt)
+		If aMainForm.Text = MyLocals.StrKeinArchiv Then
+			MsgBox("Tool-Base Verschiebung nur mit Archiv")
+			Exit Sub
+		End If
+		Dim aBaseToolDlg As New BaseToolDlgAbb(aMainForm)
+		If aBaseToolDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+		mFolgeTextBox.SaveUndo()
+		For Each aPDat As PDat In getSelectedPos(aBaseToolDlg.getToolNr(), aBaseToolDlg.getBaseNr(), 0)
+			If aPDat.isXyz Then
+				Dim p As matrix.Vect3 = aBaseToolDlg.recalc(BaseToolDlgAbb.toVect(aPDat.XJ1, aPDat.YJ2, aPDat.ZJ3, aPDat.RJ6, aPDat.PJ5, aPDat.WJ4))
+				aPDat.XJ1 = BaseToolDlgAbb.fmt(p.x) : aPDat.YJ2 = BaseToolDlgAbb.fmt(p.y) : aPDat.ZJ3 = BaseToolDlgAbb.fmt(p.z)
+				aPDat.WJ4 = BaseToolDlgAbb.fmt(p.c) : aPDat.PJ5 = BaseToolDlgAbb.fmt(p.b) : aPDat.RJ6 = BaseToolDlgAbb.fmt(p.a)
+				replaceCoordData(aPDat)
+			End If
+		Next
+		updateAll()
+		mFolgeTextBox.UpdateView()
+		mFolgeTextBox.setDirtyFlag()
+	End Sub
+
 
 	''' <summary>
 	''' Splits a cell into a label and a number. The label is everything up to and including the
