@@ -710,9 +710,9 @@ Public Class DatListCtrlF
 		mFolgeTextBox.SaveUndo()
 		For Each aPDat As PDat In getSelectedPos(aBaseToolDlg.getToolNr(), aBaseToolDlg.getBaseNr(), 0)
 			If aPDat.isXyz Then
-				Dim p As matrix.Vect3 = aBaseToolDlg.recalc(BaseToolDlgAbb.toVect(aPDat.XJ1, aPDat.YJ2, aPDat.ZJ3, aPDat.RJ6, aPDat.PJ5, aPDat.WJ4))
-				aPDat.XJ1 = BaseToolDlgAbb.fmt(p.x) : aPDat.YJ2 = BaseToolDlgAbb.fmt(p.y) : aPDat.ZJ3 = BaseToolDlgAbb.fmt(p.z)
-				aPDat.WJ4 = BaseToolDlgAbb.fmt(p.c) : aPDat.PJ5 = BaseToolDlgAbb.fmt(p.b) : aPDat.RJ6 = BaseToolDlgAbb.fmt(p.a)
+				Dim aPos As String() = aBaseToolDlg.recalc({aPDat.XJ1, aPDat.YJ2, aPDat.ZJ3, aPDat.RJ6, aPDat.PJ5, aPDat.WJ4})
+				aPDat.XJ1 = aPos(0) : aPDat.YJ2 = aPos(1) : aPDat.ZJ3 = aPos(2)
+				aPDat.RJ6 = aPos(3) : aPDat.PJ5 = aPos(4) : aPDat.WJ4 = aPos(5)
 				replaceCoordData(aPDat)
 			End If
 		Next
