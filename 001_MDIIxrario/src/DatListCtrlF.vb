@@ -700,6 +700,27 @@ Public Class DatListCtrlF
 
 	End Sub
 
+	Private Sub ToolBaseVerschiebungF(ByVal aMainForm As MainFormExt)
+		If aMainForm.Text = MyLocals.StrKeinArchiv Then
+			MsgBox("Tool-Base Verschiebung nur mit Archiv")
+			Exit Sub
+		End If
+		Dim aBaseToolDlg As New BaseToolDlgAbb(aMainForm)
+		If aBaseToolDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+		mFolgeTextBox.SaveUndo()
+		For Each aPDat As PDat In getSelectedPos(aBaseToolDlg.getToolNr(), aBaseToolDlg.getBaseNr(), 0)
+			If aPDat.isXyz Then
+				Dim aPos As String() = aBaseToolDlg.recalc({aPDat.XJ1, aPDat.YJ2, aPDat.ZJ3, aPDat.RJ6, aPDat.PJ5, aPDat.WJ4})
+				aPDat.XJ1 = aPos(0) : aPDat.YJ2 = aPos(1) : aPDat.ZJ3 = aPos(2)
+				aPDat.RJ6 = aPos(3) : aPDat.PJ5 = aPos(4) : aPDat.WJ4 = aPos(5)
+				replaceCoordData(aPDat)
+			End If
+		Next
+		updateAll()
+		mFolgeTextBox.UpdateView()
+		mFolgeTextBox.setDirtyFlag()
+	End Sub
+
 
 	''' <summary>
 	''' Splits a cell into a label and a number. The label is everything up to and including the
