@@ -175,10 +175,12 @@ Partial Public Class MDIParent1
             Me.VKRCFANUCMakroToolStripMenuItem.Visible = False
             Me.FanucMakroToVKRCToolStripMenuItem.Visible = False
         End If
+        Me.KRCBefehleToolStripMenuItem.Visible = Me.KRCBefehleToolStripMenuItem.Enabled
+        Me.KRCTechnologieToolStripMenuItem.Visible = Me.KRCTechnologieToolStripMenuItem.Enabled
     End Sub
 
     Public Sub DirectCallMenuControl(Optional ByVal addRemoveWindow As Integer = 0)
-
+        EnableMainMenuItems(addRemoveWindow)
     End Sub
     '-----------------------------------------------------------------------
     '   Beginn EnableMainMenuItems

@@ -35,11 +35,7 @@ Partial Public Class MDIParent1
     insertKrcUnit(MovUnitKrc.movTypes.Out)
   End Sub
 
-  ''' <summary>
-  ''' The Handles clause wires this to IBusAlternativToolStripMenuItem; the method name plays no
-  ''' part in that.
-  ''' </summary>
-  Private Sub IBUSSegmentAnabkoppelnToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles IBusAlternativToolStripMenuItem.Click
+  Private Sub IBUSSegmentAnabkoppelnToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles IBUSSegmentAnabkoppelnToolStripMenuItem.Click
     insertKrcUnit(MovUnitKrc.movTypes.Ibus)
   End Sub
 

@@ -82,6 +82,7 @@ Partial Public Class MDIParent1
     Private m_nFirstCharOnPage As Integer
     Private mPrintingTextBox As BaseTextBox
     Private mPrintingText As String
+    Private bj As Integer
     ''' <summary>
     ''' Int16 caps both page counters at 32,767. With VB's default overflow checking, counting past
     ''' that throws OverflowException instead of wrapping.
