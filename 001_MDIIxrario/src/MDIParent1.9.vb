@@ -103,7 +103,6 @@ Partial Public Class MDIParent1
         If lDlg.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Return
         Try
             File.Copy(lDlg.FileName, Path.Combine(mAppStorePath, Path.GetFileName(lDlg.FileName)), True)
-            mRobotId = Path.GetFileNameWithoutExtension(lDlg.FileName)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
