@@ -295,7 +295,7 @@ End Function
 		End With
 	End Sub
 
-	Public Function setTableBorders(aTable As Word.Table) As Boolean
+	Public Shared Function setTableBorders(aTable As Word.Table) As Boolean
 		With aTable
 			.Borders.InsideLineStyle = Word.WdLineStyle.wdLineStyleSingle
 			.Borders.InsideLineWidth = Word.WdLineWidth.wdLineWidth050pt

@@ -621,6 +621,8 @@ Namespace Microsoft.Office.Interop.Word
 
     Public Enum WdBuiltinStyle
         wdStyleHeading1 = -2
+        wdStyleHeading2 = -3
+        wdStyleHeading3 = -4
     End Enum
 
 End Namespace
