@@ -304,7 +304,15 @@ Public MustInherit Class EditorBase
     End Sub
 
     Public Overrides Function highlightAll() As Boolean
-        UpdateView()
+        initializeRtf()
+        If mText = "" Then Return False
+        Dim sb As New System.Text.StringBuilder
+        Dim lLaenge As Integer = highlightVkrc(mText, sb, 0)
+        sb = New System.Text.StringBuilder(lLaenge + 2)
+        highlightVkrc(mText, sb, lLaenge)
+        mRtf &= sb.ToString
+        Rtf = mRtf
+        ClearUndo()
         Return True
     End Function
 #End Region

@@ -11,8 +11,6 @@ Partial Public Class MDIParent1
 
         Text = "Ixrario KRC-VKRC-FANUC-ABB Reader"
 
-        ' The recent-files list lives in the File menu and holds at most 6 entries.
-        m_MruList = New MruList("RalviNia", Me.FileMenu, 6)
         ' These two dialog options are reset on every start, whatever was stored.
         mSettings.ReturnDialog = True
         mSettings.DoublClickDialog = False

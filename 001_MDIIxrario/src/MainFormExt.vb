@@ -1286,16 +1286,16 @@ Partial Public Class MainFormExt
         If TypeOf Me.SplitContainer1.Panel2.Controls(0) Is SplitContainer Then
             Dim aSpltContainer As SplitContainer = CType(Me.SplitContainer1.Panel2.Controls(0), SplitContainer)
             If Not aSpltContainer.Panel1.Controls(0) Is mActiveMainTabControl Then
-                If CType(aSpltContainer.Panel1.Controls(0), MainTabControl).addTab(aFileName.ToLower, FileTypes.fileTypeElse) Then
+                If CType(aSpltContainer.Panel1.Controls(0), MainTabControl).addTab(aFileName, FileTypes.fileTypeElse) Then
                     Exit Sub
                 End If
             Else
-                If CType(aSpltContainer.Panel2.Controls(0), MainTabControl).addTab(aFileName.ToLower, FileTypes.fileTypeElse) Then
+                If CType(aSpltContainer.Panel2.Controls(0), MainTabControl).addTab(aFileName, FileTypes.fileTypeElse) Then
                     Exit Sub
                 End If
             End If
         End If
-        mActiveMainTabControl.addTab(aFileName.ToLower, FileTypes.fileTypeElse)
+        mActiveMainTabControl.addTab(aFileName, FileTypes.fileTypeElse)
     End Sub
     ''' <summary>
     ''' A hit in the other pane makes that pane the active one. A following call on
@@ -1336,14 +1336,14 @@ Partial Public Class MainFormExt
                 Dim aSpltContainer As SplitContainer = CType(Me.SplitContainer1.Panel2.Controls(0), SplitContainer)
                 If Not aSpltContainer.Panel1.Controls(0) Is mActiveMainTabControl Then
                     aMainTabControl = CType(aSpltContainer.Panel1.Controls(0), MainTabControl)
-                    aTabAdded = aMainTabControl.addTab(aTN.mPath.ToLower, aFileType)
+                    aTabAdded = aMainTabControl.addTab(aTN.mPath, aFileType)
                 Else
                     aMainTabControl = CType(aSpltContainer.Panel2.Controls(0), MainTabControl)
-                    aTabAdded = aMainTabControl.addTab(aTN.mPath.ToLower, aFileType)
+                    aTabAdded = aMainTabControl.addTab(aTN.mPath, aFileType)
                 End If
             End If
             If aTabAdded = False Then
-                aTabAdded = mActiveMainTabControl.addTab(aTN.mPath.ToLower, aFileType)
+                aTabAdded = mActiveMainTabControl.addTab(aTN.mPath, aFileType)
             End If
             Globals.mMDIParent.DirectCallMenuControl(EnumEvents.treeElementAdded)
             Return aTabAdded
@@ -1394,15 +1394,15 @@ Partial Public Class MainFormExt
                 Dim aSpltContainer As SplitContainer = CType(Me.SplitContainer1.Panel2.Controls(0), SplitContainer)
                 If Not aSpltContainer.Panel1.Controls(0) Is mActiveMainTabControl Then
                     aMainTabControl = CType(aSpltContainer.Panel1.Controls(0), MainTabControl)
-                    aTabAdded = aMainTabControl.addTab(aFilename.ToLower, aFileType)
+                    aTabAdded = aMainTabControl.addTab(aFilename, aFileType)
                 Else
                     aMainTabControl = CType(aSpltContainer.Panel2.Controls(0), MainTabControl)
-                    aTabAdded = aMainTabControl.addTab(aFilename.ToLower, aFileType)
+                    aTabAdded = aMainTabControl.addTab(aFilename, aFileType)
                 End If
             End If
 
             If aTabAdded = False Then
-                aTabAdded = mActiveMainTabControl.addTab(aFilename.ToLower, aFileType)
+                aTabAdded = mActiveMainTabControl.addTab(aFilename, aFileType)
             End If
         End If
         Globals.mMDIParent.DirectCallMenuControl(EnumEvents.treeElementAdded)
@@ -1485,7 +1485,7 @@ Partial Public Class MainFormExt
                 mActiveMainTabControl.AddMadaTab(mUnzippedPath)
             Else
                 Me.mActiveMainTabControl.
-                                addTab(settingValues(counter + 1).ToLower, FileTypes.fileTypeElse)
+                                addTab(settingValues(counter + 1), FileTypes.fileTypeElse)
             End If
         Next
     End Sub
