@@ -1307,6 +1307,7 @@ Public Class AbbTextBox
     End Function
     Overrides Function SaveAs(ByVal aFilename As String) As Boolean
         Me.SaveFile(aFilename, RichTextBoxStreamType.PlainText)
+        Return True
     End Function
     Overrides Sub Save()
         If isDirty Then

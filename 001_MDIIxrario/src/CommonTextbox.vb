@@ -166,6 +166,7 @@ Public Class CommonTextBox
 
     Public Overrides Function SaveAs(ByVal aFilename As String) As Boolean
         SaveFile(aFilename, RichTextBoxStreamType.PlainText)
+        Return True
     End Function
 
     ''' <summary>

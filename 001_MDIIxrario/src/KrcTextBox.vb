@@ -1049,6 +1049,7 @@ Public Class KrcTextBox
     Public Overrides Function SaveAs(ByVal aFilename As String) As Boolean
         ' Writes the control's plain text to aFilename, without RTF formatting.
         SaveFile(aFilename, RichTextBoxStreamType.PlainText)
+        Return True
     End Function
 
     Public Overrides Sub Save()
