@@ -251,7 +251,7 @@ Partial Public Class MDIParent1
             Dim lNum As String = fill3(lDlg.TbZiffern.Text)
             If lDlg.RbArchiv.Checked Then lDest = Path.Combine(lDest, "english")
             lDest = Path.Combine(lDest, lStem & lNum)
-            If Not copyRenameF(Path.Combine(Application.StartupPath, "Vorlage" & lStem & "001"), lDest, lNum, lDlg.TbComment.Text) Then Return
+            If Not copyRenameF(Path.Combine(Application.StartupPath, "VorlageMakro001"), lDest, lNum, lDlg.TbComment.Text) Then Return
             lDest &= ".ls"
         Else
             If lDlg.RbArchiv.Checked Then lDest = Path.Combine(lDest, "KRC\R1\" & If(lStem = "Folge", "Folgen", If(lStem = "Up", "UPs", "Makros")))
