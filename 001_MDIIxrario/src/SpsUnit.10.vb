@@ -348,7 +348,6 @@ Partial Public Class SpsUnit
         automvlType
         bahnEndType
         bahnStartType
-        exports
         genKonstType
         ioStartType
         notVeEnabledType
@@ -369,6 +368,8 @@ Partial Public Class SpsUnit
         warteZustType
         wcoStartType
 
+        ' The trigger rows, which export their interrupts as GLOBAL.
+        exports = trigger
         ' The USER rows under the names of the user definition files.
         VW_USER = userType
         VW_USR_S_Makro = users
