@@ -9,7 +9,7 @@ Imports System.Text.RegularExpressions
 Public Class NaturalComparer
     Implements IComparer
 
-    Private Shared ReadOnly mRxRoman As New Regex("^M{0,3}(CM|CD|D?C{0,3})(XC|XL|L?X{0,3})(IX|IV|V?I{0,3})$")
+    Private Shared ReadOnly mRxRoman As New Regex("^M{0,3}(CM|CD|D?C{0,3})(XC|XL|L?X{0,3})(IX|IV|V?I{0,3})\z")
     Private Shared ReadOnly mRomanValues As Integer() = {1, 5, 10, 50, 100, 500, 1000}
     Private mRxSplit As Regex
 

@@ -1,0 +1,91 @@
+Imports System.IO
+Imports System.Reflection
+Imports MDIIxrario
+Imports Xunit
+
+''' <summary>
+''' Fanuc and ABB archives as MDIParent1 opens them: the MainFormExt of a folder, the editor tab of a
+''' program, the Fanuc instruction menus, the Fanuc machine data and the macro translations.
+''' </summary>
+<Collection("MDIParent1")>
+Public Class FanucAbbTests
+
+    ''' <summary>
+    ''' The main window without its start code (that opens the test runner's arguments as files):
+    ''' the form and its designer part, the settings, and the window as Globals.mMDIParent.
+    ''' </summary>
+    Friend Shared Function hauptfenster() As MDIParent1
+        If Globals.mMDIParent Is Nothing Then
+            Dim p As MDIParent1 = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MDIParent1)), MDIParent1)
+            GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(p, Nothing)
+            For Each teil As String In {"InitializeComponent", "addFanucMenuItems"}
+                GetType(MDIParent1).GetMethod(teil, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p, Nothing)
+            Next
+            p.mSettings = New MySettings()
+            p.mAbbDefs = New List(Of AbbDefClass)
+            p.mCopyMovs = New ArrayList : p.mCopyPoints = New ArrayList
+            p.mCopyMovsF = New List(Of SrcUnitBase) : p._CopyPointsF = New List(Of SrcUnitBase)
+            Globals.mMDIParent = p
+            Dim forms As Object = GetType(MDIParent1).Assembly.GetType("MDIIxrario.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            forms.GetType.GetField("m_MDIParent1", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(forms, p)
+        End If
+        Return Globals.mMDIParent
+    End Function
+
+    Private Shared Function archiv(ByVal ParamArray dateien() As String) As String
+        Dim ordner As String = Path.Combine(Path.GetTempPath(), "fanuc" & Guid.NewGuid.ToString("N"))
+        For i As Integer = 0 To dateien.Length - 1 Step 2
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(ordner, dateien(i))))
+            File.WriteAllText(Path.Combine(ordner, dateien(i)), dateien(i + 1).Replace("|", vbCrLf))
+        Next
+        Return ordner
+    End Function
+
+    Private Shared Function oeffne(ByVal ordner As String) As MainFormExt
+        Return New MainFormExt(hauptfenster().mSettings.mFont, ordner, "", "", "")
+    End Function
+
+    Private Shared ReadOnly FanucGrund() As String = {
+        "VERSION.DG", "$VERSION:   V8.30P/35 7DC3",
+        "ARGNAME.DT", "[MAIN1]|NAME=""Greifer""|SUB1=""Zu""",
+        "FOLGE1.LS", "/PROG  FOLGE1|/ATTR|COMMENT = ""Test"";|/MN|   1:  UFRAME_NUM=1 ;|   2:J P[1] 100% FINE    ;|/POS|P[1]{|   GP1:|	UF : 1, UT : 1,		CONFIG : 'N U T, 0, 0, 0',|	X =   100.000  mm,	Y =     0.000  mm,	Z =   500.000  mm,|	W =   180.000 deg,	P =     0.000 deg,	R =     0.000 deg|};|/END"}
+
+    <Fact>
+    Public Sub FanucMada()
+        Dim a As String = archiv(FanucGrund.Concat({
+            "SYSTEM.VA", "[*SYSTEM*]$ROBOT_NAME  Storage: CMOS  Access: RW  : STRING[37] = 'R1'",
+            "SYMOTN.VA", "  Field: $SCR_GRP[1].$ROBOT_ID  Access: RW: STRING[9] = 'R2000iB'|  Field: $SCR_GRP[1].$NUM_AXES  Access: RO: BYTE = 6|  Field: $SCR.$NUM_GROUP  Access: RO: BYTE = 1|  Field: $PARAM_GROUP[1].$LOWERLIMS|" & String.Join("|", Enumerable.Repeat("    [1] = -1.700000e+02", 9)) & "|  Field: $PARAM_GROUP[1].$UPPERLIMS|" & String.Join("|", Enumerable.Repeat("    [1] = 1.700000e+02", 9)),
+            "SYSMAST.VA", "  Field: $DMR_GRP[1].$MASTER_DONE  Access: RW: BOOLEAN = TRUE",
+            "SYSFRAME.VA", "[*SYSTEM*]$MNUTOOLCMT : ARRAY[10] OF STRING[17]|  [1] = 'Greifer'|[*SYSTEM*]$MNUTOOL  Storage: CMOS : ARRAY[1,10] OF POSITION|  [1,1] = |  X:    10.000   Y:    20.000   Z:   200.000|  W:     0.000   P:    90.000   R:     0.000|[*SYSTEM*]$MNUFRAME  Storage: CMOS : ARRAY[1,9] OF POSITION|  [1,1] = |  X:  1000.000   Y:     0.000   Z:     0.000"}).ToArray)
+        Dim texte As String = alleTexte(New MadaMasterCountF(a)) & alleTexte(New MadaToolPageF(a))
+        Assert.Contains("MASTER_DONE is TRUE", texte)
+        Assert.Contains("[1] -170.00", texte)
+        Assert.Contains("1: Greifer", texte)
+        Assert.Contains("200.000", texte)
+    End Sub
+
+    Private Shared Function alleTexte(ByVal c As Control) As String
+        Dim s As String = c.Text & vbLf
+        If TypeOf c Is ListBox Then s &= String.Join(vbLf, CType(c, ListBox).Items.Cast(Of Object)) & vbLf
+        If TypeOf c Is ComboBox Then s &= String.Join(vbLf, CType(c, ComboBox).Items.Cast(Of Object)) & vbLf
+        For Each k As Control In c.Controls
+            s &= alleTexte(k)
+        Next
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub FanucProgrammOeffnenUndBefehlEinfuegen()
+        Dim m As MainFormExt = oeffne(archiv(FanucGrund))
+        Assert.True(m.mActiveMainTabControl.addTab(Path.Combine(m.mUnzippedPath, "FOLGE1.LS")))
+        Dim seite As FolgeTabPageF = CType(m.mActiveMainTabControl.SelectedTab, FolgeTabPageF)
+        Dim tb As FolgeTextBoxF = CType(seite.mTextBox, FolgeTextBoxF)
+        Assert.Contains("2:J P[1] 100% FINE", tb.Text)
+        Assert.Contains("\cf", tb.Rtf)
+        Assert.Equal("P[1]", seite.mDatListCtrl.Items(0).Text)
+        tb.SelectionStart = tb.GetFirstCharIndexFromLine(1)
+        tb.insertFanucRow(ProgUnit.WaitSps(1))
+        Assert.Equal("3:  WAIT DI[1]=ON ;", tb.Lines(2).Trim)
+    End Sub
+
+End Class
