@@ -1,4 +1,4 @@
-Imports System.Text.RegularExpressions
+﻿Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Base of the program editors that work on units (FolgeTextBox, FolgeTextBoxF, MakroTextBox,
@@ -303,8 +303,21 @@ Public MustInherit Class EditorBase
         setDirtyFlag()
     End Sub
 
+    ''' <summary>
+    ''' Colours mText as VKRC rows; the control's own undo goes, the editors undo by unit snapshots.
+    ''' </summary>
     Public Overrides Function highlightAll() As Boolean
-        UpdateView()
+        initializeRtf()
+        If mText = "" Then Return False
+        Dim lSb As New System.Text.StringBuilder
+        Dim lLen As Integer = highlightVkrc(mText, lSb, 0)
+        lSb = New System.Text.StringBuilder(lLen + 2)
+        highlightVkrc(mText, lSb, lLen)
+        mRtf &= lSb.ToString
+        SendMessage(Handle, WM_SETREDRAW, 0, IntPtr.Zero)
+        Rtf = mRtf
+        SendMessage(Handle, WM_SETREDRAW, 1, IntPtr.Zero)
+        ClearUndo()
         Return True
     End Function
 #End Region
