@@ -5,7 +5,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The Bearbeiten and Befehle jobs on a VKRC 5 Folge opened as MDIParent1.openFile opens it:
-''' translate, undo/redo, copy/paste of moves, insert of moves and SPS rows.
+''' translate, undo/redo, insert of moves and SPS rows. Copying moves shows CopyDlg, so it is not here.
 ''' </summary>
 Public Class EditTests
 
@@ -71,6 +71,24 @@ Public Class EditTests
         Assert.Contains("VB=50%", lBox.mFolgeUnit.getBewegungAt(0).mStartLine)
         lBox.replaceLine(1, "1 PTP VB=abc%")
         Assert.False(lBox.CommitTest)
+    End Sub
+
+    Private Shared Sub zeile(ByVal aBox As FolgeTextBox, ByVal aZeile As Integer)
+        aBox.SelectionStart = aBox.GetFirstCharIndexFromLine(aZeile)
+        aBox.OnLineChanged()
+    End Sub
+
+    <Fact>
+    Public Sub BefehleEinfuegen()
+        Dim lBox As FolgeTextBox = oeffneFolge()
+        zeile(lBox, 1)
+        Assert.True(lBox.insertNewMov(MovUnit.movTypes.Lin))
+        Assert.Equal(4, bewegungen(lBox))
+        Assert.Equal(3, lBox.mDatFile.getDatCoordList.Count)
+        zeile(lBox, 1)
+        Assert.True(CType(lBox, EditorBase).insertSpsRow(SpsUnit.SpsTypes.makroType))
+        Assert.Null(lBox.mErrClass)
+        Assert.Contains("SPSMAKRO1", lBox.Lines(2))
     End Sub
 
 End Class
