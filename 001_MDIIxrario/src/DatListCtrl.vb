@@ -419,24 +419,18 @@ Gref:   updateAll()
         ToolBaseVerschiebung(mFolgeTextBox.mMainForm)
     End Sub
 
-    Private Sub ToolBaseVerschiebung(ByVal aMainForm As MainFormExt)
+    Public Sub ToolBaseVerschiebung(ByVal aMainForm As MainFormExt)
         If aMainForm.Text = MyLocals.StrKeinArchiv Then
-            MsgBox("Tool-Base Verschiebung nur mit Archiv")
+            MsgBox(MyLocals.MDBaseTool)
             Exit Sub
         End If
         Dim aBaseToolDlg As New BaseToolDlgAbb(aMainForm)
         If aBaseToolDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim aSrcUnits As List(Of SrcUnitBase) = getSelectedSrcUnits(aBaseToolDlg.getToolNr(), aBaseToolDlg.getBaseNr(), 0)
         RaiseEvent BeforeDatFileChanged()
-        For i As Integer = 0 To Items.Count - 1
-            Dim aCells As ListViewItem.ListViewSubItemCollection = Items(i).SubItems
-            If Items(i).Selected AndAlso aBaseToolDlg.fits(aCells(3).Text, aCells(2).Text) Then
-                Dim aPos As String() = aBaseToolDlg.recalc({aCells(4).Text, aCells(5).Text, aCells(6).Text, aCells(7).Text, aCells(8).Text, aCells(9).Text})
-                For j As Integer = 0 To 5
-                    aCells(4 + j).Text = aPos(j)
-                Next
-                updateCoordSrcUnit(i)
-            End If
-        Next
+        aBaseToolDlg.getMatrix().RecalcList(New ArrayList(aSrcUnits))
+        replaceCoordData(aSrcUnits)
+        RaiseEvent DatFileChanged()
     End Sub
 
 

@@ -700,9 +700,9 @@ Public Class DatListCtrlF
 
 	End Sub
 
-	Private Sub ToolBaseVerschiebungF(ByVal aMainForm As MainFormExt)
+	Public Sub ToolBaseVerschiebungF(ByVal aMainForm As MainFormExt)
 		If aMainForm.Text = MyLocals.StrKeinArchiv Then
-			MsgBox("Tool-Base Verschiebung nur mit Archiv")
+			MsgBox(MyLocals.MDBaseTool)
 			Exit Sub
 		End If
 		Dim aBaseToolDlg As New BaseToolDlgAbb(aMainForm)

@@ -139,7 +139,6 @@ Public Class matrix
     tmp1 = AtoM(point.a)
     tmp2 = BtoM(point.b)
     tmp3 = CtoM(point.c)
-    ' Because Multiply reverses its operands, this gives C·B·A.
     tmp4 = Multiply(Multiply(tmp1, tmp2), tmp3)
     For i As Integer = 0 To 2
       For j As Integer = 0 To 2
@@ -222,14 +221,14 @@ Public Class matrix
   End Function
 
   ''' <summary>
-  ''' Entry (i,j) sums b(i,n)*a(n,j), so the result is b·a. Operand order matters.
+  ''' The matrix product a·b.
   ''' </summary>
   Private Function Multiply(ByVal a As Double(,), ByVal b As Double(,)) As Double(,)
     Dim tmp(,) As Double = ZeroMatrix()
     For i As Integer = 0 To 3
       For j As Integer = 0 To 3
         For n As Integer = 0 To 3
-          tmp(i, j) = tmp(i, j) + a(n, j) * b(i, n)
+          tmp(i, j) = tmp(i, j) + a(i, n) * b(n, j)
         Next
       Next
     Next
@@ -358,7 +357,7 @@ Public Class matrix
     End If
 
   End Function
-  Private Function GetInvPos(ByVal pos1 As Vect3) As Vect3
+  Public Function GetInvPos(ByVal pos1 As Vect3) As Vect3
     Dim tmp As Double(,)
     tmp = PointtoM(pos1)
     tmp = MatInv(tmp)
@@ -366,7 +365,7 @@ Public Class matrix
   End Function
 
   ''' <summary>
-  ''' Rotation comes from J·D, the pos2 rotation times the pos1 rotation.
+  ''' pos2 taken in the frame pos1: the rotation D·J, the translation D·pos2 + pos1.
   ''' </summary>
   Public Function recalcPos(ByVal pos1 As Vect3, ByVal pos2 As Vect3) As Vect3
 
