@@ -9,7 +9,6 @@ Imports Xunit
 ''' </summary>
 Public Class EditTests
 
-    Private Shared mMdi As MDIParent1
     Private Const mPara As String = " VB=100% VE=0% ACC=100% Wzg=1 SPSTrig=0[1/100s] ;%{P}%MKUKATPVW,%CMOVE,%VPTP,%P 1:1, 2: VB=, 3:100, 4:%, 5: VE=, 6:0, 7:%, 8: ACC=, 9:100, 10:%, 11: Wzg=, 12:1, 13: SPSTrig=, 14:0, 15:[1/100s], 16: , 17:"
 
     Private Shared Function ptp(ByVal aPunkt As Integer) As String
@@ -25,11 +24,7 @@ Public Class EditTests
     ''' A Folge with Folgenstart and two PTP, opened in a fresh "Dateien ohne Archiv" window.
     ''' </summary>
     Private Shared Function oeffneFolge() As FolgeTextBox
-        If mMdi Is Nothing Then
-            Dim lMy As Object = GetType(MDIParent1).Assembly.GetType("MDIIxrario.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-            lMy.GetType.GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(lMy, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}))
-            mMdi = New MDIParent1
-        End If
+        Dim mMdi As MDIParent1 = Hauptfenster()
         Dim lOrdner As String = Path.Combine(Path.GetTempPath, "edittests" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(lOrdner)
         Dim lDatei As String = Path.Combine(lOrdner, "folge1.src")
@@ -41,6 +36,7 @@ Public Class EditTests
             lChild.Close()
         Next
         mMdi.openFile(lDatei)
+        Application.DoEvents()
         Return CType(finde(mMdi.MdiChildren(0)), FolgeTextBox)
     End Function
 
@@ -53,6 +49,12 @@ Public Class EditTests
         Return Nothing
     End Function
 
+    Private Shared Sub zeile(ByVal aBox As FolgeTextBox, ByVal aText As String)
+        Dim lLines() As String = aBox.Lines
+        lLines(1) = aText
+        aBox.Lines = lLines
+    End Sub
+
     Private Shared Function bewegungen(ByVal aBox As FolgeTextBox) As Integer
         Return aBox.mFolgeUnit.getMovSrcUnitCount
     End Function
@@ -61,7 +63,7 @@ Public Class EditTests
     Public Sub UebersetzenUndRueckgaengig()
         Dim lBox As FolgeTextBox = oeffneFolge()
         Assert.StartsWith("1 PTP VB=100%", lBox.Lines(1))
-        lBox.replaceLine(1, lBox.Lines(1).Replace("VB=100%", "VB=50%"))
+        zeile(lBox, lBox.Lines(1).Replace("VB=100%", "VB=50%"))
         lBox.Commit(True)
         Assert.Null(lBox.mErrClass)
         Assert.Contains("VB=50%", lBox.mFolgeUnit.getBewegungAt(0).mStartLine)
@@ -69,7 +71,7 @@ Public Class EditTests
         Assert.Contains("VB=100%", lBox.mFolgeUnit.getBewegungAt(0).mStartLine)
         lBox.LimitedRedo()
         Assert.Contains("VB=50%", lBox.mFolgeUnit.getBewegungAt(0).mStartLine)
-        lBox.replaceLine(1, "1 PTP VB=abc%")
+        zeile(lBox, "1 PTP VB=abc%")
         Assert.False(lBox.CommitTest)
     End Sub
 

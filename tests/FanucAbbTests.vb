@@ -10,28 +10,6 @@ Imports Xunit
 <Collection("MDIParent1")>
 Public Class FanucAbbTests
 
-    ''' <summary>
-    ''' The main window without its start code (that opens the test runner's arguments as files):
-    ''' the form and its designer part, the settings, and the window as Globals.mMDIParent.
-    ''' </summary>
-    Friend Shared Function hauptfenster() As MDIParent1
-        If Globals.mMDIParent Is Nothing Then
-            Dim p As MDIParent1 = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MDIParent1)), MDIParent1)
-            GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(p, Nothing)
-            For Each teil As String In {"InitializeComponent", "addFanucMenuItems"}
-                GetType(MDIParent1).GetMethod(teil, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p, Nothing)
-            Next
-            p.mSettings = New MySettings()
-            p.mAbbDefs = New List(Of AbbDefClass)
-            p.mCopyMovs = New ArrayList : p.mCopyPoints = New ArrayList
-            p.mCopyMovsF = New List(Of SrcUnitBase) : p._CopyPointsF = New List(Of SrcUnitBase)
-            Globals.mMDIParent = p
-            Dim forms As Object = GetType(MDIParent1).Assembly.GetType("MDIIxrario.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            forms.GetType.GetField("m_MDIParent1", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(forms, p)
-        End If
-        Return Globals.mMDIParent
-    End Function
-
     Private Shared Function archiv(ByVal ParamArray dateien() As String) As String
         Dim ordner As String = Path.Combine(Path.GetTempPath(), "fanuc" & Guid.NewGuid.ToString("N"))
         For i As Integer = 0 To dateien.Length - 1 Step 2
@@ -42,7 +20,7 @@ Public Class FanucAbbTests
     End Function
 
     Private Shared Function oeffne(ByVal ordner As String) As MainFormExt
-        Return New MainFormExt(hauptfenster().mSettings.mFont, ordner, "", "", "")
+        Return New MainFormExt(Hauptfenster().mSettings.mFont, ordner, "", "", "")
     End Function
 
     Private Shared ReadOnly FanucGrund() As String = {

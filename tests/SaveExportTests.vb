@@ -12,29 +12,27 @@ Public Class SaveExportTests
     Private Shared ReadOnly mDir As String = Path.Combine(Path.GetTempPath(), "h3save_tests")
 
     ''' <summary>
-    ''' The runner's own arguments are hidden (the main window opens its arguments as files) and
-    ''' the block lists get a place, so that no message box waits.
+    ''' A second main window, made as on start: the texts come from the settings.
     ''' </summary>
     Private Shared Function neuesHauptfenster() As MDIParent1
-        Directory.CreateDirectory(mDir)
-        For Each lName As String In {"SpsBausteine", "SpsBausteineF"}
-            If GetSetting("RalviNia", "Files", lName, "") = "" Then SaveSetting("RalviNia", "Files", lName, Path.Combine(mDir, lName & ".txt"))
-        Next
-        Dim lApp As Object = GetType(MDIParent1).Assembly.GetType("MDIIxrario.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        lApp.GetType.GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(lApp, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}))
-        Return New MDIParent1
+        Dim lHaupt As MDIParent1 = Hauptfenster()
+        neuesHauptfenster = New MDIParent1
+        Globals.mMDIParent = lHaupt
     End Function
 
     Private Shared Function oeffne(ByVal aMdi As MDIParent1, ByVal aName As String, ByVal aText As String) As MainFormExt
         Dim lFile As String = Path.Combine(mDir, aName)
         File.WriteAllText(lFile, aText)
+        For Each lChild As Form In aMdi.MdiChildren
+            lChild.Close()
+        Next
         aMdi.openFile(lFile)
         Return aMdi.MdiChildren(0)
     End Function
 
     <Fact>
     Public Sub SpeichernUnterSchreibtUndMeldetErfolg()
-        Dim lMdi As MDIParent1 = neuesHauptfenster()
+        Dim lMdi As MDIParent1 = Hauptfenster()
         For Each lName As String In {"notiz.txt", "werte.dat"}
             Dim lBox As BaseTextBox = oeffne(lMdi, lName, "Zeile 1" & vbLf & "Zeile 2").getActiveBaseTabPage().mTextBox
             Dim lZiel As String = Path.Combine(mDir, "kopie_" & lName)
@@ -45,7 +43,7 @@ Public Class SaveExportTests
 
     <Fact>
     Public Sub SchliessenEntferntDenUngeaendertenReiter()
-        Dim lMdi As MDIParent1 = neuesHauptfenster()
+        Dim lMdi As MDIParent1 = Hauptfenster()
         Dim lMain As MainFormExt = oeffne(lMdi, "zu.txt", "x")
         lMain.Activate()
         Assert.Equal(1, lMain.mActiveMainTabControl.TabPages.Count)
@@ -69,7 +67,7 @@ Public Class SaveExportTests
 
     <Fact>
     Public Sub ErsterStartSetztDenProbebeginn()
-        Dim lMdi As MDIParent1 = neuesHauptfenster()
+        Dim lMdi As MDIParent1 = Hauptfenster()
         lMdi.mSettings.Einstieg = Date.MinValue
         Assert.True(lMdi.readBlock())
         Assert.True(Math.Abs((Date.Now - lMdi.mSettings.Einstieg).TotalMinutes) < 1)

@@ -20,11 +20,7 @@ Public Class SearchTests
 
     <Fact>
     Public Sub SucheFindetKommentarImUpOrdner()
-        SaveSetting("RalviNia", "Files", "SpsBausteine", Path.Combine(Path.GetTempPath(), "h3search", "keine.txt"))
-        SaveSetting("RalviNia", "Files", "SpsBausteineF", Path.Combine(Path.GetTempPath(), "h3search", "keine.txt"))
-        Dim lApp As Object = GetType(MDIParent1).Assembly.GetType("MDIIxrario.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        lApp.GetType.GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(lApp, New ObjectModel.ReadOnlyCollection(Of String)(New List(Of String)))
-        Dim lMdi As New MDIParent1
+        Dim lMdi As MDIParent1 = Hauptfenster()
         Dim v As String = Path.Combine(Path.GetTempPath(), "h3search", "v")
         If Directory.Exists(v) Then Directory.Delete(v, True)
         Const cV As String = "&PARAM TPVW_VERSION = 5.5"

@@ -1,0 +1,41 @@
+Imports System.Reflection
+Imports MDIIxrario
+
+''' <summary>
+''' The program's main window for every test class, made once as My.MyApplication makes it: as the
+''' default instance that the code reaches through the class name MDIParent1. The runner's own
+''' command line is emptied first (MDIParent1.New opens each argument as a file) and the SPS block
+''' libraries are named. Message boxes on the way are confirmed with their default button and
+''' their texts kept in Meldungen.
+''' </summary>
+Public Module TestMain
+    Public ReadOnly Meldungen As New List(Of String)
+    Private mTimer As Timer
+
+    Public Function Hauptfenster() As MDIParent1
+        If mTimer Is Nothing Then
+            mTimer = New Timer With {.Interval = 200}
+            AddHandler mTimer.Tick, AddressOf bestaetigen
+            mTimer.Start()
+            Dim lDaten As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(MDIParent1).Assembly.Location))
+            For Each lName As String In {"SpsBausteine", "SpsBausteineF"}
+                SaveSetting("RalviNia", "Files", lName, IO.Path.Combine(lDaten, If(lName.EndsWith("F"), "SpsBausteine_VFANUC.txt", "SpsBausteine_VKRC.txt")))
+            Next
+            Dim lProject As Type = GetType(MDIParent1).Assembly.GetType("MDIIxrario.My.MyProject")
+            Dim lApp As Object = lProject.GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+            lApp.GetType.GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(lApp, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}))
+            Dim lForms As Object = lProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+            lForms.GetType.GetProperty("MDIParent1").GetValue(lForms)
+        End If
+        Return Globals.mMDIParent
+    End Function
+
+    Private Sub bestaetigen(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If f.GetType.Name <> "MessageBoxForm" Then Continue For
+            Dim lText As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Meldungen.Add(If(lText Is Nothing, f.Text, CStr(lText.GetValue(f))))
+            If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.Close()
+        Next
+    End Sub
+End Module
