@@ -12,11 +12,16 @@ Public Module TestMain
     Public ReadOnly Meldungen As New List(Of String)
     Private mTimer As Timer
 
+    Public Sub MeldungenBestaetigen()
+        If mTimer IsNot Nothing Then Return
+        mTimer = New Timer With {.Interval = 200}
+        AddHandler mTimer.Tick, AddressOf bestaetigen
+        mTimer.Start()
+    End Sub
+
     Public Function Hauptfenster() As MDIParent1
-        If mTimer Is Nothing Then
-            mTimer = New Timer With {.Interval = 200}
-            AddHandler mTimer.Tick, AddressOf bestaetigen
-            mTimer.Start()
+        If Globals.mMDIParent Is Nothing Then
+            MeldungenBestaetigen()
             Dim lDaten As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(MDIParent1).Assembly.Location))
             For Each lName As String In {"SpsBausteine", "SpsBausteineF"}
                 SaveSetting("RalviNia", "Files", lName, IO.Path.Combine(lDaten, If(lName.EndsWith("F"), "SpsBausteine_VFANUC.txt", "SpsBausteine_VKRC.txt")))

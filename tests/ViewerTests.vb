@@ -43,6 +43,8 @@ Public Class ViewerTests
     Public Sub PunktdateiLadenUndPunktWaehlen()
         Using v As Viewer = starte(Drei)
             Assert.Equal("Ixrario Visual [band1.src]", v.Text)
+            Assert.Equal("Aktueller Punkt/Current: 5", v.LabelPunktNr.Text)
+            Assert.Equal(18, v.mDataVertices)
             Assert.Equal({5, 0, 12}, v.mPointData.Select(Function(p) p.n).ToArray())
             Dim p1 = v.mPointData(0), p3 = v.mPointData(2)
             Assert.Equal({100.5F, -200.0F, 300.0F}, {p1.x, p1.y, p1.z})
@@ -54,6 +56,16 @@ Public Class ViewerTests
             Assert.Equal("Aktueller Punkt/Current: 12", v.LabelPunktNr.Text)
             Assert.Equal("5", v.Taste(Keys.F2))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ZeileMitZuWenigZahlenWirdGemeldet()
+        MeldungenBestaetigen()
+        Meldungen.Clear()
+        Using v As Viewer = starte(Drei(0), "DECL E6POS P7={X 1,Y 2}", Drei(1))
+            Assert.Equal({5}, v.mPointData.Select(Function(p) p.n).ToArray())
+        End Using
+        Assert.Single(Meldungen)
     End Sub
 
     <Fact>

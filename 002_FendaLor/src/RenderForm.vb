@@ -9,7 +9,7 @@ Public Class RenderForm
     Private mresetcounter As Integer
     Private mTriangles As Integer
     Private mLineVertices As Integer
-    Private mDataVertices As Integer
+    Friend mDataVertices As Integer
     Private mPathVerticesIndex As Integer
     Private mMaterialRed As Material
     Private mMaterialGreen As Material
@@ -843,6 +843,7 @@ Public Class RenderForm
         If aFilename IsNot Nothing Then Me.loadFile(aFilename)
         Me.createBasePoints()
         Me.InitializeGraphics()
+        If Me.mPointData.Count > 0 Then Me.setSelpoint(0)
     End Sub
 
     Private Sub setAppTitle(ByVal aLine As String)
