@@ -72,6 +72,11 @@ Public Class SaveExportTests
         Assert.True(lMdi.readBlock())
         Assert.True(Math.Abs((Date.Now - lMdi.mSettings.Einstieg).TotalMinutes) < 1)
         Assert.True(lMdi.readBlock())
+        Meldungen.Clear()
+        lMdi.mSettings.Einstieg = Date.Now.AddDays(-365)
+        Assert.False(lMdi.readBlock())
+        Assert.Single(Meldungen)
+        lMdi.mSettings.Einstieg = Date.Now
     End Sub
 
 End Class
