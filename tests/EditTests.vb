@@ -93,4 +93,37 @@ Public Class EditTests
         Assert.Contains("SPSMAKRO1", lBox.Lines(2))
     End Sub
 
+    Private Shared Sub markiere(ByVal aBox As FolgeTextBox, ByVal aZeile As Integer, ByVal aLaenge As Integer)
+        aBox.SelectionStart = aBox.GetFirstCharIndexFromLine(aZeile)
+        aBox.SelectionLength = aLaenge
+        aBox.OnLineChanged()
+    End Sub
+
+    ''' <summary>
+    ''' A copied PTP is pasted with its point after the caret's row (after CopyDlg and PasteMovOrTextDlg
+    ''' answer with their default button); cut and delete take a move with its point away again.
+    ''' </summary>
+    <Fact>
+    Public Sub KopierenEinfuegenAusschneidenLoeschen()
+        Dim lBox As FolgeTextBox = oeffneFolge()
+        markiere(lBox, 1, lBox.Lines(1).Length)
+        Assert.True(lBox.copyUnits())
+        Assert.Contains("CopyDlg", Meldungen)
+        markiere(lBox, 2, 0)
+        lBox.pasteUnits()
+        Assert.Equal(4, bewegungen(lBox))
+        Assert.StartsWith("3 PTP", lBox.Lines(5))
+        Assert.Contains("X 10,", lBox.mDatFile.getCoordSrcUnitOfPoint(1).mStartLine)
+        Assert.Contains("X 11,", lBox.mDatFile.getCoordSrcUnitOfPoint(2).mStartLine)
+        markiere(lBox, 3, lBox.Lines(3).Length + 1)
+        Assert.True(lBox.cutUnits())
+        Assert.Equal(3, bewegungen(lBox))
+        Assert.Equal(2, lBox.mDatFile.getDatCoordList.Count)
+        Assert.Equal(1, Hauptfenster.mCopyMovs.Count)
+        markiere(lBox, 1, lBox.Lines(1).Length + 1)
+        Assert.True(lBox.deleteUnits())
+        Assert.Equal(2, bewegungen(lBox))
+        Assert.Equal(1, lBox.mDatFile.getDatCoordList.Count)
+    End Sub
+
 End Class

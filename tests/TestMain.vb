@@ -6,10 +6,12 @@ Imports MDIIxrario
 ''' default instance that the code reaches through the class name MDIParent1. The runner's own
 ''' command line is emptied first (MDIParent1.New opens each argument as a file) and the SPS block
 ''' libraries are named. Message boxes on the way are confirmed with their default button and
-''' their texts kept in Meldungen.
+''' their texts kept in Meldungen. Other modal dialogs are answered from Antworten by their type
+''' name, else with their default button; their type names go to Meldungen too.
 ''' </summary>
 Public Module TestMain
     Public ReadOnly Meldungen As New List(Of String)
+    Public ReadOnly Antworten As New Dictionary(Of String, DialogResult)
     Private mTimer As Timer
 
     Public Function Hauptfenster() As MDIParent1
@@ -32,9 +34,16 @@ Public Module TestMain
 
     Private Sub bestaetigen(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If f.GetType.Name <> "MessageBoxForm" Then Continue For
-            Dim lText As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-            Meldungen.Add(If(lText Is Nothing, f.Text, CStr(lText.GetValue(f))))
+            Dim lName As String = f.GetType.Name
+            If lName = "MessageBoxForm" Then
+                Dim lText As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Meldungen.Add(If(lText Is Nothing, f.Text, CStr(lText.GetValue(f))))
+            ElseIf f.Modal Then
+                Meldungen.Add(lName)
+                If Antworten.ContainsKey(lName) Then f.DialogResult = Antworten(lName) : Continue For
+            Else
+                Continue For
+            End If
             If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.Close()
         Next
     End Sub
