@@ -23,14 +23,14 @@ Public Class EditTests
     ''' <summary>
     ''' A Folge with Folgenstart and two PTP, opened in a fresh "Dateien ohne Archiv" window.
     ''' </summary>
-    Private Shared Function oeffneFolge() As FolgeTextBox
+    Private Shared Function oeffneFolge(Optional ByVal aZusatz As String = "") As FolgeTextBox
         Dim mMdi As MDIParent1 = Hauptfenster()
         Dim lOrdner As String = Path.Combine(Path.GetTempPath, "edittests" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(lOrdner)
         Dim lDatei As String = Path.Combine(lOrdner, "folge1.src")
         File.WriteAllText(lDatei, "&PARAM TPVW_VERSION = 5.5" & vbLf & "DEF FOLGE1()" & vbLf & ";FOLD ;%{H}" & vbLf & ";ENDFOLD" & vbLf & _
             ";FOLD ;%{H}" & vbLf & "SWITCH VW_SPS" & vbLf & "CASE 1" & vbLf & ";FOLD SPS_TRIG1{H}" & vbLf & ";ENDFOLD" & vbLf & "ENDSWITCH" & vbLf & ";ENDFOLD" & vbLf & _
-            ";FOLD Warte auf Folgenstart ;%{SE}%MKUKATPVW,%C,%V" & vbLf & ";ENDFOLD" & vbLf & ptp(0) & ptp(1) & "END" & vbLf)
+            ";FOLD Warte auf Folgenstart ;%{SE}%MKUKATPVW,%C,%V" & vbLf & ";ENDFOLD" & vbLf & ptp(0) & ptp(1) & aZusatz & "END" & vbLf)
         File.WriteAllText(Path.ChangeExtension(lDatei, ".dat"), "DEFDAT FOLGE1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & dat(0) & dat(1) & "ENDDAT" & vbLf)
         For Each lChild As Form In mMdi.MdiChildren
             lChild.Close()
@@ -124,6 +124,47 @@ Public Class EditTests
         Assert.True(lBox.deleteUnits())
         Assert.Equal(2, bewegungen(lBox))
         Assert.Equal(1, lBox.mDatFile.getDatCoordList.Count)
+    End Sub
+
+    ''' <summary>
+    ''' Ändern… (double-click) on a PTP row opens MovEditDlg: the move becomes a LIN with VB=50 in
+    ''' its row and its point's parameters. On an expert fold it opens ExpertFoldDlg, which renames
+    ''' the fold and replaces its code; on a macro call it opens the macro of the archive.
+    ''' </summary>
+    <Fact>
+    Public Sub ZeileAendern()
+        Dim lBox As FolgeTextBox = oeffneFolge(";FOLD Greifer ;%{PSE}%MKUKATPVW,%CUSER,%VEXPERT" & vbLf & "$OUT[1]=TRUE" & vbLf & ";ENDFOLD" & vbLf)
+        Antworten("MovEditDlg") = Sub(f)
+                                      f.Controls.OfType(Of ComboBox).First.SelectedIndex = 1
+                                      f.Controls.OfType(Of TextBox).First.Text = "50"
+                                      f.AcceptButton.PerformClick()
+                                  End Sub
+        markiere(lBox, 1, 0)
+        Assert.True(lBox.handleDoubleClick())
+        Assert.StartsWith("1 LIN VB=50[mm/s]", lBox.Lines(1))
+        Assert.Contains("VB 50,", lBox.mDatFile.getParaSrcUnitOfPoint(0).mStartLine)
+        Assert.Contains("#PATH_MOTION", lBox.mDatFile.getParaSrcUnitOfPoint(0).mStartLine)
+
+        Antworten("ExpertFoldDlg") = Sub(f)
+                                         f.Controls.Find("TbExpertName", True)(0).Text = "Zange"
+                                         CType(f.Controls.Find("TbExpertCode", True)(0), TextBox).Lines = {"$OUT[2]=TRUE", "", "WAIT SEC 1"}
+                                         CType(f.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                                     End Sub
+        markiere(lBox, 5, 0)
+        Assert.True(lBox.handleDoubleClick())
+        Dim lExpert As SrcUnit = lBox.mFolgeUnit.getMovSrcUnitAt(3)
+        Assert.StartsWith(";FOLD Zange ", lExpert.mStartLine)
+        Assert.Equal({"   $OUT[2]=TRUE", "   WAIT SEC 1"}, lExpert.mSrcUnits.Cast(Of SrcUnit).Select(Function(u) u.mStartLine))
+
+        Dim lArchiv As String = Path.GetDirectoryName(lBox.mFilename)
+        Directory.CreateDirectory(Path.Combine(lArchiv, "KRC/R1/Makros"))
+        File.WriteAllText(Path.Combine(lArchiv, "KRC/R1/Makros/MAKRO1.src"), "&PARAM TPVW_VERSION = 5.5" & vbLf & "DEF MAKRO1()" & vbLf & "END" & vbLf)
+        lBox.mMainForm.mUnzippedPath = lArchiv
+        markiere(lBox, 1, 0)
+        Assert.True(CType(lBox, EditorBase).insertSpsRow(SpsUnit.SpsTypes.makroType))
+        markiere(lBox, 2, 0)
+        Assert.True(lBox.handleDoubleClick())
+        Assert.IsType(Of MakroTabPage)(lBox.mMainForm.mActiveMainTabControl.SelectedTab)
     End Sub
 
 End Class

@@ -6,12 +6,12 @@ Imports MDIIxrario
 ''' default instance that the code reaches through the class name MDIParent1. The runner's own
 ''' command line is emptied first (MDIParent1.New opens each argument as a file) and the SPS block
 ''' libraries are named. Message boxes on the way are confirmed with their default button and
-''' their texts kept in Meldungen. Other modal dialogs are answered from Antworten by their type
-''' name, else with their default button; their type names go to Meldungen too.
+''' their texts kept in Meldungen. Other modal dialogs are answered by the action that Antworten
+''' holds for their type name, else with their default button; their type names go to Meldungen too.
 ''' </summary>
 Public Module TestMain
     Public ReadOnly Meldungen As New List(Of String)
-    Public ReadOnly Antworten As New Dictionary(Of String, DialogResult)
+    Public ReadOnly Antworten As New Dictionary(Of String, Action(Of Form))
     Private mTimer As Timer
 
     Public Function Hauptfenster() As MDIParent1
@@ -40,7 +40,7 @@ Public Module TestMain
                 Meldungen.Add(If(lText Is Nothing, f.Text, CStr(lText.GetValue(f))))
             ElseIf f.Modal Then
                 Meldungen.Add(lName)
-                If Antworten.ContainsKey(lName) Then f.DialogResult = Antworten(lName) : Continue For
+                If Antworten.ContainsKey(lName) Then Antworten(lName)(f) : Continue For
             Else
                 Continue For
             End If
