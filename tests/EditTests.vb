@@ -21,17 +21,17 @@ Public Class EditTests
     End Function
 
     ''' <summary>
-    ''' A Folge with Folgenstart and two PTP, opened in a fresh "Dateien ohne Archiv" window.
+    ''' A Folge with Folgenstart, aPunkte PTP and aZusatz, opened in a fresh "Dateien ohne Archiv" window.
     ''' </summary>
-    Private Shared Function oeffneFolge(Optional ByVal aZusatz As String = "") As FolgeTextBox
+    Private Shared Function oeffneFolge(Optional ByVal aZusatz As String = "", Optional ByVal aPunkte As Integer = 2) As FolgeTextBox
         Dim mMdi As MDIParent1 = Hauptfenster()
         Dim lOrdner As String = Path.Combine(Path.GetTempPath, "edittests" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(lOrdner)
         Dim lDatei As String = Path.Combine(lOrdner, "folge1.src")
         File.WriteAllText(lDatei, "&PARAM TPVW_VERSION = 5.5" & vbLf & "DEF FOLGE1()" & vbLf & ";FOLD ;%{H}" & vbLf & ";ENDFOLD" & vbLf & _
             ";FOLD ;%{H}" & vbLf & "SWITCH VW_SPS" & vbLf & "CASE 1" & vbLf & ";FOLD SPS_TRIG1{H}" & vbLf & ";ENDFOLD" & vbLf & "ENDSWITCH" & vbLf & ";ENDFOLD" & vbLf & _
-            ";FOLD Warte auf Folgenstart ;%{SE}%MKUKATPVW,%C,%V" & vbLf & ";ENDFOLD" & vbLf & ptp(0) & ptp(1) & aZusatz & "END" & vbLf)
-        File.WriteAllText(Path.ChangeExtension(lDatei, ".dat"), "DEFDAT FOLGE1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & dat(0) & dat(1) & "ENDDAT" & vbLf)
+            ";FOLD Warte auf Folgenstart ;%{SE}%MKUKATPVW,%C,%V" & vbLf & ";ENDFOLD" & vbLf & String.Concat(Enumerable.Range(0, aPunkte).Select(AddressOf ptp)) & aZusatz & "END" & vbLf)
+        File.WriteAllText(Path.ChangeExtension(lDatei, ".dat"), "DEFDAT FOLGE1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & String.Concat(Enumerable.Range(0, aPunkte).Select(AddressOf dat)) & "ENDDAT" & vbLf)
         For Each lChild As Form In mMdi.MdiChildren
             lChild.Close()
         Next
@@ -165,6 +165,25 @@ Public Class EditTests
         markiere(lBox, 2, 0)
         Assert.True(lBox.handleDoubleClick())
         Assert.IsType(Of MakroTabPage)(lBox.mMainForm.mActiveMainTabControl.SelectedTab)
+    End Sub
+
+    ''' <summary>
+    ''' Bewegung umdrehen with UmdrehDlg (offered 1-3, from 2): moves 2 and 3 swap their positions.
+    ''' </summary>
+    <Fact>
+    Public Sub BewegungenUmdrehen()
+        Dim lBox As FolgeTextBox = oeffneFolge("", 3)
+        Dim lVorschlag As String = ""
+        Antworten("UmdrehDlg") = Sub(f)
+                                     lVorschlag = f.Controls.Find("TbVon", True)(0).Text & "-" & f.Controls.Find("TbBis", True)(0).Text
+                                     f.Controls.Find("TbVon", True)(0).Text = "2"
+                                     f.AcceptButton.PerformClick()
+                                 End Sub
+        markiere(lBox, 0, 0)
+        lBox.BewegungUmdrehen()
+        Assert.Equal("1-3", lVorschlag)
+        Assert.Equal({"X 10", "X 12", "X 11"}, {0, 1, 2}.Select(Function(p) lBox.mDatFile.getCoordSrcUnitOfPoint(p).mStartLine.Split("{,".ToCharArray)(1)))
+        Assert.StartsWith("3 PTP", lBox.Lines(5))
     End Sub
 
 End Class
