@@ -174,16 +174,16 @@ Public Class DatFileKrc
         End If
     End Function
     ''' <summary>
-    ''' Same rules as getWeldFiUnit, for "WELD_ST M" lines.
+    ''' Same rules as getWeldFiUnit, for "WELD_ST A" lines.
     ''' </summary>
     Public Function getWeldStUnit(ByVal aName As String) As String
-        Dim aRegEx As New System.Text.RegularExpressions.Regex("weld_st m" & aName.ToLower & "\b")
+        Dim aRegEx As New System.Text.RegularExpressions.Regex("weld_st a" & aName.ToLower & "\b")
         For Each aLine As String In mLines
             If aRegEx.IsMatch(aLine.ToLower) Then
                 Return aLine
             End If
         Next
-        Throw New Exception("Not existing row: WELD_ST M" & aName)
+        Throw New Exception("Not existing row: WELD_ST A" & aName)
     End Function
     ''' <summary>
     ''' getWeldStUnit throws when no row matches, and that exception passes through to the caller.
@@ -198,7 +198,7 @@ Public Class DatFileKrc
     ''' aLdatName is the text after "LDAT L", matched as getLdatUnit does.
     ''' </summary>
     Public Function getLdatParams(ByVal aLdatName As String) As tLdat
-        Dim aLdatUnit As String = getLdatUnit(aLdatName)
+        Dim aLdatUnit As New SrcUnit(getLdatUnit(aLdatName))
         Return getLdatParams(aLdatUnit)
     End Function
     ''' <summary>
@@ -416,7 +416,7 @@ Public Class DatFileKrc
         Return aNumPara
     End Function
     Private Function getWeldParas(ByVal aWeldName As String) As tWeldDat
-        Dim weldUnit As String = getWeldFiUnit(aWeldName)
+        Dim weldUnit As New SrcUnit(getWeldFiUnit(aWeldName))
         Return getWeldParas(weldUnit)
     End Function
     Private Function getWeldParas(ByVal weldUnit As SrcUnit) As tWeldDat
@@ -560,18 +560,19 @@ Public Class DatFileKrc
         Return ausgabe
     End Function
     Private Sub setWeldParas(ByVal weldDat As tWeldDat)
-        Dim weldUnit As String = getWeldFiUnit(weldDat.name)
+        Dim weldUnit As New SrcUnit(getWeldFiUnit(weldDat.name))
         setWeldParas(weldUnit, weldDat)
+        mLines(mLines.IndexOf(getWeldFiUnit(weldDat.name))) = weldUnit.mStartLine
     End Sub
-    Private Sub setWeldParas(ByVal weldUnit As String, ByVal weldDat As tWeldDat)
-        weldUnit = "DECL WELD_" & weldDat.type & " A" & weldDat.name & "={PRG_NO " & weldDat.prog & _
+    Private Sub setWeldParas(ByVal weldUnit As SrcUnit, ByVal weldDat As tWeldDat)
+        weldUnit.mStartLine = "DECL WELD_" & weldDat.type & If(weldDat.type = "ST", " A", " M") & weldDat.name & "={PRG_NO " & weldDat.prog & _
                     ",VELOCITY " & weldDat.vel
         ' START_TIME is written only for type "ST", matching getWeldParas, which reads it only
         ' then.
         If weldDat.type = "ST" Then
-            weldUnit &= ",START_TIME " & weldDat.start
+            weldUnit.mStartLine &= ",START_TIME " & weldDat.start
         End If
-        weldUnit &= ",WEAVFIG_MECH " & weldDat.weavefig & _
+        weldUnit.mStartLine &= ",WEAVFIG_MECH " & weldDat.weavefig & _
                     ",WEAVLEN_MECH " & weldDat.weavelen & _
                     ",WEAVAMP_MECH " & weldDat.weaveamp & _
                     ",WEAVANG_MECH " & weldDat.weaveang & _
@@ -580,7 +581,7 @@ Public Class DatFileKrc
     End Sub
 
     Public Function getPdatParams(ByVal aPdatName As String) As tPdat
-        Dim aPdatUnit As String = getPdatUnit(aPdatName)
+        Dim aPdatUnit As New SrcUnit(getPdatUnit(aPdatName))
         Return getPdatParams(aPdatUnit)
     End Function
     ''' <summary>
@@ -715,8 +716,9 @@ Public Class DatFileKrc
         Return ausgabe
     End Function
     Public Sub setLdatParams(ByVal pdatName As String, ByVal lDatParas As tLdat)
-        Dim ldatUnit As String = getLdatUnit(pdatName)
+        Dim ldatUnit As New SrcUnit(getLdatUnit(pdatName))
         setLdatParams(ldatUnit, lDatParas)
+        mLines(mLines.IndexOf(getLdatUnit(pdatName))) = ldatUnit.mStartLine
     End Sub
     ''' <summary>
     ''' vel, acc and apoDist must not be Nothing, because IndexOf is called on them.
@@ -746,8 +748,9 @@ Public Class DatFileKrc
         aLDatUnit.mStartLine = ldatUnit
     End Sub
     Public Sub setPdatParams(ByVal pDatName As String, ByVal pDatParas As tPdat)
-        Dim pdatUnit As String = getPdatUnit(pDatName)
+        Dim pdatUnit As New SrcUnit(getPdatUnit(pDatName))
         setPdatParams(pdatUnit, pDatParas)
+        mLines(mLines.IndexOf(getPdatUnit(pDatName))) = pdatUnit.mStartLine
     End Sub
     ''' <summary>
     ''' Same normalization as setLdatParams. Setting vel "100", acc "100.0", apoDist "100.0",
@@ -775,7 +778,7 @@ Public Class DatFileKrc
         aPDatUnit.mStartLine &= "}"
     End Sub
     Public Function getFdatParams(ByVal aPoint As String) As tFdat
-        Dim aFdatUnit As String = getFdatUnit(aPoint)
+        Dim aFdatUnit As New SrcUnit(getFdatUnit(aPoint))
         Return getFdatParams(aFdatUnit)
     End Function
     ''' <summary>
@@ -943,6 +946,7 @@ Public Class DatFileKrc
                     char1 &= c1
                 Next
                 ausgabe.point2 = char1
+                pos += 1
                 For pos = pos To fDatUnit.mStartLine.Length - 1
                     c1 = fDatUnit.mStartLine(pos)
                     If c1 <> " " Then
@@ -989,8 +993,9 @@ Public Class DatFileKrc
         Return ausgabe
     End Function
     Public Sub setFdatParas(ByVal aPoint As String, ByVal paras As tFdat)
-        Dim aFdatUnit As String = getFdatUnit(aPoint)
+        Dim aFdatUnit As New SrcUnit(getFdatUnit(aPoint))
         setFdatParas(aFdatUnit, paras)
+        mLines(mLines.IndexOf(getFdatUnit(aPoint))) = aFdatUnit.mStartLine
     End Sub
     Public Sub setFdatParas(ByVal fDatUnit As SrcUnit, ByVal paras As tFdat)
         ' TypeOf is False for Nothing, so a Nothing unit is left alone and nothing throws.
@@ -1110,15 +1115,15 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'insert FDAT
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         setFdatParas(fDatKopie, fDatObj)
         insertSrcUnit(fDatKopie)
         'insert PDAT
-        Dim pdatKopie As String = getDefaultPDATSrcUnit()
+        Dim pdatKopie As New SrcUnit(getDefaultPDATSrcUnit())
         Dim pDatObj As tPdat = getPdatParams(pdatKopie)
         pDatObj.point = suggLastValues.ptpPara
         pDatObj.vel = suggLastValues.ptpVel
@@ -1136,17 +1141,17 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'insert FDAT
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         setFdatParas(fDatKopie, fDatObj)
         insertSrcUnit(fDatKopie)
         'insert LDat
-        Dim ldatKopie As String = getDefaultLDATSrcUnit()
+        Dim ldatKopie As New SrcUnit(getDefaultLDATSrcUnit())
         Dim lDatObj As tLdat = getLdatParams(ldatKopie)
-        lDatObj.point = suggLastValues.point1
+        lDatObj.point = suggLastValues.cpPara
         lDatObj.vel = suggLastValues.cpVel
         setLdatParams(ldatKopie, lDatObj)
         insertSrcUnit(ldatKopie)
@@ -1167,23 +1172,23 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'this second point maybe vanish
         coordKopie = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj2 As New CoordUnitKrc(coordKopie)
         coordObj2.setPointName(suggLastValues.point2)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj2.mLine)
         'insert FDAT
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fdatObj As tFdat = getFdatParams(fDatKopie)
         fdatObj.point1 = suggLastValues.point1
         fdatObj.point2 = suggLastValues.point2
         setFdatParas(fDatKopie, fdatObj)
         insertSrcUnit(fDatKopie)
         'insert LDat
-        Dim ldatKopie As String = getDefaultLDATSrcUnit()
+        Dim ldatKopie As New SrcUnit(getDefaultLDATSrcUnit())
         Dim lDatObj As tLdat = getLdatParams(ldatKopie)
-        lDatObj.point = suggLastValues.point1
+        lDatObj.point = suggLastValues.cpPara
         lDatObj.vel = suggLastValues.cpVel
         setLdatParams(ldatKopie, lDatObj)
         insertSrcUnit(ldatKopie)
@@ -1199,22 +1204,22 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'insert FDat
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         setFdatParas(fDatKopie, fDatObj)
         insertSrcUnit(fDatKopie)
         'insert PDAT
-        Dim pDatKopie As String = getDefaultPDATSrcUnit()
+        Dim pDatKopie As New SrcUnit(getDefaultPDATSrcUnit())
         Dim pDatObj As tPdat = getPdatParams(pDatKopie)
         pDatObj.point = suggLastValues.ptpPara
         pDatObj.vel = suggLastValues.ptpVel
         setPdatParams(pDatKopie, pDatObj)
         insertSrcUnit(pDatKopie)
         'insert WeldStUnit
-        Dim weldStKopie As String = getLastWeldStUnit(suggLastValues.startSet)
+        Dim weldStKopie As New SrcUnit(getLastWeldStUnit(suggLastValues.startSet))
         Dim weldStObj As tWeldDat = getWeldParas(weldStKopie)
         incSuggValue(suggLastValues.startSet)
         weldStObj.type = "ST"
@@ -1236,17 +1241,17 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'insert FDat
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         setFdatParas(fDatKopie, fDatObj)
         insertSrcUnit(fDatKopie)
         'insert LDat
-        Dim ldatKopie As String = getDefaultLDATSrcUnit()
+        Dim ldatKopie As New SrcUnit(getDefaultLDATSrcUnit())
         Dim lDatObj As tLdat = getLdatParams(ldatKopie)
-        lDatObj.point = suggLastValues.point1
+        lDatObj.point = suggLastValues.cpPara
         ' Only LinA20 takes the suggested path speed. Sw and Off get "2.0".
         If aMovType = MovUnitKrc.movTypes.LinA20 Then
             lDatObj.vel = suggLastValues.cpVel
@@ -1256,23 +1261,23 @@ Public Class DatFileKrc
         setLdatParams(ldatKopie, lDatObj)
         insertSrcUnit(ldatKopie)
         'insert weldUnit
-        Dim weldKopie As String = Nothing
+        Dim weldKopie As SrcUnit = Nothing
         Dim weldObj As New tWeldDat
         If aMovType = MovUnitKrc.movTypes.LinA20 Then
-            weldKopie = getLastWeldStUnit(suggLastValues.startSet)
+            weldKopie = New SrcUnit(getLastWeldStUnit(suggLastValues.startSet))
             weldObj = getWeldParas(weldKopie)
             incSuggValue(suggLastValues.startSet)
             weldObj.name = suggLastValues.startSet
         ElseIf aMovType = MovUnitKrc.movTypes.LinA20Sw Then
-            weldKopie = getLastWeldFiUnit(suggLastValues.weldSet)
+            weldKopie = New SrcUnit(getLastWeldFiUnit(suggLastValues.weldSet))
             weldObj = getWeldParas(weldKopie)
             incSuggValue(suggLastValues.weldSet)
             weldObj.name = suggLastValues.weldSet
         ElseIf aMovType = MovUnitKrc.movTypes.LinA20Off Then
-            weldKopie = getLastWeldFiUnit(suggLastValues.endSet)
+            weldKopie = New SrcUnit(getLastWeldFiUnit(suggLastValues.endSet))
             weldObj = getWeldParas(weldKopie)
-            incSuggValue(suggLastValues.endSet) 'just copy of startSet
-            weldObj.name = suggLastValues.weldSet
+            incSuggValue(suggLastValues.endSet)
+            weldObj.name = suggLastValues.endSet
         End If
         setWeldParas(weldKopie, weldObj)
         insertSrcUnit(weldKopie)
@@ -1293,23 +1298,23 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'this second point may vanish
         coordKopie = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj2 As New CoordUnitKrc(coordKopie)
         coordObj2.setPointName(suggLastValues.point2)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj2.mLine)
         'insert fdat
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         fDatObj.point2 = suggLastValues.point2
         setFdatParas(fDatKopie, fDatObj)
         insertSrcUnit(fDatKopie)
         'insert ldat
-        Dim ldatKopie As String = getDefaultLDATSrcUnit()
+        Dim ldatKopie As New SrcUnit(getDefaultLDATSrcUnit())
         Dim ldatObj As tLdat = getLdatParams(ldatKopie)
-        ldatObj.point = suggLastValues.point1
+        ldatObj.point = suggLastValues.cpPara
         ' Only CircA20 takes the suggested path speed. Sw and Off get "2.0".
         If aMovType = MovUnitKrc.movTypes.CircA20 Then
             ldatObj.vel = suggLastValues.cpVel
@@ -1319,23 +1324,23 @@ Public Class DatFileKrc
         setLdatParams(ldatKopie, ldatObj)
         insertSrcUnit(ldatKopie)
         'insert welding or spalt Unit
-        Dim weldKopie As String = Nothing
+        Dim weldKopie As SrcUnit = Nothing
         Dim weldObj As tWeldDat
         If aMovType = MovUnitKrc.movTypes.CircA20 Then
-            weldKopie = getLastWeldStUnit(suggLastValues.startSet)
+            weldKopie = New SrcUnit(getLastWeldStUnit(suggLastValues.startSet))
             weldObj = getWeldParas(weldKopie)
             incSuggValue(suggLastValues.startSet)
             weldObj.name = suggLastValues.startSet
         ElseIf aMovType = MovUnitKrc.movTypes.CircA20Sw Then
-            weldKopie = getLastWeldFiUnit(suggLastValues.weldSet)
+            weldKopie = New SrcUnit(getLastWeldFiUnit(suggLastValues.weldSet))
             weldObj = getWeldParas(weldKopie)
             incSuggValue(suggLastValues.weldSet)
             weldObj.name = suggLastValues.weldSet
         ElseIf aMovType = MovUnitKrc.movTypes.CircA20Off Then
-            weldKopie = getLastWeldFiUnit(suggLastValues.endSet)
+            weldKopie = New SrcUnit(getLastWeldFiUnit(suggLastValues.endSet))
             weldObj = getWeldParas(weldKopie)
-            incSuggValue(suggLastValues.endSet) 'just copy of startSet
-            weldObj.name = suggLastValues.weldSet
+            incSuggValue(suggLastValues.endSet)
+            weldObj.name = suggLastValues.endSet
         End If
         setWeldParas(weldKopie, weldObj)
         insertSrcUnit(weldKopie)
@@ -1343,27 +1348,25 @@ Public Class DatFileKrc
         Return suggLastValues
     End Function
     ''' <summary>
-    ''' No coordinate line is made here. New lines go through mLines.Add, so they end up after the
-    ''' last line and not before it as with insertSrcUnit.
+    ''' No coordinate line is made here.
     ''' </summary>
     Private Function handleNewSpline() As tSuggLast
         Dim suggLastValues As tSuggLast = getSuggValues()
         incSuggValue(suggLastValues.splName)
         incSuggValue(suggLastValues.cpPara)
         'insert FDAT
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.splName
         setFdatParas(fDatKopie, fDatObj)
-        mLines.Add(fDatKopie)
+        insertSrcUnit(fDatKopie)
         'insert LDat
-        Dim ldatKopie As String = getDefaultLDATSrcUnit()
+        Dim ldatKopie As New SrcUnit(getDefaultLDATSrcUnit())
         Dim lDatObj As tLdat = getLdatParams(ldatKopie)
-        ' The LDAT takes cpPara as its name, whereas handleNewLin names it after point1.
         lDatObj.point = suggLastValues.cpPara 'p3
         lDatObj.vel = suggLastValues.cpVel
         setLdatParams(ldatKopie, lDatObj)
-        mLines.Add(ldatKopie)
+        insertSrcUnit(ldatKopie)
         Return suggLastValues
     End Function
     ''' <summary>
@@ -1378,9 +1381,9 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'insert FDat
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         setFdatParas(fDatKopie, fDatObj)
@@ -1398,9 +1401,9 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'insert FDat
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         setFdatParas(fDatKopie, fDatObj)
@@ -1420,14 +1423,14 @@ Public Class DatFileKrc
         Dim coordKopie As String = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj As New CoordUnitKrc(coordKopie)
         coordObj.setPointName(suggLastValues.point1)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj.mLine)
         'insert Coord-SrcUnit fuer 2nd point
         coordKopie = getCoordSrcUnitOfPoint(lastPointName)
         Dim coordObj2 As New CoordUnitKrc(coordKopie)
         coordObj2.setPointName(suggLastValues.point2)
-        insertSrcUnit(coordKopie)
+        insertSrcUnit(coordObj2.mLine)
         'insert FDat
-        Dim fDatKopie As String = getDefaultFDATSrcUnit()
+        Dim fDatKopie As New SrcUnit(getDefaultFDATSrcUnit())
         Dim fDatObj As tFdat = getFdatParams(fDatKopie)
         fDatObj.point1 = suggLastValues.point1
         fDatObj.point2 = suggLastValues.point2
@@ -1552,6 +1555,7 @@ Public Class DatFileKrc
                         keyWords(5) & " """ & _
                         suggLastA20.prog & _
                         spaceLine.Substring(0, 24 - suggLastA20.prog.Length) & """}"
+            mLines(mLines.IndexOf(getLastA20Unit())) = a20Row
         End If
     End Sub
     ''' <summary>
@@ -1639,6 +1643,7 @@ Public Class DatFileKrc
                         keyWords(8) & " """ & _
                         suggLastBasis.splName & _
                         spaceLine.Substring(0, 24 - suggLastBasis.splName.Length) & """}"
+            mLines(mLines.IndexOf(getLastBasisUnit())) = basisRow
         End If
     End Sub
     ''' <summary>
@@ -1829,6 +1834,9 @@ Public Class DatFileKrc
     ''' </summary>
     Public Sub insertSrcUnit(ByVal aLine As String)
         Me.mLines.Insert(mLines.Count - 1, aLine)
+    End Sub
+    Public Sub insertSrcUnit(ByVal aUnit As SrcUnit)
+        insertSrcUnit(aUnit.mStartLine)
     End Sub
     Public Sub insertSrcUnits(ByVal aLines As List(Of String))
         Me.mLines.InsertRange(mLines.Count - 1, aLines)

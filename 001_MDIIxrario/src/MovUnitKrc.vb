@@ -22,7 +22,7 @@ Partial Public Class MovUnitKrc
         ' ) lookbehind keeps SYN OUT and SYN PULSE lines away from the plain OUT and PULSE
         ' entries.
         mMovRxStrings = New String() _
-        {"PTP ", "LIN ", "CIRC ", "SPLINE ", "SPL ", "SLIN ", "SCIRC ", _
+        {"PTP (?!.*MKUKATPA20)", "LIN (?!.*MKUKATPA20)", "CIRC (?!.*MKUKATPA20)", "SPLINE ", "SPL ", "SLIN ", "SCIRC ", _
          "PTP .*MKUKATPA20", "LIN .*MKUKATPA20", "CIRC .*MKUKATPA20", _
          "LIN .*MKUKATPA20", "CIRC .*MKUKATPA20", _
          "LIN .*MKUKATPA20", "CIRC .*MKUKATPA20", _
