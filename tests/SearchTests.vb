@@ -3,7 +3,16 @@ Imports System.Reflection
 Imports MDIIxrario
 Imports Xunit
 
+''' <summary>
+''' Search/replace, go to definition with back/forward, second editor and compare, toolbox and view
+''' toggles, on tiny VKRC 5 and KRC archives opened as the program opens them.
+''' </summary>
 Public Class SearchTests
+
+    Private Shared ReadOnly sRoot As String = Path.Combine(Path.GetTempPath(), "h4search" & Process.GetCurrentProcess.Id)
+    Private Shared ReadOnly sVkrc As String = Path.Combine(sRoot, "v")
+    Private Shared ReadOnly sKrc As String = Path.Combine(sRoot, "k")
+    Private Const cV As String = "&PARAM TPVW_VERSION = 5.5"
 
     Private Shared Sub datei(ByVal aRoot As String, ByVal aName As String, ByVal ParamArray aZeilen() As String)
         Dim lPfad As String = Path.Combine(aRoot, aName.Replace("\", "/"))
@@ -18,35 +27,141 @@ Public Class SearchTests
         Return o.GetType.GetField(aName, b).GetValue(o)
     End Function
 
-    <Fact>
-    Public Sub SucheFindetKommentarImUpOrdner()
-        Dim lMdi As MDIParent1 = Hauptfenster()
-        Dim v As String = Path.Combine(Path.GetTempPath(), "h3search", "v")
-        If Directory.Exists(v) Then Directory.Delete(v, True)
-        Const cV As String = "&PARAM TPVW_VERSION = 5.5"
+    Shared Sub New()
+        Dim v As String = sVkrc
         datei(v, "KRC\R1\System\vw.src", cV, "DEF VW()", "END")
         datei(v, "KRC\R1\System\$config.dat", cV, "DEFDAT $CONFIG", "INT P_TYPE=5", "ENDDAT")
-        datei(v, "KRC\R1\Folgen\folge1.src", cV, "&COMMENT Testfolge", "DEF FOLGE1()", ";FOLD PTP P1 VB=100% VE=0% ACC=100% Wzg=1 SPSTrig=0[1/100s];%{PE}%MKUKATPVW,%CMOVE,%VPTP,%P 1:PTP, 2:1, 17:1, 18:%", "$BWDSTART=FALSE", ";ENDFOLD", "END")
-        datei(v, "KRC\R1\Folgen\folge1.dat", cV, "DEFDAT FOLGE1", "DECL E6POS P1={X 100.0,Y 200.0,Z 300.0,A 0.0,B 90.0,C 0.0,S 6,T 27,E1 0.0}", "ENDDAT")
+        datei(v, "KRC\R1\Folgen\folge1.src", cV, "&COMMENT Testfolge", "DEF FOLGE1()", ";FOLD ;%{H}", ";ENDFOLD", ";FOLD ;%{H}", "SWITCH VW_SPS", "CASE 1", ";FOLD SPS_TRIG1{H}", ";ENDFOLD", "ENDSWITCH", ";ENDFOLD",
+              ";FOLD PTP VB=100% VE=0% ACC=100% Wzg=1 SPSTrig=0[1/100s] ;%{P}%MKUKATPVW,%CMOVE,%VPTP,%P 1:1, 2: VB=, 3:100, 4:%, 5: VE=, 6:0, 7:%, 8: ACC=, 9:100, 10:%, 11: Wzg=, 12:1, 13: SPSTrig=, 14:0, 15:[1/100s], 16: , 17:1, 18:-1, 19:1",
+              ";FOLD 1: ;%{SE}%MKUKATPVW", ";ENDFOLD", ";FOLD {H}", ";ENDFOLD", ";ENDFOLD", "END")
+        datei(v, "KRC\R1\Folgen\folge1.dat", cV, "DEFDAT FOLGE1", "INT VW_MAX_SPS = 1", "DECL VW_MPARA_TYP P1_D={TOOL_NO 1,BASE_NO 0,VB 100,VE 0,ACC 100,TRG_TIME 0,MOVE_TYPE #PTP_MOTION}", "DECL E6POS P1={X 100.0,Y 200.0,Z 300.0,A 0.0,B 90.0,C 0.0,S 6,T 27,E1 0.0}", "ENDDAT")
         datei(v, "KRC\R1\UPs\up12.src", cV, "&COMMENT Greifer pruefen", "DEF UP12()", "END")
         datei(v, "KRC\R1\Makros\makro3.src", cV, "&COMMENT Makro drei", "DEF MAKRO3()", "END")
         datei(v, "KRC\R1\VW_User\vw_user.src", cV, "DEF VW_USER(A:IN,B:IN,C:IN,D:IN,E:IN,F:IN,G:IN,H:IN,I:IN)", "END")
         datei(v, "C\KRC\Roboter\Init\vw_user.ini", "TITEL = Greifer", "[UNTERGRUPPE1]", "NAME = Zange", "[P1]", "NAME = Nr", "1=eins", "[P2]", "[P3]", "[P4]", "[P5]", "[P6]", "[P7]")
-        datei(v, "KRC\R1\MADA\$machine.dat", "DEFDAT $MACHINE", "ENDDAT")
-        datei(v, "KRC\STEU\Mada\$custom.dat", "DEFDAT $CUSTOM", "ENDDAT")
-        datei(v, "KRC\STEU\Mada\$option.dat", "DEFDAT $OPTION", "ENDDAT")
-        datei(v, "KRC\STEU\Mada\$machine.dat", "DEFDAT $MACHINE", "ENDDAT")
-        Dim lMain As New MainFormExt(lMdi.mSettings.mFont, v, "", "", "")
-        lMain.MdiParent = lMdi
-        lMain.Show()
-        lMdi.mSettings.Suchtext = "Greifer"
-        lMain.Suchen()
-        Dim lDlg As Object = feld(lMain, "mSuchDlg")
+        For Each lMada As String In {"KRC\R1\MADA\$machine.dat", "KRC\STEU\Mada\$custom.dat", "KRC\STEU\Mada\$option.dat", "KRC\STEU\Mada\$machine.dat"}
+            datei(v, lMada, "DEFDAT " & Path.GetFileNameWithoutExtension(lMada.Substring(lMada.LastIndexOf("\") + 1)).ToUpper, "ENDDAT")
+        Next
+        For Each lName As String In {"KRC\R1\System\$config.dat", "KRC\STEU\Mada\$custom.dat", "KRC\STEU\Mada\$option.dat", "KRC\R1\Program\prog1.src", "KRC\R1\Program\prog1.dat"}
+            datei(sKrc, lName, "DEFDAT X", "ENDDAT")
+        Next
+        datei(sKrc, "KRC\R1\Program\prog1.src", "DEF prog1( )", "zaehler = 1", "END")
+        datei(sKrc, "KRC\R1\Program\prog1.dat", "DEFDAT prog1", "DECL INT zaehler = 0", "ENDDAT")
+        ' SearchClass lowercases the paths it reads: Windows finds them so, Linux through these links.
+        For Each lLink As String() In {({"krc", "KRC"}), ({"KRC/r1", "R1"}), ({"KRC/R1/program", "Program"})}
+            Process.Start("ln", "-s " & lLink(1) & " " & Path.Combine(sKrc, lLink(0))).WaitForExit()
+        Next
+    End Sub
+
+    Private Shared Function oeffnen(ByVal aPfad As String) As MainFormExt
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        For Each f As Form In lMdi.MdiChildren
+            f.Close()
+        Next
+        Meldungen.Clear()
+        lMdi.openFile(aPfad)
+        lMdi.Show()
+        oeffnen = lMdi.MdiChildren.OfType(Of MainFormExt).Last
+        oeffnen.Activate()
+        Application.DoEvents()
+    End Function
+
+    Private Shared Function editor(ByVal aMain As MainFormExt) As BaseTextBox
+        Return CType(aMain.mActiveMainTabControl.SelectedTab, BaseTabPage).mTextBox
+    End Function
+
+    Private Shared Function suche(ByVal aMain As MainFormExt, ByVal aText As String, Optional ByVal aAlle As Boolean = False) As Object
+        Hauptfenster().mSettings.Suchtext = aText
+        aMain.Suchen()
+        Dim lDlg As Object = feld(aMain, "mSuchDlg")
+        CType(feld(lDlg, "CbAll"), CheckBox).Checked = aAlle
         CType(feld(lDlg, "OK_Button"), Button).PerformClick()
+        Return lDlg
+    End Function
+
+    <Fact>
+    Public Sub SucheFindetKommentarImUpOrdner()
+        Dim lDlg As Object = suche(oeffnen(sVkrc), "Greifer")
         Dim lItems As ListView.ListViewItemCollection = CType(feld(lDlg, "ListView1"), ListView).Items
         Assert.Equal(1, lItems.Count)
         Assert.Equal("up12.src", lItems(0).Text)
         Assert.Equal("&COMMENT Greifer pruefen", lItems(0).SubItems(2).Text)
+        CType(lDlg, Form).Close()
+    End Sub
+
+    <Fact>
+    Public Sub ErsetzenUndAlleErsetzen()
+        File.WriteAllLines(Path.Combine(sVkrc, "notiz.txt"), {"alt eins", "alt zwei", "alt drei"})
+        Dim lMain As MainFormExt = oeffnen(sVkrc)
+        Dim lDlg As Object = suche(lMain, "alt", True)
+        Dim lListe As ListView = CType(feld(lDlg, "ListView1"), ListView)
+        Assert.Equal(3, lListe.Items.Count)
+        CType(feld(lDlg, "TbErsetzen"), TextBox).Text = "neu"
+        lListe.Items(0).Selected = True
+        lDlg.GetType.GetMethod("showaResult", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(lDlg, Nothing)
+        CType(feld(lDlg, "BtErsetzen"), Button).PerformClick()
+        Assert.Equal("neu eins", editor(lMain).Lines(0))
+        CType(feld(lDlg, "BtAlleErsetzen"), Button).PerformClick()
+        Assert.Equal({"neu eins", "neu zwei", "neu drei"}, editor(lMain).Lines.Take(3))
+        Assert.Equal(0, lListe.Items.Count)
+        CType(lDlg, Form).Close()
+    End Sub
+
+    <Fact>
+    Public Sub KontextsucheDefinitionZurueckVorZweiterEditorVergleich()
+        Dim lMain As MainFormExt = oeffnen(sKrc)
+        Dim lSrc As String = Path.Combine(sKrc, "KRC/R1/Program/prog1.src")
+        Assert.True(lMain.mActiveMainTabControl.AddTextTab(lSrc))
+        Dim lBox As BaseTextBox = editor(lMain)
+        lBox.SelectionStart = lBox.GetFirstCharIndexFromLine(1) + 2
+        GetType(Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(lBox, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+        lBox.suchen()
+        Dim lDlg As Form = CType(feld(lMain, "mSuchDlg"), Form)
+        Assert.Equal("zaehler = 1", CType(feld(lDlg, "ListView1"), ListView).Items.Cast(Of ListViewItem).Single.SubItems(2).Text)
+        lDlg.Close()
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(lBox, {New KeyEventArgs(Keys.F12)})
+        Dim lDat As BaseTextBox = editor(lMain)
+        Assert.EndsWith("prog1.dat", lDat.mFilename.ToLower)
+        Assert.Equal("DECL INT zaehler ", lDat.SelectedText)
+        lMain.goBack()
+        Assert.Same(lBox, editor(lMain))
+        lMain.goForward()
+        Assert.Same(lDat, editor(lMain))
+        lMain.zweiterEditor()
+        Assert.IsType(Of SplitContainer)(CType(feld(lMain, "SplitContainer1"), SplitContainer).Panel2.Controls(0))
+        Assert.Same(lDat, lMain.getOpenTextBox(lDat.mFilename))
+        Dim lVergleich As New CompareDlg(lBox, lDat)
+        Dim lRot As RichTextBox = CType(feld(lVergleich, "RtbFirst"), RichTextBox)
+        lRot.Select(lRot.GetFirstCharIndexFromLine(1), 1)
+        Assert.Equal(Color.Red, lRot.SelectionColor)
+        lMain.zweiterEditorEntfernen()
+        Assert.IsType(Of MainTabControl)(CType(feld(lMain, "SplitContainer1"), SplitContainer).Panel2.Controls(0))
+    End Sub
+
+    <Fact>
+    Public Sub ToolboxLeistenUndSpsAnzeige()
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        Dim lMain As MainFormExt = oeffnen(sVkrc)
+        Assert.True(lMain.mActiveMainTabControl.AddTextTab(Path.Combine(sVkrc, "KRC/R1/Folgen/folge1.src")))
+        Dim lBox As BaseTextBox = editor(lMain)
+        Dim lZeilen As Integer = lBox.Lines.Length
+        CType(feld(lMdi, "ToolboxToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Assert.True(lMdi.mToolBox.Visible)
+        lMdi.mToolBox.Close()
+        Assert.Null(lMdi.mToolBox)
+        For Each lName As String In {"ToolBarToolStripMenuItem", "StatusBarToolStripMenuItem"}
+            CType(feld(lMdi, lName), ToolStripMenuItem).PerformClick()
+        Next
+        Assert.False(CType(feld(lMdi, "ToolS"), ToolStrip).Visible)
+        Assert.False(CType(feld(lMdi, "StatusStrip"), StatusStrip).Visible)
+        For Each lName As String In {"ToolBarToolStripMenuItem", "StatusBarToolStripMenuItem"}
+            CType(feld(lMdi, lName), ToolStripMenuItem).PerformClick()
+        Next
+        Assert.True(CType(feld(lMdi, "ToolS"), ToolStrip).Visible)
+        CType(feld(lMdi, "SPSAnzeigenToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Assert.True(lBox.Lines.Length < lZeilen)
+        CType(feld(lMdi, "SPSAnzeigenToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Assert.Equal(lZeilen, lBox.Lines.Length)
     End Sub
 
 End Class

@@ -355,6 +355,9 @@ Public MustInherit Class BaseTextBox
         End If
 
         mMainForm.mGoBackStack.LimitedPush(New EditLocation(mLastFilename, mScrollPosAlt, mEditPosAlt))
+        mLastFilename = mFilename
+        mScrollPosAlt = GetScrollPos(Me.Handle, 1)
+        mEditPosAlt = SelectionStart
     End Function
 
     Public Sub FormatRangeDone()

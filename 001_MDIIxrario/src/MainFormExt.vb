@@ -2002,6 +2002,7 @@ Partial Public Class MainFormExt
                 ' The page leaves the old control before it is added to the new one. The old
                 ' control leaves Panel2 before the SplitContainer takes its place, so
                 ' Panel2.Controls(0) is the SplitContainer afterwards.
+                aTabControl.SelectedIndex = 0 ' Mono reads the removed last page as selected when the focus moves
                 aTabControl.TabPages.Remove(aTabPage)
                 Me.SplitContainer1.Panel2.Controls.Remove(aTabControl)
                 Dim aSpltContainer As New SplitContainer
