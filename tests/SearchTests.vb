@@ -27,8 +27,7 @@ Public Class SearchTests
         Return o.GetType.GetField(aName, b).GetValue(o)
     End Function
 
-    Shared Sub New()
-        Dim v As String = sVkrc
+    Private Shared Sub vkrcArchiv(ByVal v As String)
         datei(v, "KRC\R1\System\vw.src", cV, "DEF VW()", "END")
         datei(v, "KRC\R1\System\$config.dat", cV, "DEFDAT $CONFIG", "INT P_TYPE=5", "ENDDAT")
         datei(v, "KRC\R1\Folgen\folge1.src", cV, "&COMMENT Testfolge", "DEF FOLGE1()", ";FOLD ;%{H}", ";ENDFOLD", ";FOLD ;%{H}", "SWITCH VW_SPS", "CASE 1", ";FOLD SPS_TRIG1{H}", ";ENDFOLD", "ENDSWITCH", ";ENDFOLD",
@@ -39,9 +38,17 @@ Public Class SearchTests
         datei(v, "KRC\R1\Makros\makro3.src", cV, "&COMMENT Makro drei", "DEF MAKRO3()", "END")
         datei(v, "KRC\R1\VW_User\vw_user.src", cV, "DEF VW_USER(A:IN,B:IN,C:IN,D:IN,E:IN,F:IN,G:IN,H:IN,I:IN)", "END")
         datei(v, "C\KRC\Roboter\Init\vw_user.ini", "TITEL = Greifer", "[UNTERGRUPPE1]", "NAME = Zange", "[P1]", "NAME = Nr", "1=eins", "[P2]", "[P3]", "[P4]", "[P5]", "[P6]", "[P7]")
-        For Each lMada As String In {"KRC\R1\MADA\$machine.dat", "KRC\STEU\Mada\$custom.dat", "KRC\STEU\Mada\$option.dat", "KRC\STEU\Mada\$machine.dat"}
-            datei(v, lMada, "DEFDAT " & Path.GetFileNameWithoutExtension(lMada.Substring(lMada.LastIndexOf("\") + 1)).ToUpper, "ENDDAT")
+        For Each lMada As String In {"KRC\R1\MADA\$machine.dat", "KRC\Steu\MADA\$custom.dat", "KRC\Steu\MADA\$option.dat", "KRC\Steu\MADA\$machine.dat"}
+            datei(v, lMada, "DEFDAT X", "ENDDAT")
         Next
+        ' The program names these folders in two spellings (Windows does not tell them apart).
+        For Each lLink As String() In {({"KRC/STEU", "Steu"}), ({"KRC/Steu/Mada", "MADA"}), ({"KRC/r1", "R1"}), ({"KRC/R1/system", "System"})}
+            Process.Start("ln", "-s " & lLink(1) & " " & Path.Combine(v, lLink(0))).WaitForExit()
+        Next
+    End Sub
+
+    Shared Sub New()
+        vkrcArchiv(sVkrc)
         For Each lName As String In {"KRC\R1\System\$config.dat", "KRC\STEU\Mada\$custom.dat", "KRC\STEU\Mada\$option.dat", "KRC\R1\Program\prog1.src", "KRC\R1\Program\prog1.dat"}
             datei(sKrc, lName, "DEFDAT X", "ENDDAT")
         Next
@@ -162,6 +169,34 @@ Public Class SearchTests
         Assert.True(lBox.Lines.Length < lZeilen)
         CType(feld(lMdi, "SPSAnzeigenToolStripMenuItem"), ToolStripMenuItem).PerformClick()
         Assert.Equal(lZeilen, lBox.Lines.Length)
+    End Sub
+
+    <Fact>
+    Public Sub MaschinendatenEinesVkrcArchivs()
+        Dim m As String = Path.Combine(sRoot, "m")
+        vkrcArchiv(m)
+        datei(m, "KRC\R1\Folgen\cell.src", cV, "DEF CELL()", "FOLGE1()", "FOLGE7()", "END")
+        datei(m, "KRC\R1\MADA\$robcor.dat", "$MODEL_NAME[]=""#KR16 C2""")
+        datei(m, "am.ini", "Date=01.02.2020", "IRSerialNr=4711", "Version=V5.6")
+        Dim lAchsen As IEnumerable(Of Integer) = Enumerable.Range(1, 12)
+        datei(m, "KRC\R1\MADA\$machine.dat", {"INT $NUM_AX=6", "INT $EX_AX_NUM=1"}.Concat(lAchsen.SelectMany(Function(i) {"$SOFTN_END[" & i & "]=-" & i, "$SOFTP_END[" & i & "]=" & i})).ToArray)
+        datei(m, "KRC\R1\System\$config.dat", cV, "INT MAX_TOOL=2", "TOOL_NAME[2,]=""Greifer""", "DEF_ZANGE[1]={TYP 2,A_AUF 17,A_ZU 18,A_NAME_AUF[] ""Zange auf""}", "DEF_IBSZANGE[1]={SEGMENT 3,TEILNEHMER 4,IBS_MODE #AN,NAME[] ""Zange""}", "DECL INT B_FBIT[2]", "B_FBIT[2]=17")
+        File.WriteAllLines(Path.Combine(m, "KRC/Steu/MADA/$custom.dat"), lAchsen.SelectMany(Function(i) {"$TORQMON_DEF[" & i & "]=200", "$TORQMON_COM_DEF[" & i & "]=100"}))
+        datei(m, "C\KRC\Roboter\Ir_Spec\4711.cal", "[FirstEncoderValues]", "Axis1=123")
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        Dim lMain As MainFormExt = oeffnen(m)
+        Meldungen.Clear()
+        CType(feld(lMdi, "MadaToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Application.DoEvents()
+        Assert.Empty(Meldungen)
+        Dim lMada As MadaTabPage = Assert.IsType(Of MadaTabPage)(lMain.mActiveMainTabControl.SelectedTab)
+        Assert.Equal({"#KR16 C2", "4711", "V5.6"}, {lMada.mTBTyp.Text, lMada.mTBRoboterSN.Text, lMada.mTBSoftwareVer.Text})
+        Assert.Equal("6", lMada.mMadaAllgTabPage.mMadaAllgPropertyClass.Intern)
+        Assert.Equal("Greifer", lMada.mToolTabPage.mToolPropertyClass.mToolDatas(1).mToolName)
+        Assert.Equal("17", lMada.mBinTabPage.mBinPropertyClass.mBinOutDatas(1).fbit)
+        Assert.Equal("123", CType(feld(lMada.mMadaCalTabPage, "mFevAchse1Tb"), TextBox).Text)
+        Assert.Equal("17", CType(lMada.mZangeTabPage.mZangePropertyClass.mZangeDatas(0), String())(1))
+        Assert.Equal(10, lMada.Controls.OfType(Of TabControl).Single.TabCount)
     End Sub
 
 End Class
