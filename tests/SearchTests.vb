@@ -199,4 +199,33 @@ Public Class SearchTests
         Assert.Equal(10, lMada.Controls.OfType(Of TabControl).Single.TabCount)
     End Sub
 
+    <Fact>
+    Public Sub LangtexteLadenUndHinzufuegen()
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        Dim lMain As MainFormExt = oeffnen(sVkrc)
+        lMain.mLangTextQuelle = Path.Combine(sRoot, "texte.txt")
+        File.WriteAllLines(lMain.mLangTextQuelle, {"$OUT[12] Greifer zu", "$IN[3] Teil da"})
+        CType(feld(lMdi, "QuelleErneutLadenToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Assert.Equal("Greifer zu", lMain.mLangTexteTree.getLangtext(IoTypes.digitOut, 12, -1))
+        Dim lDazu As String = Path.Combine(sRoot, "dazu.txt")
+        File.WriteAllLines(lDazu, {"$OUT[12] Greifer auf"})
+        Assert.True(lMain.mLangTexteTree.addLangtexte(lDazu))
+        Assert.Equal({"Greifer auf", "Teil da"}, {lMain.mLangTexteTree.getLangtext(IoTypes.digitOut, 12, -1), lMain.mLangTexteTree.getLangtext(IoTypes.digitIn, 3, -1)})
+        lMain.mLangTexteTree.reload()
+        Assert.Equal("Greifer zu", lMain.mLangTexteTree.getLangtext(IoTypes.digitOut, 12, -1))
+    End Sub
+
+    <Fact>
+    Public Sub UserIniMitSiebenUndZehnParametern()
+        Dim lIni As String = Path.Combine(sRoot, "user10.ini")
+        File.WriteAllLines(lIni, {"TITEL = Greifer", "[UNTERGRUPPE1]", "NAME = Auf", "[UNTERGRUPPE2]", "NAME = Zu"}.Concat(Enumerable.Range(1, 10).Select(Function(i) "[P" & i & "]")).ToArray)
+        Dim lZehn As New UserIniFile(lIni)
+        Assert.Equal(10, lZehn.mParaCount)
+        Assert.Equal("102", lZehn.getHauptUgrIndex("Greifer", "Zu"))
+        Assert.Equal("1: Greifer.NZ CN=101 P1=1 P2=1 P3=1 P4=1 P5=1 P6=1 P7=1 P8=1 P9=1 P10=EIN", lZehn.getDefaultUser)
+        Dim lSieben As New UserIniFile(Path.Combine(sVkrc, "C/KRC/Roboter/Init/vw_user.ini"))
+        Assert.Equal(7, lSieben.mParaCount)
+        Assert.StartsWith("1: Greifer.UGR1 P1= 1", lSieben.getDefaultUser)
+    End Sub
+
 End Class
