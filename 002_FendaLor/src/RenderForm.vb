@@ -847,8 +847,8 @@ Public Class RenderForm
 
     Private Sub setAppTitle(ByVal aLine As String)
         Dim i As Int32
-        i = aLine.LastIndexOf("\")
-        ' Without a backslash after the first character, the title stays unchanged.
+        i = aLine.LastIndexOfAny("\/".ToCharArray)
+        ' Without a path separator after the first character, the title stays unchanged.
         If i > 0 Then
             Me.Text = "Ixrario Visual [" + aLine.Substring(i + 1) + "]"
         End If

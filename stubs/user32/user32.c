@@ -3,7 +3,7 @@
  * (BaseTextBox.vb: SendMessage, PostMessageA, FindWindowA, GetScrollPos, SetScrollPos,
  * GetScrollInfo; KeyStates.vb: GetKeyState). Under Mono, MDIIxrario.exe.config maps user32.dll
  * to this library; the project build compiles it into the output folder.
- * FindWindowA looks for the window title on the X display; as in Mono, the handle of a form is
+ * FindWindowA looks for the window title on the X display (in any case, as Windows does); as in Mono, the handle of a form is
  * the child of its titled window. A message to a window found so (the 3D viewer) is posted
  * to it through the X server in the form Mono's Windows Forms read as a posted message. Messages
  * to the program's own windows are accepted and have nothing to report, every scroll bar stands
@@ -12,6 +12,7 @@
  */
 #include <stdint.h>
 #include <string.h>
+#include <strings.h>
 #include <X11/Xlib.h>
 
 typedef struct {
@@ -31,7 +32,7 @@ static Window search(Display *d, Window w, const char *name)
     unsigned int n, i;
     char *title = 0;
     if (!XQueryTree(d, w, &root, &parent, &kids, &n)) return 0;
-    if (XFetchName(d, w, &title) && strcmp(title, name) == 0 && n) hit = kids[0];
+    if (XFetchName(d, w, &title) && strcasecmp(title, name) == 0 && n) hit = kids[0];
     for (i = 0; !hit && i < n; i++) hit = search(d, kids[i], name);
     if (title) XFree(title);
     if (kids) XFree(kids);
