@@ -11,11 +11,11 @@ Public Class EditTests
 
     Private Const mPara As String = " VB=100% VE=0% ACC=100% Wzg=1 SPSTrig=0[1/100s] ;%{P}%MKUKATPVW,%CMOVE,%VPTP,%P 1:1, 2: VB=, 3:100, 4:%, 5: VE=, 6:0, 7:%, 8: ACC=, 9:100, 10:%, 11: Wzg=, 12:1, 13: SPSTrig=, 14:0, 15:[1/100s], 16: , 17:"
 
-    Private Shared Function ptp(ByVal aPunkt As Integer) As String
+    Friend Shared Function ptp(ByVal aPunkt As Integer) As String
         Return ";FOLD PTP" & mPara & aPunkt & ", 18:-1, 19:1" & vbLf & ";FOLD 1: ;%{SE}%MKUKATPVW" & vbLf & ";ENDFOLD" & vbLf & ";FOLD {H}" & vbLf & ";ENDFOLD" & vbLf & ";ENDFOLD" & vbLf
     End Function
 
-    Private Shared Function dat(ByVal aPunkt As Integer) As String
+    Friend Shared Function dat(ByVal aPunkt As Integer) As String
         Return "DECL VW_MPARA_TYP P" & aPunkt & "_D={TOOL_NO 1,BASE_NO 0,VB 100,VE 0,ACC 100,TRG_TIME 0,MOVE_TYPE #PTP_MOTION}" & vbLf & _
             "DECL E6POS P" & aPunkt & "={X 1" & aPunkt & ",Y 0,Z 0,A 0,B 0,C 0,S 6,T 27,E1 0,E2 0,E3 0,E4 0,E5 0,E6 0}" & vbLf
     End Function
@@ -23,7 +23,7 @@ Public Class EditTests
     ''' <summary>
     ''' A Folge with Folgenstart and two PTP, opened in a fresh "Dateien ohne Archiv" window.
     ''' </summary>
-    Private Shared Function oeffneFolge() As FolgeTextBox
+    Friend Shared Function oeffneFolge() As FolgeTextBox
         Dim mMdi As MDIParent1 = Hauptfenster()
         Dim lOrdner As String = Path.Combine(Path.GetTempPath, "edittests" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(lOrdner)

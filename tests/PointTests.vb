@@ -1,10 +1,13 @@
 Imports System.Globalization
+Imports System.IO
+Imports FendaLor
 Imports MDIIxrario
 Imports Xunit
 
 ''' <summary>
 ''' Point list work: Tool/Base correction as BaseToolDlgAbb builds it with matrix,
-''' calibration through CalDlg and CoordUnit.CalValues.
+''' calibration through CalDlg and CoordUnit.CalValues; the point list's own menu on an opened Folge,
+''' process points to the clipboard and the point file for the viewer, which the editor steers.
 ''' </summary>
 <Collection("Points")>
 Public Class PointTests
@@ -12,6 +15,18 @@ Public Class PointTests
     Private Shared Function zeig(Of T As Control)(ByVal aForm As Form, ByVal aName As String) As T
         Return CType(aForm.Controls.Find(aName, True)(0), T)
     End Function
+
+    Private Shared Sub imDialog(Of T As Form)(ByVal aAktion As Action(Of T))
+        Dim lTimer As New Timer With {.Interval = 100}
+        AddHandler lTimer.Tick, Sub()
+                                    Dim f As T = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                    If f Is Nothing Then Return
+                                    lTimer.Stop()
+                                    aAktion(f)
+                                    zeig(Of Button)(f, "OK_Button").PerformClick()
+                                End Sub
+        lTimer.Start()
+    End Sub
 
     Private Shared Function vect(ByVal v As Single()) As matrix.Vect3
         Return New matrix.Vect3 With {.x = v(0), .y = v(1), .z = v(2), .a = v(3), .b = v(4), .c = v(5)}
@@ -65,6 +80,75 @@ Public Class PointTests
         Finally
             Globals.mCalValues = New CalDlgRec
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub PunktlisteAendernKopierenErsetzenSpiegeln()
+        Dim lBox As FolgeTextBox = EditTests.oeffneFolge()
+        Dim lList As DatListCtrl = CType(lBox.mDatListCtrl, DatListCtrl)
+        Dim lMenu As ToolStripItemCollection = lList.ContextMenuStrip.Items
+        Dim punkt = Function(n As Integer) lBox.mDatFile.getCoordSrcUnitOfPoint(n).mStartLine
+        lList.Items(1).Selected = True
+        imDialog(Of DatEditDlg)(Sub(d) zeig(Of TextBox)(d, "TextBoxX").Text = "812.5")
+        lMenu(0).PerformClick()
+        Assert.Contains("X 812.5,", punkt(1))
+        lMenu(2).PerformClick()
+        lList.Items(1).Selected = False
+        lList.Items(0).Selected = True
+        lMenu(3).PerformClick()
+        Assert.Contains("X 812.5,", punkt(0))
+        imDialog(Of MirrorDlg)(Sub(d)
+                                   zeig(Of CheckBox)(d, "CbProgOhneHandAxOri").Checked = True
+                                   zeig(Of RadioButton)(d, "Rbx").Checked = True
+                               End Sub)
+        lMenu(5).PerformClick()
+        Assert.Contains("X -812.5,", punkt(1))
+    End Sub
+
+    <Fact>
+    Public Sub ProzesspunkteInDieZwischenablage()
+        Dim lOrdner As String = Path.Combine(Path.GetTempPath, "pointtests" & Guid.NewGuid.ToString("N"))
+        Dim v As String = "&PARAM TPVW_VERSION = 5.5" & vbLf
+        For Each lDatei As String() In {({"KRC/R1/System/vw.src", "DEF VW( )"}), ({"KRC/R1/VW_User/vw_user.src", "DEF VW_USER(P1:IN,P2:IN,P3:IN,P4:IN,P5:IN,P6:IN,P7:IN,P8:IN,P9:IN)"}),
+                ({"KRC/R1/Folgen/Folge1.src", "DEF Folge1( )" & vbLf & ";FOLD ;%{H}" & vbLf & "SWITCH VW_SPS" & vbLf & "CASE 1" & vbLf & ";FOLD SPS_TRIG1{H}" & vbLf & ";ENDFOLD" & vbLf & "ENDSWITCH" & vbLf & ";ENDFOLD" & vbLf &
+                  ";FOLD -- Kleben Naht 3 -- ;%{PSE}%MKUKATPVW,%CVW_COM,%VCOMMENT,%P 1:Comment:, 2:Kleben Naht 3" & vbLf & ";ENDFOLD" & vbLf & EditTests.ptp(1)})}
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(lOrdner, lDatei(0))))
+            File.WriteAllText(Path.Combine(lOrdner, lDatei(0)), v & lDatei(1) & vbLf & "END" & vbLf)
+        Next
+        Directory.CreateDirectory(Path.Combine(lOrdner, "C/KRC/Roboter/Init"))
+        File.WriteAllText(Path.Combine(lOrdner, "C/KRC/Roboter/Init/vw_user.ini"), "TITEL=Greifer" & vbLf & "[UNTERGRUPPE1]" & vbLf & "NAME=Auf" & vbLf & "[P1]" & vbLf & "[P2]" & vbLf & "[P3]" & vbLf & "[P4]" & vbLf & "[P5]" & vbLf & "[P6]" & vbLf & "[P7]" & vbLf)
+        File.WriteAllText(Path.Combine(lOrdner, "KRC/R1/Folgen/Folge1.dat"), v & "DEFDAT Folge1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & EditTests.dat(1) & "ENDDAT" & vbLf)
+        For Each lChild As Form In Hauptfenster().MdiChildren
+            lChild.Close()
+        Next
+        Hauptfenster().openFile(lOrdner)
+        imDialog(Of PunktExportDlg)(Sub(d)
+                                        zeig(Of RadioButton)(d, "RbComment").Checked = True
+                                        zeig(Of TextBox)(d, "TbTextPart").Text = "Kleben"
+                                        zeig(Of TextBox)(d, "TbRobName").Text = "R7"
+                                    End Sub)
+        Hauptfenster().MdiChildren.OfType(Of MainFormExt).Last.copyProcessPoints()
+        Assert.Equal("R7" & vbTab & "Folge1.src" & vbTab & "1" & vbTab & "Kleben Naht 3" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "11" & vbTab & "0" & vbTab & "0" & vbNewLine, Clipboard.GetText)
+    End Sub
+
+    <Fact>
+    Public Sub VisualisierungZeigtDenPunktDerZeile()
+        Dim lBox As FolgeTextBox = EditTests.oeffneFolge()
+        Hauptfenster().Show()
+        Hauptfenster().mSettings.DirectXDlg = True
+        CType(Hauptfenster().MainMenuStrip.Items("ToolsMenu"), ToolStripMenuItem).DropDownItems("VisualisierungToolStripMenuItem").PerformClick()
+        Using lViewer As New RenderForm
+            lViewer.startView(Path.Combine(Path.GetTempPath, "folge1.dat"))
+            lViewer.Show()
+            Application.DoEvents()
+            lBox.SelectionStart = lBox.GetFirstCharIndexFromLine(3)
+            lBox.OnLineChanged()
+            For i As Integer = 1 To 20
+                Threading.Thread.Sleep(50)
+                Application.DoEvents()
+            Next
+            Assert.Equal("Aktueller Punkt/Current: 1", lViewer.LabelPunktNr.Text)
+        End Using
     End Sub
 
 End Class
