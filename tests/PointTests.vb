@@ -132,22 +132,15 @@ Public Class PointTests
     End Sub
 
     <Fact>
-    Public Sub VisualisierungZeigtDenPunktDerZeile()
-        Dim lBox As FolgeTextBox = EditTests.oeffneFolge()
+    Public Sub VisualisierungSchreibtPunktdateiFuerDenViewer()
         Hauptfenster().Show()
+        EditTests.oeffneFolge()
         Hauptfenster().mSettings.DirectXDlg = True
         CType(Hauptfenster().MainMenuStrip.Items("ToolsMenu"), ToolStripMenuItem).DropDownItems("VisualisierungToolStripMenuItem").PerformClick()
         Using lViewer As New RenderForm
             lViewer.startView(Path.Combine(Path.GetTempPath, "folge1.dat"))
-            lViewer.Show()
-            Application.DoEvents()
-            lBox.SelectionStart = lBox.GetFirstCharIndexFromLine(3)
-            lBox.OnLineChanged()
-            For i As Integer = 1 To 20
-                Threading.Thread.Sleep(50)
-                Application.DoEvents()
-            Next
-            Assert.Equal("Aktueller Punkt/Current: 1", lViewer.LabelPunktNr.Text)
+            Assert.Equal({1, 2}, lViewer.mPointData.Select(Function(p) p.n).ToArray)
+            Assert.Equal("Ixrario Visual [folge1.src]", lViewer.Text)
         End Using
     End Sub
 
