@@ -21,17 +21,17 @@ Public Class EditTests
     End Function
 
     ''' <summary>
-    ''' A Folge with Folgenstart and two PTP, opened in a fresh "Dateien ohne Archiv" window.
+    ''' A Folge with Folgenstart, aPunkte PTP and aZusatz, opened in a fresh "Dateien ohne Archiv" window.
     ''' </summary>
-    Friend Shared Function oeffneFolge() As FolgeTextBox
+    Friend Shared Function oeffneFolge(Optional ByVal aZusatz As String = "", Optional ByVal aPunkte As Integer = 2) As FolgeTextBox
         Dim mMdi As MDIParent1 = Hauptfenster()
         Dim lOrdner As String = Path.Combine(Path.GetTempPath, "edittests" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(lOrdner)
         Dim lDatei As String = Path.Combine(lOrdner, "folge1.src")
         File.WriteAllText(lDatei, "&PARAM TPVW_VERSION = 5.5" & vbLf & "DEF FOLGE1()" & vbLf & ";FOLD ;%{H}" & vbLf & ";ENDFOLD" & vbLf & _
             ";FOLD ;%{H}" & vbLf & "SWITCH VW_SPS" & vbLf & "CASE 1" & vbLf & ";FOLD SPS_TRIG1{H}" & vbLf & ";ENDFOLD" & vbLf & "ENDSWITCH" & vbLf & ";ENDFOLD" & vbLf & _
-            ";FOLD Warte auf Folgenstart ;%{SE}%MKUKATPVW,%C,%V" & vbLf & ";ENDFOLD" & vbLf & ptp(0) & ptp(1) & "END" & vbLf)
-        File.WriteAllText(Path.ChangeExtension(lDatei, ".dat"), "DEFDAT FOLGE1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & dat(0) & dat(1) & "ENDDAT" & vbLf)
+            ";FOLD Warte auf Folgenstart ;%{SE}%MKUKATPVW,%C,%V" & vbLf & ";ENDFOLD" & vbLf & String.Concat(Enumerable.Range(0, aPunkte).Select(AddressOf ptp)) & aZusatz & "END" & vbLf)
+        File.WriteAllText(Path.ChangeExtension(lDatei, ".dat"), "DEFDAT FOLGE1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & String.Concat(Enumerable.Range(0, aPunkte).Select(AddressOf dat)) & "ENDDAT" & vbLf)
         For Each lChild As Form In mMdi.MdiChildren
             lChild.Close()
         Next
@@ -91,6 +91,99 @@ Public Class EditTests
         Assert.True(CType(lBox, EditorBase).insertSpsRow(SpsUnit.SpsTypes.makroType))
         Assert.Null(lBox.mErrClass)
         Assert.Contains("SPSMAKRO1", lBox.Lines(2))
+    End Sub
+
+    Private Shared Sub markiere(ByVal aBox As FolgeTextBox, ByVal aZeile As Integer, ByVal aLaenge As Integer)
+        aBox.SelectionStart = aBox.GetFirstCharIndexFromLine(aZeile)
+        aBox.SelectionLength = aLaenge
+        aBox.OnLineChanged()
+    End Sub
+
+    ''' <summary>
+    ''' A copied PTP is pasted with its point after the caret's row (after CopyDlg and PasteMovOrTextDlg
+    ''' answer with their default button); cut and delete take a move with its point away again.
+    ''' </summary>
+    <Fact>
+    Public Sub KopierenEinfuegenAusschneidenLoeschen()
+        Dim lBox As FolgeTextBox = oeffneFolge()
+        markiere(lBox, 1, lBox.Lines(1).Length)
+        Assert.True(lBox.copyUnits())
+        Assert.Contains("CopyDlg", Meldungen)
+        markiere(lBox, 2, 0)
+        lBox.pasteUnits()
+        Assert.Equal(4, bewegungen(lBox))
+        Assert.StartsWith("3 PTP", lBox.Lines(5))
+        Assert.Contains("X 10,", lBox.mDatFile.getCoordSrcUnitOfPoint(1).mStartLine)
+        Assert.Contains("X 11,", lBox.mDatFile.getCoordSrcUnitOfPoint(2).mStartLine)
+        markiere(lBox, 3, lBox.Lines(3).Length + 1)
+        Assert.True(lBox.cutUnits())
+        Assert.Equal(3, bewegungen(lBox))
+        Assert.Equal(2, lBox.mDatFile.getDatCoordList.Count)
+        Assert.Equal(1, Hauptfenster.mCopyMovs.Count)
+        markiere(lBox, 1, lBox.Lines(1).Length + 1)
+        Assert.True(lBox.deleteUnits())
+        Assert.Equal(2, bewegungen(lBox))
+        Assert.Equal(1, lBox.mDatFile.getDatCoordList.Count)
+    End Sub
+
+    ''' <summary>
+    ''' Ändern… (double-click) on a PTP row opens MovEditDlg: the move becomes a LIN with VB=50 in
+    ''' its row and its point's parameters. On an expert fold it opens ExpertFoldDlg, which renames
+    ''' the fold and replaces its code; on a macro call it opens the macro of the archive.
+    ''' </summary>
+    <Fact>
+    Public Sub ZeileAendern()
+        Dim lBox As FolgeTextBox = oeffneFolge(";FOLD Greifer ;%{PSE}%MKUKATPVW,%CUSER,%VEXPERT" & vbLf & "$OUT[1]=TRUE" & vbLf & ";ENDFOLD" & vbLf)
+        Antworten("MovEditDlg") = Sub(f)
+                                      f.Controls.OfType(Of ComboBox).First.SelectedIndex = 1
+                                      f.Controls.OfType(Of TextBox).First.Text = "50"
+                                      f.AcceptButton.PerformClick()
+                                  End Sub
+        markiere(lBox, 1, 0)
+        Assert.True(lBox.handleDoubleClick())
+        Assert.StartsWith("1 LIN VB=50[mm/s]", lBox.Lines(1))
+        Assert.Contains("VB 50,", lBox.mDatFile.getParaSrcUnitOfPoint(0).mStartLine)
+        Assert.Contains("#PATH_MOTION", lBox.mDatFile.getParaSrcUnitOfPoint(0).mStartLine)
+
+        Antworten("ExpertFoldDlg") = Sub(f)
+                                         f.Controls.Find("TbExpertName", True)(0).Text = "Zange"
+                                         CType(f.Controls.Find("TbExpertCode", True)(0), TextBox).Lines = {"$OUT[2]=TRUE", "", "WAIT SEC 1"}
+                                         CType(f.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                                     End Sub
+        markiere(lBox, 5, 0)
+        Assert.True(lBox.handleDoubleClick())
+        Dim lExpert As SrcUnit = lBox.mFolgeUnit.getMovSrcUnitAt(3)
+        Assert.StartsWith(";FOLD Zange ", lExpert.mStartLine)
+        Assert.Equal({"   $OUT[2]=TRUE", "   WAIT SEC 1"}, lExpert.mSrcUnits.Cast(Of SrcUnit).Select(Function(u) u.mStartLine))
+
+        Dim lArchiv As String = Path.GetDirectoryName(lBox.mFilename)
+        Directory.CreateDirectory(Path.Combine(lArchiv, "KRC/R1/Makros"))
+        File.WriteAllText(Path.Combine(lArchiv, "KRC/R1/Makros/MAKRO1.src"), "&PARAM TPVW_VERSION = 5.5" & vbLf & "DEF MAKRO1()" & vbLf & "END" & vbLf)
+        lBox.mMainForm.mUnzippedPath = lArchiv
+        markiere(lBox, 1, 0)
+        Assert.True(CType(lBox, EditorBase).insertSpsRow(SpsUnit.SpsTypes.makroType))
+        markiere(lBox, 2, 0)
+        Assert.True(lBox.handleDoubleClick())
+        Assert.IsType(Of MakroTabPage)(lBox.mMainForm.mActiveMainTabControl.SelectedTab)
+    End Sub
+
+    ''' <summary>
+    ''' Bewegung umdrehen with UmdrehDlg (offered 1-3, from 2): moves 2 and 3 swap their positions.
+    ''' </summary>
+    <Fact>
+    Public Sub BewegungenUmdrehen()
+        Dim lBox As FolgeTextBox = oeffneFolge("", 3)
+        Dim lVorschlag As String = ""
+        Antworten("UmdrehDlg") = Sub(f)
+                                     lVorschlag = f.Controls.Find("TbVon", True)(0).Text & "-" & f.Controls.Find("TbBis", True)(0).Text
+                                     f.Controls.Find("TbVon", True)(0).Text = "2"
+                                     f.AcceptButton.PerformClick()
+                                 End Sub
+        markiere(lBox, 0, 0)
+        lBox.BewegungUmdrehen()
+        Assert.Equal("1-3", lVorschlag)
+        Assert.Equal({"X 10", "X 12", "X 11"}, {0, 1, 2}.Select(Function(p) lBox.mDatFile.getCoordSrcUnitOfPoint(p).mStartLine.Split("{,".ToCharArray)(1)))
+        Assert.StartsWith("3 PTP", lBox.Lines(5))
     End Sub
 
 End Class

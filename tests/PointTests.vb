@@ -16,16 +16,11 @@ Public Class PointTests
         Return CType(aForm.Controls.Find(aName, True)(0), T)
     End Function
 
-    Private Shared Sub imDialog(Of T As Form)(ByVal aAktion As Action(Of T))
-        Dim lTimer As New Timer With {.Interval = 100}
-        AddHandler lTimer.Tick, Sub()
-                                    Dim f As T = Application.OpenForms.OfType(Of T).FirstOrDefault
-                                    If f Is Nothing Then Return
-                                    lTimer.Stop()
-                                    aAktion(f)
-                                    zeig(Of Button)(f, "OK_Button").PerformClick()
-                                End Sub
-        lTimer.Start()
+    Private Shared Sub antworte(ByVal aDialog As String, ByVal aAktion As Action(Of Form))
+        Antworten(aDialog) = Sub(f)
+                                 aAktion(f)
+                                 zeig(Of Button)(f, "OK_Button").PerformClick()
+                             End Sub
     End Sub
 
     Private Shared Function vect(ByVal v As Single()) As matrix.Vect3
@@ -89,7 +84,7 @@ Public Class PointTests
         Dim lMenu As ToolStripItemCollection = lList.ContextMenuStrip.Items
         Dim punkt = Function(n As Integer) lBox.mDatFile.getCoordSrcUnitOfPoint(n).mStartLine
         lList.Items(1).Selected = True
-        imDialog(Of DatEditDlg)(Sub(d) zeig(Of TextBox)(d, "TextBoxX").Text = "812.5")
+        antworte("DatEditDlg", Sub(d) zeig(Of TextBox)(d, "TextBoxX").Text = "812.5")
         lMenu(0).PerformClick()
         Assert.Contains("X 812.5,", punkt(1))
         lMenu(2).PerformClick()
@@ -97,7 +92,7 @@ Public Class PointTests
         lList.Items(0).Selected = True
         lMenu(3).PerformClick()
         Assert.Contains("X 812.5,", punkt(0))
-        imDialog(Of MirrorDlg)(Sub(d)
+        antworte("MirrorDlg", Sub(d)
                                    zeig(Of CheckBox)(d, "CbProgOhneHandAxOri").Checked = True
                                    zeig(Of RadioButton)(d, "Rbx").Checked = True
                                End Sub)
@@ -122,7 +117,7 @@ Public Class PointTests
             lChild.Close()
         Next
         Hauptfenster().openFile(lOrdner)
-        imDialog(Of PunktExportDlg)(Sub(d)
+        antworte("PunktExportDlg", Sub(d)
                                         zeig(Of RadioButton)(d, "RbComment").Checked = True
                                         zeig(Of TextBox)(d, "TbTextPart").Text = "Kleben"
                                         zeig(Of TextBox)(d, "TbRobName").Text = "R7"
