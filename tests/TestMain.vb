@@ -3,8 +3,8 @@ Imports MDIIxrario
 
 ''' <summary>
 ''' The program's main window for every test class, made once as My.MyApplication makes it: as the
-''' default instance that the code reaches through the class name MDIParent1. The runner's own
-''' command line is emptied first (MDIParent1.New opens each argument as a file) and the SPS block
+''' default instance that the code reaches through the class name MDIParent1, and shown. The runner's own
+''' command line is emptied first (Load opens each argument as a file) and the SPS block
 ''' libraries are named. Message boxes on the way are confirmed with their default button and
 ''' their texts kept in Meldungen. Other modal dialogs are answered by the action that Antworten
 ''' holds for their type name, else with their default button; their type names go to Meldungen too.
@@ -32,7 +32,7 @@ Public Module TestMain
             Dim lApp As Object = lProject.GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
             lApp.GetType.GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(lApp, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}))
             Dim lForms As Object = lProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-            lForms.GetType.GetProperty("MDIParent1").GetValue(lForms)
+            CType(lForms.GetType.GetProperty("MDIParent1").GetValue(lForms), MDIParent1).Show()
         End If
         Return Globals.mMDIParent
     End Function

@@ -142,15 +142,6 @@ Partial Public Class MDIParent1
             End If
         End If
 
-        ' The recent-files list lives in the File menu and holds at most 6 entries.
-        m_MruList = New MruList("RalviNia", Me.FileMenu, 6)
-
-        ' vereinbarte Eingabeparameter auswerten
-
-        For Each arg As String In My.Application.CommandLineArgs
-            ' Each argument is passed to openFile in the given order, with no check here.
-            openFile(arg)
-        Next
 
 
     End Sub

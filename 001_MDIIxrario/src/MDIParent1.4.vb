@@ -11,6 +11,8 @@ Partial Public Class MDIParent1
 
         Text = "Ixrario KRC-VKRC-FANUC-ABB Reader"
 
+        ' The recent-files list lives in the File menu and holds at most 6 entries.
+        m_MruList = New MruList("RalviNia", Me.FileMenu, 6)
         ' These two dialog options are reset on every start, whatever was stored.
         mSettings.ReturnDialog = True
         mSettings.DoublClickDialog = False
@@ -38,6 +40,13 @@ Partial Public Class MDIParent1
                 End If
             Next
         End If
+
+        ' vereinbarte Eingabeparameter auswerten
+
+        For Each arg As String In My.Application.CommandLineArgs
+            ' Each argument is passed to openFile in the given order, with no check here.
+            openFile(arg)
+        Next
         Dim aPointParent As Point = New Point(0, 0)
         Dim aSizeParent As Size = New Size(0, 0)
         Dim aWork As String = ""
