@@ -9,7 +9,7 @@ Public Class RenderForm
     Private mresetcounter As Integer
     Private mTriangles As Integer
     Private mLineVertices As Integer
-    Private mDataVertices As Integer
+    Friend mDataVertices As Integer
     Private mPathVerticesIndex As Integer
     Private mMaterialRed As Material
     Private mMaterialGreen As Material
@@ -843,12 +843,13 @@ Public Class RenderForm
         If aFilename IsNot Nothing Then Me.loadFile(aFilename)
         Me.createBasePoints()
         Me.InitializeGraphics()
+        If Me.mPointData.Count > 0 Then Me.setSelpoint(0)
     End Sub
 
     Private Sub setAppTitle(ByVal aLine As String)
         Dim i As Int32
-        i = aLine.LastIndexOf("\")
-        ' Without a backslash after the first character, the title stays unchanged.
+        i = aLine.LastIndexOfAny("\/".ToCharArray)
+        ' Without a path separator after the first character, the title stays unchanged.
         If i > 0 Then
             Me.Text = "Ixrario Visual [" + aLine.Substring(i + 1) + "]"
         End If
