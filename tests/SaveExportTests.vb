@@ -74,4 +74,54 @@ Public Class SaveExportTests
         Assert.True(lMdi.readBlock())
     End Sub
 
+    Private Shared Function archiv(ByVal ParamArray aDateien() As String) As MainFormExt
+        Dim lOrdner As String = Path.Combine(mDir, "A" & Guid.NewGuid.ToString("N").Substring(0, 6))
+        For i As Integer = 0 To aDateien.Length - 1 Step 2
+            Dim lPfad As String = Path.Combine(lOrdner, aDateien(i).Replace("\", "/"))
+            Directory.CreateDirectory(Path.GetDirectoryName(lPfad))
+            File.WriteAllText(lPfad, aDateien(i + 1).Replace("|", vbCrLf))
+        Next
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        For Each lChild As Form In lMdi.MdiChildren
+            lChild.Close()
+        Next
+        Meldungen.Clear()
+        File.Delete(exportDatei)
+        lMdi.openFile(lOrdner)
+        Return lMdi.MdiChildren.OfType(Of MainFormExt).Last
+    End Function
+
+    Private Shared ReadOnly exportDatei As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "RalviNiaExport.pdf")
+
+
+    ''' <summary>
+    ''' Word export of a Fanuc archive (ExportFanuc) and of a VKRC archive through its machine data page
+    ''' (ExportIngoldstadt); the Word stand-in writes the document as text.
+    ''' </summary>
+    <Fact>
+    Public Sub WordExportFanucUndVkrc()
+        Dim lMain As MainFormExt = archiv("FOLGE1.LS", "/PROG  FOLGE1|/ATTR|COMMENT = ""Test"";|/MN|   1:  UFRAME_NUM=1 ;|/POS|/END",
+            "VERSION.DG", "$VERSION:   V8.30P/35 7DC3", "ARGNAME.DT", "[MAIN1]|NAME=""Greifer""", "SYSTEM.VA", "", "SYMOTN.VA", "$SCR_GRP[1].$NUM_AXES = 6|$SCR.$NUM_GROUP = 1|$PARAM_GROUP[1].$LOWERLIMS|" & String.Join("|", Enumerable.Repeat(" [1] = -170", 9)) &
+                "|$PARAM_GROUP[1].$UPPERLIMS|" & String.Join("|", Enumerable.Repeat(" [1] = 170", 9)) & "|$MRR_GRP[1].$ARMLOAD  ARRAY[3] OF REAL| [1] = 25.0|$PLST_GRP1 ARRAY[0]",
+            "SYSMAST.VA", "  Field: $DMR_GRP[1].$MASTER_DONE  Access: RW: BOOLEAN = TRUE")
+        Hauptfenster().mSettings.ExportTeile = 1 Or 4 Or 16 Or 32
+        Call New ExportFanuc(lMain).Export()
+        Assert.Contains("FOLGE1 <Test>" & vbLf & "Nr" & vbTab & "Zeile" & vbLf & "1" & vbTab & "UFRAME_NUM=1", File.ReadAllText(exportDatei).Replace(vbCr, ""))
+        Dim v As String = "&PARAM TPVW_VERSION = 8.3"
+        Dim lMoment As String = v & String.Concat(Enumerable.Range(1, 6).Select(Function(i) "|$TORQMON_DEF[" & i & "]=200"))
+        lMain = archiv("KRC\R1\System\vw.src", v & "|DEF VW( )|END",
+            "KRC\R1\VW_User\vw_user.src", v & "|DEF VW_USER(P1:IN,P2:IN,P3:IN,P4:IN,P5:IN,P6:IN,P7:IN,P8:IN,P9:IN)|END",
+            "C\KRC\Roboter\Init\vw_user.ini", "TITEL=Greifer|[UNTERGRUPPE1]|NAME=Auf|[P1]|[P2]|[P3]|[P4]|[P5]|[P6]|[P7]",
+            "KRC\R1\Folgen\Folge1.src", "&COMMENT Testfolge|" & v & "|DEF Folge1( )|;FOLD ;%{H}|;ENDFOLD|;FOLD ;%{H}|SWITCH VW_SPS|CASE 1|;FOLD SPS_TRIG1{H}|;ENDFOLD|ENDSWITCH|;ENDFOLD|END",
+            "KRC\R1\Folgen\Folge1.dat", v & "|DEFDAT Folge1|INT VW_MAX_SPS = 1|ENDDAT", "KRC\R1\Folgen\cell.src", v & "|LOOP|Folge1()",
+            "KRC\R1\MADA\$machine.dat", v, "KRC\R1\System\$config.dat", v & "|DEF_ZANGE[1]={TYP 1}|DEF_IBSZANGE[1]={SEGMENT 1}",
+            "KRC\STEU\Mada\$custom.dat", lMoment, "KRC\Steu\MADA\$custom.dat", lMoment, "KRC\R1\MADA\$robcor.dat", v,
+            "KRC\STEU\Mada\$machine.dat", v, "KRC\STEU\Mada\$option.dat", v, "am.ini", "")
+        lMain.mActiveMainTabControl.AddMadaTab(lMain.mUnzippedPath)
+        Call CType(lMain.mActiveMainTabControl.SelectedTab, MadaTabPage).Export()
+        Dim lText As String = File.ReadAllText(exportDatei).Replace(vbCr, "")
+        Assert.Contains("Folge1 <Testfolge>" & vbLf & "Nr" & vbTab & "Zeile" & vbTab & "Punkt" & vbLf & "1" & vbTab & "DEF Folge1( )", lText)
+        Assert.Contains("A1" & vbTab & vbTab & vbTab & "200", lText)
+    End Sub
+
 End Class

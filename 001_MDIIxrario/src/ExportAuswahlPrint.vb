@@ -133,7 +133,7 @@ Partial Public Class ExportAuswahl
                 Dim p2 As String = ""
                 aPoints.Add(getPointsKrc(aLine, p2))
                 aPoints.Add(p2)
-            ElseIf (mMovUnit.getMovType(aLine) And mMovUnit.mBewegungen) <> 0 Then
+            ElseIf mFolgeUnit.isMov(aLine) AndAlso (mMovUnit.getMovType(aLine) And mMovUnit.mBewegungen) <> 0 Then
                 aPoints.Add(getPoint(aLine, mMainForm.mArchivType))
                 If mMovUnit.getMovType(aLine) = MovUnit.movTypes.Circ Then aPoints.Add(getSecondPoint(aLine, mMainForm.mArchivType))
                 aPoints = aPoints.Where(Function(p) p <> "").Select(Function(p) "P" & p).ToList

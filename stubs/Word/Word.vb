@@ -153,8 +153,8 @@ Namespace Microsoft.Office.Interop.Word
                 Return mStory.mText.ToString(mStart, mEnd - mStart)
             End Get
             Set(value As String)
-                mStory.Replace(Me, mStart, mEnd, value)
-                mEnd = mStart + value.Length
+                mStory.Replace(Me, mStart, mEnd, If(value, ""))
+                mEnd = mStart + Len(value)
             End Set
         End Property
 
