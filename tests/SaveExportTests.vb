@@ -124,4 +124,57 @@ Public Class SaveExportTests
         Assert.Contains("A1" & vbTab & vbTab & vbTab & "200", lText)
     End Sub
 
+    Private Shared Function menue(ByVal aName As String, Optional ByVal aItems As ToolStripItemCollection = Nothing) As ToolStripMenuItem
+        For Each lItem As ToolStripMenuItem In If(aItems, Hauptfenster().MainMenuStrip.Items).OfType(Of ToolStripMenuItem)
+            menue = If(lItem.Name = aName, lItem, menue(aName, lItem.DropDownItems))
+            If menue IsNot Nothing Then Exit Function
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Exit: the closing of the main window writes window layout and export data to the settings.
+    ''' </summary>
+    <Fact>
+    Public Sub BeendenSchreibtDieEinstellungen()
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        Dim lMain As MainFormExt = oeffne(lMdi, "ende.txt", "x")
+        lMdi.mSettings.ExportErsteller = "Ersteller " & Date.Now.Ticks
+        GetType(MDIParent1).GetMethod("MDIParent1_FormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lMdi, {lMdi, New FormClosingEventArgs(CloseReason.UserClosing, False)})
+        Assert.Equal(lMdi.mSettings.ExportErsteller, GetSetting("RalviNia", "Export", "ExportErsteller"))
+        Assert.Contains(";" & lMain.getWindowSettings, GetSetting("RalviNia", "Editor", "MDIParentSetting"))
+    End Sub
+
+    ''' <summary>
+    ''' Window menu close all and help menu (missing manual, About).
+    ''' </summary>
+    <Fact>
+    Public Sub FensterUndHilfe()
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        oeffne(lMdi, "eins.txt", "1")
+        Dim lAbb As String = Path.Combine(mDir, "abb", "RAPID", "TASK1", "PROGMOD")
+        Directory.CreateDirectory(lAbb)
+        File.WriteAllText(Path.Combine(lAbb, "Main.mod"), "MODULE Main" & vbLf & "ENDMODULE")
+        lMdi.openFile(Path.Combine(mDir, "abb"))
+        menue("CloseAllToolStripMenuItem").PerformClick()
+        Assert.Empty(lMdi.MdiChildren)
+        Meldungen.Clear()
+        menue("BedienungsanleitungToolStripMenuItem").PerformClick()
+        Assert.Single(Meldungen)
+        menue("AboutToolStripMenuItem").PerformClick()
+        Dim lAbout As Form = Application.OpenForms.OfType(Of AboutBox1).Single
+        lAbout.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Licence menu: without a licence both entries say so; the trial check is not passed by them.
+    ''' </summary>
+    <Fact>
+    Public Sub LizenzMenue()
+        Meldungen.Clear()
+        menue("LizenzdatenToolStripMenuItem1").PerformClick()
+        menue("LizenzPrüfenToolStripMenuItem").PerformClick()
+        Assert.StartsWith(MDNoValidLicence & vbCrLf & "ID: ", Meldungen(0))
+        Assert.Equal(If(Hauptfenster().readBlock(), MDValidLicense, MDNoValidLicence), Meldungen(1))
+    End Sub
+
 End Class
