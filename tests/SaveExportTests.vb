@@ -182,4 +182,29 @@ Public Class SaveExportTests
         Assert.Equal(If(Hauptfenster().readBlock(), MDValidLicense, MDNoValidLicence), Meldungen(1))
     End Sub
 
+    ''' <summary>
+    ''' Print preview of the active editor counts 150 lines as 3 pages in its title; print goes through
+    ''' PrintDialog. Mono's printing refuses both without a printer (InvalidPrinterException).
+    ''' </summary>
+    <Fact>
+    Public Sub DruckUndVorschau()
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        oeffne(lMdi, "druck.txt", String.Join(vbLf, Enumerable.Range(1, 150))).Activate()
+        Dim lTitel As String = ""
+        Antworten("PrintPreviewDialog") = Sub(f)
+                                              lTitel = f.Text
+                                              If Meldungen.Where(Function(m) m = f.GetType.Name).Count > 2 Then f.Close()
+                                          End Sub
+        Meldungen.Clear()
+        menue("PrintPreviewToolStripMenuItem").PerformClick()
+        menue("PrintToolStripMenuItem").PerformClick()
+        Dim lDrucker As New Printing.PrinterSettings
+        If lDrucker.IsValid Then
+            Assert.Equal(String.Format(MDPrviewPages, 3), lTitel)
+        Else
+            Dim lFehler As String = New Printing.InvalidPrinterException(lDrucker).Message
+            Assert.Equal({lFehler, "Printing error:" & vbCrLf & lFehler}, Meldungen.Where(Function(m) m.Contains(lFehler)))
+        End If
+    End Sub
+
 End Class
