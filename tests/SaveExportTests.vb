@@ -207,4 +207,32 @@ Public Class SaveExportTests
         End If
     End Sub
 
+    ''' <summary>
+    ''' Project tree: extern öffnen starts the file of the node (here an executable script, as Mono
+    ''' has no file associations); löschen deletes a closed file and its node, an open one stays.
+    ''' </summary>
+    <Fact>
+    Public Sub BaumExternOeffnenUndLoeschen()
+        Dim lMain As MainFormExt = archiv("KRC\R1\Program\Prog1.src", "DEF Prog1( )|END", "KRC\R1\Program\Prog1.dat", "DEFDAT Prog1|ENDDAT", "KRC\R1\Program\start.sh", "")
+        Dim lOrdner As String = Path.Combine(lMain.mUnzippedPath, "KRC/R1/Program")
+        File.WriteAllText(Path.Combine(lOrdner, "start.sh"), "#!/bin/sh" & vbLf & "touch " & Path.Combine(lOrdner, "gestartet") & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(lOrdner, "start.sh")).WaitForExit()
+        Dim lBaum As ProjectTree = lMain.mProjectTree
+        Dim lKnoten As Func(Of String, TreeNode) = Function(t) lBaum.Nodes(0).Nodes(0).Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(k) k.Text.StartsWith(t))
+        lBaum.SelectedNode = lKnoten("start.sh")
+        lBaum.tsExtOeffnen.PerformClick()
+        Threading.Thread.Sleep(500)
+        Assert.True(File.Exists(Path.Combine(lOrdner, "gestartet")))
+        Meldungen.Clear()
+        lBaum.SelectedNode = lKnoten("Prog1.dat")
+        lBaum.tsLoeschen.PerformClick()
+        Assert.False(File.Exists(Path.Combine(lOrdner, "Prog1.dat")))
+        Assert.Null(lKnoten("Prog1.dat"))
+        lBaum.SelectedNode = lKnoten("Prog1.src")
+        lMain.addTab(FileTypes.fileTypeElse)
+        lBaum.tsLoeschen.PerformClick()
+        Assert.True(File.Exists(Path.Combine(lOrdner, "Prog1.src")))
+        Assert.Equal("Dateien vor dem Löschen schließen", Meldungen.Last)
+    End Sub
+
 End Class
