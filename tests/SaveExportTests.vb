@@ -235,4 +235,28 @@ Public Class SaveExportTests
         Assert.Equal("Dateien vor dem Löschen schließen", Meldungen.Last)
     End Sub
 
+    ''' <summary>
+    ''' AutoTest on a folder with two Folgen: each is opened and translated in a working copy and
+    ''' compared with the original; folge2 without its .dat is logged as a translation error.
+    ''' </summary>
+    <Fact>
+    Public Sub AutomatischerTest()
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        Dim lOrdner As String = Path.Combine(mDir, "autotest_archiv")
+        Dim lFolge As String = Path.Combine(Path.GetDirectoryName(EditTests.oeffneFolge().mFilename), "folge1")
+        Directory.CreateDirectory(Path.Combine(lOrdner, "KRC/R1/Folgen"))
+        For Each lEndung As String In {".src", ".dat"}
+            File.Copy(lFolge & lEndung, Path.Combine(lOrdner, "KRC/R1/Folgen/folge1" & lEndung), True)
+        Next
+        File.Copy(lFolge & ".src", Path.Combine(lOrdner, "KRC/R1/Folgen/folge2.src"), True)
+        lMdi.mSettings.LastOpenZipFolder = lOrdner
+        Meldungen.Clear()
+        menue("AutoTestToolStripMenuItem").PerformClick()
+        Dim lLog As String = File.ReadAllText(Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "Protokol/protokol.txt"))
+        Assert.Contains("AutoTestIst/autotest_archiv/KRC/R1/Folgen/folge2.src : Übersetzungsfehler", lLog)
+        Assert.Contains("folge1.src als TestArchivBearbeitet-Datei haben die gleiche Anzahl an Zeilen (26).", lLog)
+        Assert.Contains("folge1.dat als TestArchivBearbeitet-Datei haben die gleiche Anzahl an Zeilen (7).", lLog)
+        Assert.DoesNotContain("Original ", lLog)
+    End Sub
+
 End Class
