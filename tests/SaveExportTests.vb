@@ -259,4 +259,41 @@ Public Class SaveExportTests
         Assert.DoesNotContain("Original ", lLog)
     End Sub
 
+    ''' <summary>
+    ''' Einstellungen: SettingsDlg shows mSettings and OK writes them back; English takes effect on the
+    ''' menus and messages after exit and restart, not at once.
+    ''' </summary>
+    <Fact>
+    Public Sub EinstellungenSpracheNachNeustart()
+        Dim lMdi As MDIParent1 = Hauptfenster()
+        Dim lAlt As MySettings = lMdi.mSettings
+        Dim lGezeigt As String = ""
+        Antworten("SettingsDlg") = Sub(f)
+                                       Dim lMerken As CheckBox = f.Controls.Find("CbFensterMerken", True)(0)
+                                       Dim lDoku As TextBox = f.Controls.Find("TlpPfade", True)(0).Controls.OfType(Of TextBox)()(1)
+                                       lGezeigt = CType(f.Controls.Find("RbDeutsch", True)(0), RadioButton).Checked & lMerken.Checked & lDoku.Text
+                                       CType(f.Controls.Find("RbEnglish", True)(0), RadioButton).Checked = True
+                                       lMerken.Checked = Not lMerken.Checked
+                                       lDoku.Text = "vorlage.dot"
+                                       f.AcceptButton.PerformClick()
+                                   End Sub
+        Dim lMerkenAlt As Boolean = lAlt.FensterMerken, lDokuAlt As String = lAlt.DokuPath, lMenue As String = lMdi.MainMenuStrip.Items(0).Text
+        lAlt.English = False
+        menue("EinstellungenToolStripMenuItem").PerformClick()
+        Try
+            Assert.Equal("True" & lMerkenAlt & lDokuAlt, lGezeigt)
+            Assert.True(lAlt.English AndAlso lAlt.FensterMerken <> lMerkenAlt AndAlso lAlt.DokuPath = "vorlage.dot")
+            Assert.Equal(lMenue, lMdi.MainMenuStrip.Items(0).Text)
+            GetType(MDIParent1).GetMethod("MDIParent1_FormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lMdi, {lMdi, New FormClosingEventArgs(CloseReason.UserClosing, False)})
+            Assert.Equal("File", neuesHauptfenster().MainMenuStrip.Items(0).Text)
+            Assert.Equal("Invalid File: ", MDInvalidFile)
+        Finally
+            lAlt.English = False
+            lAlt.FensterMerken = lMerkenAlt
+            lAlt.DokuPath = lDokuAlt
+            lAlt.saveall()
+            SetResourcesGe()
+        End Try
+    End Sub
+
 End Class
