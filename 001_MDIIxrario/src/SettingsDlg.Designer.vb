@@ -67,6 +67,7 @@ Partial Class SettingsDlg
         Me.RbDeutsch.AutoSize = True
         Me.RbDeutsch.Location = New System.Drawing.Point(100, 22)
         Me.RbDeutsch.Name = "RbDeutsch"
+        Me.RbDeutsch.Size = New System.Drawing.Size(75, 20)
         Me.RbDeutsch.Text = "Deutsch"
         '
         'RbEnglish
@@ -74,6 +75,7 @@ Partial Class SettingsDlg
         Me.RbEnglish.AutoSize = True
         Me.RbEnglish.Location = New System.Drawing.Point(180, 22)
         Me.RbEnglish.Name = "RbEnglish"
+        Me.RbEnglish.Size = New System.Drawing.Size(75, 20)
         Me.RbEnglish.Text = "English"
         '
         'LbNeustart
