@@ -136,6 +136,10 @@ Public Class SaveExportTests
         Next
     End Function
 
+    Private Shared Sub beenden(ByVal aMdi As MDIParent1)
+        GetType(MDIParent1).GetMethod("MDIParent1_FormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(aMdi, {aMdi, New FormClosingEventArgs(CloseReason.UserClosing, False)})
+    End Sub
+
     ''' <summary>
     ''' Exit: the closing of the main window writes window layout and export data to the settings.
     ''' </summary>
@@ -144,7 +148,7 @@ Public Class SaveExportTests
         Dim lMdi As MDIParent1 = Hauptfenster()
         Dim lMain As MainFormExt = oeffne(lMdi, "ende.txt", "x")
         lMdi.mSettings.ExportErsteller = "Ersteller " & Date.Now.Ticks
-        GetType(MDIParent1).GetMethod("MDIParent1_FormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lMdi, {lMdi, New FormClosingEventArgs(CloseReason.UserClosing, False)})
+        beenden(lMdi)
         Assert.Equal(lMdi.mSettings.ExportErsteller, GetSetting("RalviNia", "Export", "ExportErsteller"))
         Assert.Contains(";" & lMain.getWindowSettings, GetSetting("RalviNia", "Editor", "MDIParentSetting"))
     End Sub
@@ -243,12 +247,9 @@ Public Class SaveExportTests
     Public Sub AutomatischerTest()
         Dim lMdi As MDIParent1 = Hauptfenster()
         Dim lOrdner As String = Path.Combine(mDir, "autotest_archiv")
-        Dim lFolge As String = Path.Combine(Path.GetDirectoryName(EditTests.oeffneFolge().mFilename), "folge1")
-        Directory.CreateDirectory(Path.Combine(lOrdner, "KRC/R1/Folgen"))
-        For Each lEndung As String In {".src", ".dat"}
-            File.Copy(lFolge & lEndung, Path.Combine(lOrdner, "KRC/R1/Folgen/folge1" & lEndung), True)
-        Next
-        File.Copy(lFolge & ".src", Path.Combine(lOrdner, "KRC/R1/Folgen/folge2.src"), True)
+        Dim lFolge As String = EditTests.oeffneFolge().mFilename
+        My.Computer.FileSystem.CopyDirectory(Path.GetDirectoryName(lFolge), Path.Combine(lOrdner, "KRC/R1/Folgen"), True)
+        File.Copy(lFolge, Path.Combine(lOrdner, "KRC/R1/Folgen/folge2.src"), True)
         lMdi.mSettings.LastOpenZipFolder = lOrdner
         Meldungen.Clear()
         menue("AutoTestToolStripMenuItem").PerformClick()
@@ -284,7 +285,7 @@ Public Class SaveExportTests
             Assert.Equal("True" & lMerkenAlt & lDokuAlt, lGezeigt)
             Assert.True(lAlt.English AndAlso lAlt.FensterMerken <> lMerkenAlt AndAlso lAlt.DokuPath = "vorlage.dot")
             Assert.Equal(lMenue, lMdi.MainMenuStrip.Items(0).Text)
-            GetType(MDIParent1).GetMethod("MDIParent1_FormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lMdi, {lMdi, New FormClosingEventArgs(CloseReason.UserClosing, False)})
+            beenden(lMdi)
             Assert.Equal("File", neuesHauptfenster().MainMenuStrip.Items(0).Text)
             Assert.Equal("Invalid File: ", MDInvalidFile)
         Finally
