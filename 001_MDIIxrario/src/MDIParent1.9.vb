@@ -256,7 +256,7 @@ Partial Public Class MDIParent1
         Else
             If lDlg.RbArchiv.Checked Then lDest = Path.Combine(lDest, "KRC\R1\" & If(lStem = "Folge", "Folgen", If(lStem = "Up", "UPs", "Makros")))
             lDest = Path.Combine(lDest, lStem & lDlg.TbZiffern.Text)
-            Dim lVorlage As String = Path.Combine(Application.StartupPath, "Vorlage" & lStem & Strings.Left(lDlg.TbVersion.Text, 1))
+            Dim lVorlage As String = Path.Combine(Application.StartupPath, "Vorlage" & lStem & If(lStem = "Makro", Strings.Left(lDlg.TbVersion.Text, 1), ""))
             If Not copyRenameVkrc(lVorlage, lDest, lDlg.TbZiffern.Text, lDlg.TbVersion.Text, lDlg.TbComment.Text) Then Return
             lDest &= ".src"
         End If

@@ -178,7 +178,17 @@ Partial Public Class ProgUnit
     End Sub
 
     Public Function saveFile(ByVal aFilename As String) As Boolean
-        Return True
+        Dim lines As New List(Of String)(mHeader)
+        lines.AddRange(mMovSrcUnit.GetLines())
+        lines.AddRange(mPosSrcUnit.GetLines())
+        lines.Add("/END")
+        Try
+            IO.File.WriteAllLines(aFilename, lines.ToArray, System.Text.Encoding.Default)
+            Return True
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Return False
+        End Try
     End Function
 
     ''' <summary>

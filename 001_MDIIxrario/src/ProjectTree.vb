@@ -1110,13 +1110,13 @@ Public Class ProjectTree
                 ' Programs under Makros have no .dat partner. For the others the .dat is copied
                 ' and only its version tag is updated, with no syntax rewrite.
                 If Not destPath.ToLower.Contains("makros") Then
-                    destPath2 = destPath.ToLower.Replace(".src", ".dat")
-                    aFilename = aFilename.ToLower.Replace(".src", ".dat")
+                    destPath2 = System.IO.Path.ChangeExtension(destPath, ".dat")
+                    aFilename = System.IO.Path.ChangeExtension(aFilename, ".dat")
                     copyFile(aFilename, destPath2)
                     setTpvwVersion(destPath2)
                 End If
                 RefreshTree()
-                mMainForm.mActiveMainTabControl.addTab(destPath.ToLower, FileTypes.fileTypeElse)
+                mMainForm.mActiveMainTabControl.addTab(destPath, FileTypes.fileTypeElse)
                 cancelPressed = True
             Else
                 Dim dlg As DefNrDlg = New DefNrDlg
@@ -1148,13 +1148,13 @@ Public Class ProjectTree
                 copyFile(aFilename, destPath)
                 importSrcToVkrc4(destPath)
                 If Not destPath.ToLower.Contains("makros") Then
-                    destPath2 = destPath.ToLower.Replace(".src", ".dat")
-                    aFilename = aFilename.ToLower.Replace(".src", ".dat")
+                    destPath2 = System.IO.Path.ChangeExtension(destPath, ".dat")
+                    aFilename = System.IO.Path.ChangeExtension(aFilename, ".dat")
                     copyFile(aFilename, destPath2)
                     setTpvwVersion(destPath2)
                 End If
                 RefreshTree()
-                mMainForm.mActiveMainTabControl.addTab(destPath.ToLower, FileTypes.fileTypeElse)
+                mMainForm.mActiveMainTabControl.addTab(destPath, FileTypes.fileTypeElse)
                 cancelPressed = True
             Else
                 Dim dlg As DefNrDlg = New DefNrDlg
