@@ -12,6 +12,15 @@ Public Class ImportTests
 
     Private Shared ReadOnly sTmp As String = Path.Combine(Path.GetTempPath(), "importtests_" & Process.GetCurrentProcess.Id)
 
+    ''' <summary>
+    ''' The templates lie beside the program, which for the tests is the runner.
+    ''' </summary>
+    Shared Sub New()
+        For Each lVorlage As String In Directory.GetFiles(Path.GetDirectoryName(GetType(MDIParent1).Assembly.Location), "Vorlage*")
+            File.Copy(lVorlage, Path.Combine(Application.StartupPath, Path.GetFileName(lVorlage)), True)
+        Next
+    End Sub
+
     Private Shared Function archiv(ByVal aName As String, ByVal aVersion As String) As MainFormExt
         OpenTests.vkrcArchiv(aName, aVersion)
         Return oeffne(Path.Combine(OpenTests.sRoot, aName))
@@ -73,6 +82,38 @@ Public Class ImportTests
         Assert.Contains("&PARAM TPVW_VERSION = 5.4", lSrc)
         Assert.Contains(mPtp5, lSrc)
         Assert.Contains("&PARAM TPVW_VERSION = 5.4", inhalt(lMain, "KRC\R1\UPs\Up8.dat"))
+    End Sub
+
+    Private Shared Function textMakro(ByVal aMain As MainFormExt, ByVal aName As String, ByVal ParamArray aZeilen() As String) As BaseTextBox
+        Dim lTree As ProjectTree = CType(aMain.mProjectTree, ProjectTree)
+        Dim lZeilen As Object = rufe(lTree, "prepareTxtMakroLines", datei(aName & ".txt", aZeilen))
+        rufe(lTree, "importTxtMakroKuka2", lZeilen, "8.3", aMain.mUnzippedPath, aName, "12", "Aus Text")
+        Assert.True(Meldungen.Count = 0, String.Join(" || ", Meldungen))
+        Return CType(aMain.mActiveMainTabControl.SelectedTab, BaseTabPage).mTextBox
+    End Function
+
+    <Fact>
+    Public Sub TextMakroNachKukaMakro()
+        Dim lMain As MainFormExt = archiv("Imp83", "8.3")
+        Dim lBox As BaseTextBox = textMakro(lMain, "Makro12", "DEF MAKRO12()", "&COMMENT Alt", "A100 = EIN", ";FOLD WARTE BIS E7 {VW_USER:WARTE BIS E7}", "END")
+        Dim lSrc As String = inhalt(lMain, "KRC\R1\Makros\Makro12.src")
+        Assert.Contains("&COMMENT Aus Text", lSrc)
+        Assert.Contains("DEF Makro12( )", lSrc)
+        Assert.Contains(";FOLD A100 = EIN ;%{E}%MKUKATPVW %CVW_SPS", lSrc)
+        Assert.Contains(";FOLD Warte bis E7 ;%{E}", lSrc)
+        Assert.Equal({"1: A100 = EIN", "2: Warte bis E7"}, lBox.Lines.Select(Function(z) z.Trim).Where(Function(z) z <> ""))
+    End Sub
+
+    <Fact>
+    Public Sub TextTriggermakroBehaeltTriggerBeimUebernehmen()
+        Dim lMain As MainFormExt = archiv("Imp83", "8.3")
+        Dim lBox As TriggerTextBox = textMakro(lMain, "Makrotrigger12", "Trigger 1 : Wenn E5 dann", "A10 = EIN")
+        Dim lSrc As String = inhalt(lMain, "KRC\R1\Makros\Makrotrigger12.src")
+        Assert.Contains("GLOBAL INTERRUPT DECL 31 WHEN $IN[5] DO MAKROTRIGGER(2,1)", lSrc)
+        Assert.Contains("Trigger 2 : Wenn AUS dann", lSrc)
+        lBox.Commit()
+        Assert.Contains("Trigger 1 : Wenn E5", lBox.Text)
+        Assert.Contains("A10 = EIN", lBox.Text)
     End Sub
 
 End Class
