@@ -116,4 +116,38 @@ Public Class ImportTests
         Assert.Contains("A10 = EIN", lBox.Text)
     End Sub
 
+    <Fact>
+    Public Sub VkrcMakroNachFanucMakro()
+        Dim lOrdner As String = Path.Combine(sTmp, "fanuc")
+        Directory.CreateDirectory(Path.Combine(lOrdner, "english"))
+        File.WriteAllLines(Path.Combine(lOrdner, "FOLGE1.LS"), {"/PROG  FOLGE1", "/ATTR", "COMMENT = ""Test"";", "/MN", "   1:  ! Kommentar ;", "/POS", "/END"})
+        Dim lMain As MainFormExt = oeffne(lOrdner)
+        Dim lQuelle As String = datei("Makro5.src", "&ACCESS RVP", "&COMMENT Greifer", "&PARAM TPVW_VERSION = 8.3", "DEF Makro5( )", ";FOLD MAKRO ANFANG ;%{H}", ";ENDFOLD",
+            ";FOLD A100 = EIN ;%{E}%MKUKATPVW %CVW_SPS %VBOASG %P 2:A100 = EIN, 3: BOASG", "   $OUT[100] = TRUE", ";ENDFOLD", "END")
+        rufe(lMain.mProjectTree, "importVkrcToFanuc2", New VkrcFanucTranslator(lQuelle).translate, "Makro005", "005", "Greifer")
+        Dim lLs As String = inhalt(lMain, "english/Makro005.ls")
+        Assert.Contains("/PROG  MAKRO005", lLs)
+        Assert.Contains("COMMENT		= ""Greifer"";", lLs)
+        Assert.Matches("/MN\s+1: DO\[100\]=\( ON\);\s+/POS\s+/END", lLs)
+        Assert.Contains("DO[100]=( ON)", CType(lMain.mActiveMainTabControl.SelectedTab, BaseTabPage).mTextBox.Text)
+    End Sub
+
+    <Fact>
+    Public Sub FanucMakroNachVkrcMakro()
+        Dim lMain As MainFormExt = archiv("Imp83", "8.3")
+        Dim lQuelle As String = datei("MAKRO007.LS", "/PROG  MAKRO007	  Macro", "/ATTR", "COMMENT		= ""Greifer"";", "/MN", "   1:  DO[100]=ON ;", "   2:  WAIT DI[7]=ON ;", "   3:  PAUSE ;", "/POS", "/END")
+        Dim lUebersetzer As New FanucVkrcTranslator(lQuelle)
+        rufe(lMain.mProjectTree, "importFanucToVkrc2", lUebersetzer.translate, "8.3", "Makro7", "7", lUebersetzer.mProgUnit.getComment)
+        Assert.True(Meldungen.Count = 0, String.Join(" || ", Meldungen))
+        Dim lSrc As String = inhalt(lMain, "KRC\R1\Makros\Makro7.src")
+        Assert.Contains("&COMMENT Greifer", lSrc)
+        Assert.Contains(";FOLD A100=EIN ;%{E}%MKUKATPVW %CVW_SPS %VBOASG", lSrc)
+        Assert.Contains(";FOLD WARTE BIS E7=EIN ;%{E}%MKUKATPVW %CVW_SPS %VWBOASG", lSrc)
+        Assert.Contains(";FOLD -- ??? PAUSE  -- ;%{E}%MKUKATPVW %CVW_COM %VCOMMENT", lSrc)
+        Dim lBox As MakroTextBox = CType(lMain.mActiveMainTabControl.SelectedTab, MakroTabPage).mTextBox
+        Assert.Equal({"1: A100=EIN", "2: WARTE BIS E7=EIN", "3: -- ??? PAUSE  --"}, lBox.Lines.Select(Function(z) z.Trim).Where(Function(z) z <> ""))
+        lBox.Commit()
+        Assert.Contains("$OUT[100] = TRUE", String.Join(vbLf, lBox.mSrcUnit.mSrcUnits.Cast(Of SrcUnit).SelectMany(Function(u) u.GetLines.Cast(Of String))))
+    End Sub
+
 End Class
