@@ -150,4 +150,32 @@ Public Class ImportTests
         Assert.Contains("$OUT[100] = TRUE", String.Join(vbLf, lBox.mSrcUnit.mSrcUnits.Cast(Of SrcUnit).SelectMany(Function(u) u.GetLines.Cast(Of String))))
     End Sub
 
+    <Theory>
+    <InlineData("RbFolge", "KRC/R1/Folgen/Folge4", GetType(FolgeTabPage83))>
+    <InlineData("RbUp", "KRC/R1/UPs/Up4", GetType(FolgeTabPage83))>
+    <InlineData("RbMakro", "KRC/R1/Makros/Makro4", GetType(MakroTabPage))>
+    Public Sub NeuNachArt(ByVal aArt As String, ByVal aDatei As String, ByVal aSeite As Type)
+        Dim lMain As MainFormExt = archiv("Neu83", "8.3")
+        Directory.CreateDirectory(Path.Combine(lMain.mUnzippedPath, "KRC/R1/UPs"))
+        Dim lTimer As New Timer With {.Interval = 100}
+        AddHandler lTimer.Tick, Sub()
+                                    Dim lDlg As NewFileDlg = Application.OpenForms.OfType(Of NewFileDlg).FirstOrDefault
+                                    If lDlg Is Nothing Then Return
+                                    lTimer.Stop()
+                                    CType(lDlg.Controls.Find(aArt, True)(0), RadioButton).Checked = True
+                                    lDlg.Controls.Find("TbZiffern", True)(0).Text = "4"
+                                    lDlg.Controls.Find("TbComment", True)(0).Text = "Neu"
+                                    CType(lDlg.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                                End Sub
+        lTimer.Start()
+        rufe(Hauptfenster(), "NeuToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        lTimer.Dispose()
+        Assert.True(Meldungen.Count = 0, String.Join(" || ", Meldungen))
+        Dim lSrc As String = inhalt(lMain, aDatei & ".src")
+        Assert.Contains("&COMMENT Neu", lSrc)
+        Assert.Contains("DEF " & Path.GetFileName(aDatei) & "( )", lSrc)
+        Assert.Contains("&PARAM TPVW_VERSION = 8.3" & vbLf & "DEFDAT " & Path.GetFileName(aDatei), inhalt(lMain, aDatei & ".dat"))
+        Assert.IsType(aSeite, lMain.mActiveMainTabControl.SelectedTab)
+    End Sub
+
 End Class
