@@ -66,4 +66,26 @@ Public Class FanucAbbTests
         Assert.Equal("3:  WAIT DI[1]=ON ;", tb.Lines(2).Trim)
     End Sub
 
+    <Fact>
+    Public Sub AbbDefinitionUndNeuerBefehl()
+        Hauptfenster().Show()
+        Dim m As MainFormExt = oeffne(archiv("RAPID/TASK1/PROGMOD/Main.mod", "MODULE Main|  PROC main()|    rGreifen;|  ENDPROC|ENDMODULE",
+                                             "RAPID/TASK1/PROGMOD/Greifer.mod", "MODULE Greifer|  CONST robtarget pAuf:=[[1,2,3],[1,0,0,0],[0,0,0,0],[9E9,9E9,9E9,9E9,9E9,9E9]];|  PROC rGreifen()|    MoveJ pAuf,v100,fine,tool0;|  ENDPROC|ENDMODULE"))
+        Assert.Equal(ArchivTypes.Abb, m.mArchivType)
+        Assert.True(m.mActiveMainTabControl.addTab(Path.Combine(m.mUnzippedPath, "RAPID/TASK1/PROGMOD/Main.mod")))
+        Dim tb As AbbTextBox = CType(CType(m.mActiveMainTabControl.SelectedTab, AbbTabPage).mTextBox, AbbTextBox)
+        tb.SelectionStart = tb.Text.IndexOf("rGreifen") + 2
+        GetType(AbbTextBox).GetMethod("goToDef", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tb, Nothing)
+        Dim ziel As AbbTabPage = CType(m.mActiveMainTabControl.SelectedTab, AbbTabPage)
+        Assert.EndsWith("Greifer.mod", ziel.mFileName)
+        Assert.StartsWith("PROC rGreifen", ziel.mTextBox.SelectedText)
+        tb = CType(ziel.mTextBox, AbbTextBox)
+        tb.Select(tb.Text.IndexOf("ENDPROC"), 0)
+        GetType(AbbTextBox).GetMethod("addNewCommand", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tb, Nothing)
+        Dim auswahl As CommandSelector = tb.Controls.OfType(Of CommandSelector).Single
+        auswahl.SelectedItem = "MoveL"
+        GetType(CommandSelector).GetMethod("CommandSelector_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(auswahl, {auswahl, New KeyEventArgs(Keys.Enter)})
+        Assert.Contains("MoveLENDPROC", tb.Text)
+    End Sub
+
 End Class

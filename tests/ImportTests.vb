@@ -12,15 +12,6 @@ Public Class ImportTests
 
     Private Shared ReadOnly sTmp As String = Path.Combine(Path.GetTempPath(), "importtests_" & Process.GetCurrentProcess.Id)
 
-    ''' <summary>
-    ''' The templates lie beside the program, which for the tests is the runner.
-    ''' </summary>
-    Shared Sub New()
-        For Each lVorlage As String In Directory.GetFiles(Path.GetDirectoryName(GetType(MDIParent1).Assembly.Location), "Vorlage*")
-            File.Copy(lVorlage, Path.Combine(Application.StartupPath, Path.GetFileName(lVorlage)), True)
-        Next
-    End Sub
-
     Private Shared Function archiv(ByVal aName As String, ByVal aVersion As String) As MainFormExt
         OpenTests.vkrcArchiv(aName, aVersion)
         Return oeffne(Path.Combine(OpenTests.sRoot, aName))

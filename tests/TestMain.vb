@@ -4,9 +4,10 @@ Imports MDIIxrario
 ''' <summary>
 ''' The program's main window for every test class, made once as My.MyApplication makes it: as the
 ''' default instance that the code reaches through the class name MDIParent1. The runner's own
-''' command line is emptied first (MDIParent1.New opens each argument as a file) and the SPS block
-''' libraries are named. Message boxes on the way are confirmed with their default button and
-''' their texts kept in Meldungen.
+''' command line is emptied first (MDIParent1.New opens each argument as a file), the SPS block
+''' libraries are named and the templates and abbdefs.txt are put beside the program (the runner).
+''' Message boxes on the way are confirmed with their default button and their texts kept in
+''' Meldungen.
 ''' </summary>
 Public Module TestMain
     Public ReadOnly Meldungen As New List(Of String)
@@ -18,6 +19,9 @@ Public Module TestMain
             AddHandler mTimer.Tick, AddressOf bestaetigen
             mTimer.Start()
             Dim lDaten As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(MDIParent1).Assembly.Location))
+            For Each lDatei As String In IO.Directory.GetFiles(lDaten, "Vorlage*").Concat({IO.Path.Combine(lDaten, "abbdefs.txt")})
+                IO.File.Copy(lDatei, IO.Path.Combine(Application.StartupPath, IO.Path.GetFileName(lDatei)), True)
+            Next
             For Each lName As String In {"SpsBausteine", "SpsBausteineF"}
                 SaveSetting("RalviNia", "Files", lName, IO.Path.Combine(lDaten, If(lName.EndsWith("F"), "SpsBausteine_VFANUC.txt", "SpsBausteine_VKRC.txt")))
             Next

@@ -228,7 +228,7 @@ Public Class SearchClassAbb
 
             ' The occurrence counter restarts for every file.
             mWortListe.Clear()
-            If selectSearchMethod(file.FullName.ToLower) Then
+            If selectSearchMethod(file.FullName) Then
                 Return True
             End If
         Next
@@ -238,8 +238,7 @@ Public Class SearchClassAbb
 
     Private Function selectSearchMethod(ByVal aFilename As String) As Boolean
         Dim suchEndung As Boolean = False
-        ' Only these extensions are searched; any other file returns False. The path arrives
-        ' lowercased, so mResPath is lowercase too.
+        ' Only these extensions are searched; any other file returns False.
         Dim endung As String = IO.Path.GetExtension(aFilename).ToLower
         Select Case endung
             Case ".mod"
