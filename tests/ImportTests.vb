@@ -148,20 +148,15 @@ Public Class ImportTests
     Public Sub NeuNachArt(ByVal aArt As String, ByVal aDatei As String, ByVal aSeite As Type)
         Dim lMain As MainFormExt = archiv("Neu83", "8.3")
         Directory.CreateDirectory(Path.Combine(lMain.mUnzippedPath, "KRC/R1/UPs"))
-        Dim lTimer As New Timer With {.Interval = 100}
-        AddHandler lTimer.Tick, Sub()
-                                    Dim lDlg As NewFileDlg = Application.OpenForms.OfType(Of NewFileDlg).FirstOrDefault
-                                    If lDlg Is Nothing Then Return
-                                    lTimer.Stop()
-                                    CType(lDlg.Controls.Find(aArt, True)(0), RadioButton).Checked = True
-                                    lDlg.Controls.Find("TbZiffern", True)(0).Text = "4"
-                                    lDlg.Controls.Find("TbComment", True)(0).Text = "Neu"
-                                    CType(lDlg.Controls.Find("OK_Button", True)(0), Button).PerformClick()
-                                End Sub
-        lTimer.Start()
+        Antworten("NewFileDlg") = Sub(lDlg)
+                                      CType(lDlg.Controls.Find(aArt, True)(0), RadioButton).Checked = True
+                                      lDlg.Controls.Find("TbZiffern", True)(0).Text = "4"
+                                      lDlg.Controls.Find("TbComment", True)(0).Text = "Neu"
+                                      CType(lDlg.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                                  End Sub
         rufe(Hauptfenster(), "NeuToolStripMenuItem_Click", Nothing, EventArgs.Empty)
-        lTimer.Dispose()
-        Assert.True(Meldungen.Count = 0, String.Join(" || ", Meldungen))
+        Antworten.Remove("NewFileDlg")
+        Assert.Equal({"NewFileDlg"}, Meldungen)
         Dim lSrc As String = inhalt(lMain, aDatei & ".src")
         Assert.Contains("&COMMENT Neu", lSrc)
         Assert.Contains("DEF " & Path.GetFileName(aDatei) & "( )", lSrc)
