@@ -68,7 +68,6 @@ Public Class FanucAbbTests
 
     <Fact>
     Public Sub AbbDefinitionUndNeuerBefehl()
-        Hauptfenster().Show()
         Dim m As MainFormExt = oeffne(archiv("RAPID/TASK1/PROGMOD/Main.mod", "MODULE Main|  PROC main()|    rGreifen;|  ENDPROC|ENDMODULE",
                                              "RAPID/TASK1/PROGMOD/Greifer.mod", "MODULE Greifer|  CONST robtarget pAuf:=[[1,2,3],[1,0,0,0],[0,0,0,0],[9E9,9E9,9E9,9E9,9E9,9E9]];|  PROC rGreifen()|    MoveJ pAuf,v100,fine,tool0;|  ENDPROC|ENDMODULE"))
         Assert.Equal(ArchivTypes.Abb, m.mArchivType)
