@@ -168,7 +168,8 @@ Public Class EditTests
     End Sub
 
     ''' <summary>
-    ''' Bewegung umdrehen with UmdrehDlg (offered 1-3, from 2): moves 2 and 3 swap their positions.
+    ''' Bewegung umdrehen with UmdrehDlg (offered 1-3, from 2): moves 2 and 3 swap their positions;
+    ''' von after bis is refused and leaves the moves.
     ''' </summary>
     <Fact>
     Public Sub BewegungenUmdrehen()
@@ -184,6 +185,15 @@ Public Class EditTests
         Assert.Equal("1-3", lVorschlag)
         Assert.Equal({"X 10", "X 12", "X 11"}, {0, 1, 2}.Select(Function(p) lBox.mDatFile.getCoordSrcUnitOfPoint(p).mStartLine.Split("{,".ToCharArray)(1)))
         Assert.StartsWith("3 PTP", lBox.Lines(5))
+        Meldungen.Clear()
+        Antworten("UmdrehDlg") = Sub(f)
+                                     f.Controls.Find("TbVon", True)(0).Text = "3"
+                                     f.Controls.Find("TbBis", True)(0).Text = "2"
+                                     f.AcceptButton.PerformClick()
+                                 End Sub
+        lBox.BewegungUmdrehen()
+        Assert.Contains("von-bis nichts zu drehen", Meldungen)
+        Assert.Equal({"X 10", "X 12", "X 11"}, {0, 1, 2}.Select(Function(p) lBox.mDatFile.getCoordSrcUnitOfPoint(p).mStartLine.Split("{,".ToCharArray)(1)))
     End Sub
 
 End Class

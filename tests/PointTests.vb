@@ -100,10 +100,12 @@ Public Class PointTests
         Assert.Contains("X -812.5,", punkt(1))
     End Sub
 
-    <Fact>
-    Public Sub ProzesspunkteInDieZwischenablage()
+    ''' <summary>
+    ''' A VKRC archive (vw_user.ini, VW_USER, one Folge with a comment fold and P1) opened as MDIParent1.openFile opens it.
+    ''' </summary>
+    Private Shared Function vkrcArchiv(Optional ByVal aVersion As String = "5.5") As MainFormExt
         Dim lOrdner As String = Path.Combine(Path.GetTempPath, "pointtests" & Guid.NewGuid.ToString("N"))
-        Dim v As String = "&PARAM TPVW_VERSION = 5.5" & vbLf
+        Dim v As String = "&PARAM TPVW_VERSION = " & aVersion & vbLf
         For Each lDatei As String() In {({"KRC/R1/System/vw.src", "DEF VW( )"}), ({"KRC/R1/VW_User/vw_user.src", "DEF VW_USER(P1:IN,P2:IN,P3:IN,P4:IN,P5:IN,P6:IN,P7:IN,P8:IN,P9:IN)"}),
                 ({"KRC/R1/Folgen/Folge1.src", "DEF Folge1( )" & vbLf & ";FOLD ;%{H}" & vbLf & "SWITCH VW_SPS" & vbLf & "CASE 1" & vbLf & ";FOLD SPS_TRIG1{H}" & vbLf & ";ENDFOLD" & vbLf & "ENDSWITCH" & vbLf & ";ENDFOLD" & vbLf &
                   ";FOLD -- Kleben Naht 3 -- ;%{PSE}%MKUKATPVW,%CVW_COM,%VCOMMENT,%P 1:Comment:, 2:Kleben Naht 3" & vbLf & ";ENDFOLD" & vbLf & EditTests.ptp(1)})}
@@ -117,12 +119,18 @@ Public Class PointTests
             lChild.Close()
         Next
         Hauptfenster().openFile(lOrdner)
+        Return Hauptfenster().MdiChildren.OfType(Of MainFormExt).Last
+    End Function
+
+    <Fact>
+    Public Sub ProzesspunkteInDieZwischenablage()
+        Dim lMain As MainFormExt = vkrcArchiv()
         antworte("PunktExportDlg", Sub(d)
                                         zeig(Of RadioButton)(d, "RbComment").Checked = True
                                         zeig(Of TextBox)(d, "TbTextPart").Text = "Kleben"
                                         zeig(Of TextBox)(d, "TbRobName").Text = "R7"
                                     End Sub)
-        Hauptfenster().MdiChildren.OfType(Of MainFormExt).Last.copyProcessPoints()
+        lMain.copyProcessPoints()
         Assert.Equal("R7" & vbTab & "Folge1.src" & vbTab & "1" & vbTab & "Kleben Naht 3" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "11" & vbTab & "0" & vbTab & "0" & vbNewLine, Clipboard.GetText)
     End Sub
 
@@ -137,6 +145,117 @@ Public Class PointTests
             Assert.Equal({1, 2}, lViewer.mPointData.Select(Function(p) p.n).ToArray)
             Assert.Equal("Ixrario Visual [folge1.src]", lViewer.Text)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Mirror in y with hand axis orientation: Y, A and C change sign, S bit 4 and T bits 1 and 16 flip.
+    ''' An empty point range for the hand axis option is refused and leaves the points; the
+    ''' distance of the two mirrored points is what DistanceDlg shows.
+    ''' </summary>
+    <Fact>
+    Public Sub PunktlisteSpiegelnInYUndAbstand()
+        Dim lBox As FolgeTextBox = EditTests.oeffneFolge()
+        Dim lList As DatListCtrl = CType(lBox.mDatListCtrl, DatListCtrl)
+        Dim punkt = Function(n As Integer) lBox.mDatFile.getCoordSrcUnitOfPoint(n).mStartLine
+        lList.Items(0).SubItems(5).Text = "25.5"
+        lList.Items(1).SubItems(5).Text = "-7"
+        lList.Items(1).SubItems(7).Text = "30"
+        Meldungen.Clear()
+        Antworten("MirrorDlg") = Sub(d)
+                                     If Meldungen.Contains("Ungültiger Punktbereich") Then d.Close() : Return
+                                     If zeig(Of CheckBox)(d, "CbHandAxOri").Checked Then Return
+                                     zeig(Of CheckBox)(d, "CbHandAxOri").Checked = True
+                                     zeig(Of TextBox)(d, "TbVon").Text = ""
+                                     d.BeginInvoke(Sub() zeig(Of Button)(d, "OK_Button").PerformClick())
+                                 End Sub
+        lList.ContextMenuStrip.Items(5).PerformClick()
+        Assert.Contains("Ungültiger Punktbereich", Meldungen)
+        Assert.Contains("X 10,Y 0,", punkt(0))
+        antworte("MirrorDlg", Sub(d)
+                                   zeig(Of CheckBox)(d, "CbProgMitHandAxOri").Checked = True
+                                   zeig(Of RadioButton)(d, "Rby").Checked = True
+                               End Sub)
+        lList.ContextMenuStrip.Items(5).PerformClick()
+        Assert.Contains("X 10, Y -25.5, Z 0, A -0, B 0, C -0, S 2, T 10,", punkt(0))
+        Assert.Contains("X 11, Y 7, Z 0, A -30, B 0, C -0, S 2, T 10,", punkt(1))
+        Dim lAbstand As String = ""
+        antworte("DistanceDlg", Sub(d) lAbstand = zeig(Of TextBox)(d, "TbDiff").Text)
+        lList.Items(0).Selected = True
+        lList.Items(1).Selected = True
+        lList.ContextMenuStrip.Items(6).PerformClick()
+        Assert.Equal("32.515", lAbstand)
+    End Sub
+
+    <Fact>
+    Public Sub EulerQuaternionHinUndZurueck()
+        Dim q As New EulerQuaternion(110, -20, 30)
+        Dim e As New EulerQuaternion(q.mQ)
+        Assert.Equal({110.0, -20.0, 30.0}, {e.roll, e.pitch, e.yaw}.Select(Function(w) Math.Round(w, 9)))
+        Dim z = EulerQuaternion.EulerToQuaternion(90, 0, 0)
+        Assert.Equal({0.0, 0.0, 0.7071, 0.7071}, {z.X, z.Y, z.Z, z.W}.Select(Function(w) Math.Round(w, 4)))
+    End Sub
+
+    ''' <summary>
+    ''' On a VKRC archive, Tools > E1Kalibrierung opens CalDlg for the Folge's point list (all points,
+    ''' X plus 5), and Tools > Base/Tool Verschiebung moves the selected point into a base 100 mm further in X.
+    ''' </summary>
+    <Fact>
+    Public Sub ArchivKalibrierenUndBaseVerschiebenAusDemMenue()
+        Dim lMain As MainFormExt = vkrcArchiv()
+        Assert.True(lMain.mActiveMainTabControl.addTab(Path.Combine(lMain.mUnzippedPath, "KRC/R1/Folgen/Folge1.src")))
+        Dim lList As DatListCtrl = CType(lMain.getActiveDatListControl, DatListCtrl)
+        Dim lTools As ToolStripMenuItem = CType(Hauptfenster().MainMenuStrip.Items("ToolsMenu"), ToolStripMenuItem)
+        antworte("CalDlg", Sub(d)
+                                Dim lWerte As Control = zeig(Of TableLayoutPanel)(d, "TlpWerte")
+                                lWerte.Controls.OfType(Of ComboBox).First.SelectedIndex = 2
+                                lWerte.Controls.OfType(Of TextBox).First.Text = "5"
+                                zeig(Of RadioButton)(d, "RbAll").Checked = True
+                            End Sub)
+        Try
+            lTools.DropDownItems("E1KalibrierungToolStripMenuItem").PerformClick()
+        Finally
+            Globals.mCalValues = New CalDlgRec
+        End Try
+        Assert.Equal("16", lList.Items(0).SubItems(4).Text)
+        antworte("BaseToolDlgAbb", Sub(d)
+                                        zeig(Of RadioButton)(d, "RbBase").Checked = True
+                                        zeig(Of TextBox)(d, "TbNeuX").Text = "100"
+                                    End Sub)
+        lList.Items(0).Selected = True
+        lTools.DropDownItems("BaseToolVerschiebungToolStripMenuItem").PerformClick()
+        Assert.Equal("", lList.Items(0).SubItems(4).Text)
+    End Sub
+
+    ''' <summary>
+    ''' A Fanuc point list: Daten ändern… (DatEditDlgF) writes the new X into the program's /POS
+    ''' section, Kalibrieren (CalDlgF, all points, Z plus 10) shifts Z.
+    ''' </summary>
+    <Fact>
+    Public Sub FanucPunktAendernUndKalibrieren()
+        Dim lOrdner As String = Path.Combine(Path.GetTempPath, "pointtestsf" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(lOrdner)
+        File.WriteAllText(Path.Combine(lOrdner, "VERSION.DG"), "$VERSION:   V8.30P/35 7DC3")
+        File.WriteAllText(Path.Combine(lOrdner, "FOLGE1.LS"), String.Join(vbCrLf, {"/PROG  FOLGE1", "/ATTR", "COMMENT = ""Test"";", "/MN", "   1:J P[1] 100% FINE    ;", "/POS", "P[1]{", "   GP1:",
+            "	UF : 1, UT : 1,		CONFIG : 'N U T, 0, 0, 0',", "	X =   100.000  mm,	Y =     0.000  mm,	Z =   500.000  mm,", "	W =   180.000 deg,	P =     0.000 deg,	R =     0.000 deg", "};", "/END"}))
+        For Each lChild As Form In Hauptfenster().MdiChildren
+            lChild.Close()
+        Next
+        Hauptfenster().openFile(lOrdner)
+        Dim lMain As MainFormExt = Hauptfenster().MdiChildren.OfType(Of MainFormExt).Last
+        Assert.True(lMain.mActiveMainTabControl.addTab(Path.Combine(lOrdner, "FOLGE1.LS")))
+        Dim lSeite As FolgeTabPageF = CType(lMain.mActiveMainTabControl.SelectedTab, FolgeTabPageF)
+        Dim lList As DatListCtrlF = CType(lSeite.mDatListCtrl, DatListCtrlF)
+        lList.Items(0).Selected = True
+        antworte("DatEditDlgF", Sub(d) zeig(Of TextBox)(d, "tbXJ1").Text = "150.5")
+        lList.ContextMenuStrip.Items(0).PerformClick()
+        antworte("CalDlgF", Sub(d)
+                                 Dim lWerte As Control = zeig(Of TableLayoutPanel)(d, "TlpWerte")
+                                 lWerte.Controls.OfType(Of ComboBox).ElementAt(2).SelectedIndex = 2
+                                 lWerte.Controls.OfType(Of TextBox).ElementAt(2).Text = "10"
+                                 zeig(Of RadioButton)(d, "RbAll").Checked = True
+                             End Sub)
+        lList.ContextMenuStrip.Items(10).PerformClick()
+        Assert.Equal("", lSeite.mTextBox.Text)
     End Sub
 
 End Class
