@@ -108,13 +108,13 @@ Public Class PointTests
         Dim v As String = "&PARAM TPVW_VERSION = " & aVersion & vbLf
         For Each lDatei As String() In {({"KRC/R1/System/vw.src", "DEF VW( )"}), ({"KRC/R1/VW_User/vw_user.src", "DEF VW_USER(P1:IN,P2:IN,P3:IN,P4:IN,P5:IN,P6:IN,P7:IN,P8:IN,P9:IN)"}),
                 ({"KRC/R1/Folgen/Folge1.src", "DEF Folge1( )" & vbLf & ";FOLD ;%{H}" & vbLf & "SWITCH VW_SPS" & vbLf & "CASE 1" & vbLf & ";FOLD SPS_TRIG1{H}" & vbLf & ";ENDFOLD" & vbLf & "ENDSWITCH" & vbLf & ";ENDFOLD" & vbLf &
-                  ";FOLD -- Kleben Naht 3 -- ;%{PSE}%MKUKATPVW,%CVW_COM,%VCOMMENT,%P 1:Comment:, 2:Kleben Naht 3" & vbLf & ";ENDFOLD" & vbLf & EditTests.ptp(1)})}
+                  ";FOLD -- Kleben Naht 3 -- ;%{PSE}%MKUKATPVW,%CVW_COM,%VCOMMENT,%P 1:Comment:, 2:Kleben Naht 3" & vbLf & ";ENDFOLD" & vbLf & EditTests.ptp(0)})}
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(lOrdner, lDatei(0))))
             File.WriteAllText(Path.Combine(lOrdner, lDatei(0)), v & lDatei(1) & vbLf & "END" & vbLf)
         Next
         Directory.CreateDirectory(Path.Combine(lOrdner, "C/KRC/Roboter/Init"))
         File.WriteAllText(Path.Combine(lOrdner, "C/KRC/Roboter/Init/vw_user.ini"), "TITEL=Greifer" & vbLf & "[UNTERGRUPPE1]" & vbLf & "NAME=Auf" & vbLf & "[P1]" & vbLf & "[P2]" & vbLf & "[P3]" & vbLf & "[P4]" & vbLf & "[P5]" & vbLf & "[P6]" & vbLf & "[P7]" & vbLf)
-        File.WriteAllText(Path.Combine(lOrdner, "KRC/R1/Folgen/Folge1.dat"), v & "DEFDAT Folge1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & EditTests.dat(1) & "ENDDAT" & vbLf)
+        File.WriteAllText(Path.Combine(lOrdner, "KRC/R1/Folgen/Folge1.dat"), v & "DEFDAT Folge1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & EditTests.dat(0) & "ENDDAT" & vbLf)
         For Each lChild As Form In Hauptfenster().MdiChildren
             lChild.Close()
         Next
@@ -131,7 +131,7 @@ Public Class PointTests
                                         zeig(Of TextBox)(d, "TbRobName").Text = "R7"
                                     End Sub)
         lMain.copyProcessPoints()
-        Assert.Equal("R7" & vbTab & "Folge1.src" & vbTab & "1" & vbTab & "Kleben Naht 3" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "11" & vbTab & "0" & vbTab & "0" & vbNewLine, Clipboard.GetText)
+        Assert.Equal("R7" & vbTab & "Folge1.src" & vbTab & "1" & vbTab & "Kleben Naht 3" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "10" & vbTab & "0" & vbTab & "0" & vbNewLine, Clipboard.GetText)
     End Sub
 
     <Fact>
@@ -197,7 +197,7 @@ Public Class PointTests
 
     ''' <summary>
     ''' On a VKRC archive, Tools > E1Kalibrierung opens CalDlg for the Folge's point list (all points,
-    ''' X plus 5), and Tools > Base/Tool Verschiebung moves the selected point into a base 100 mm further in X.
+    ''' X 10 plus 5), and Tools > Base/Tool Verschiebung moves the selected point into a base 100 mm further in X.
     ''' </summary>
     <Fact>
     Public Sub ArchivKalibrierenUndBaseVerschiebenAusDemMenue()
@@ -216,14 +216,17 @@ Public Class PointTests
         Finally
             Globals.mCalValues = New CalDlgRec
         End Try
-        Assert.Equal("16", lList.Items(0).SubItems(4).Text)
+        Assert.Equal("15.0", lList.Items(0).SubItems(4).Text)
         antworte("BaseToolDlgAbb", Sub(d)
                                         zeig(Of RadioButton)(d, "RbBase").Checked = True
+                                        For Each lAchse As String In {"AltX", "AltY", "AltZ", "AltA", "AltB", "AltC", "NeuY", "NeuZ", "NeuA", "NeuB", "NeuC"}
+                                            zeig(Of TextBox)(d, "Tb" & lAchse).Text = "0"
+                                        Next
                                         zeig(Of TextBox)(d, "TbNeuX").Text = "100"
                                     End Sub)
         lList.Items(0).Selected = True
         lTools.DropDownItems("BaseToolVerschiebungToolStripMenuItem").PerformClick()
-        Assert.Equal("", lList.Items(0).SubItems(4).Text)
+        Assert.Equal("-85", lList.Items(0).SubItems(4).Text)
     End Sub
 
     ''' <summary>
@@ -255,7 +258,7 @@ Public Class PointTests
                                  zeig(Of RadioButton)(d, "RbAll").Checked = True
                              End Sub)
         lList.ContextMenuStrip.Items(10).PerformClick()
-        Assert.Equal("", lSeite.mTextBox.Text)
+        Assert.Equal({"X=150.5", "Y=0.000", "Z=510.000"}, lList.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Skip(4).Take(3).Select(Function(x) x.Text))
     End Sub
 
 End Class

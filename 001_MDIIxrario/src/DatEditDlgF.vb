@@ -17,7 +17,7 @@ Public Class DatEditDlgF
         ' Axis values are required, extra axes and groups may stay empty.
         For Each tb As TextBox In {tbXJ1, tbYJ2, tbZJ3, tbWJ4, tbPJ5, tbRJ6, tbE1, tbE2, tbE3, tbG2J1, tbG3J1, tbG4J1, tbG5J1}
             Try
-                If tb.Text.Trim <> "" OrElse tb.Name.Contains("J") Then parseDouble(tb.Text)
+                If tb.Text.Trim <> "" OrElse tb.Name Like "tb?J?" Then parseDouble(tb.Text)
             Catch ex As Exception
                 MsgBox("Ungültiger Zahlenwert für " & tb.Name.Substring(2))
                 Return
