@@ -196,4 +196,34 @@ Public Class EditTests
         Assert.Equal({"X 10", "X 12", "X 11"}, {0, 1, 2}.Select(Function(p) lBox.mDatFile.getCoordSrcUnitOfPoint(p).mStartLine.Split("{,".ToCharArray)(1)))
     End Sub
 
+    ''' <summary>
+    ''' Ändern… on a USER row inserted under the PTP of a VKRC 8.1 and a VKRC 5 archive opens
+    ''' vw_user_spsDialog with the row's subgroup and P1; the new P1 goes into the row, its fold and the VW_USER call.
+    ''' </summary>
+    <Fact>
+    Public Sub UserZeileAendern()
+        Dim lGezeigt As String = ""
+        Antworten("vw_user_spsDialog") = Sub(f)
+                                             lGezeigt = f.Controls.Find("coUnterGruppe", True)(0).Text & " " & f.Controls.Find("coP1", True)(0).Text
+                                             f.Controls.Find("coP1", True)(0).Text = "5"
+                                             CType(f.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                                         End Sub
+        For Each v As String In {"8.1", "5.5"}
+            Dim lMain As MainFormExt = PointTests.vkrcArchiv(v)
+            Assert.True(lMain.mActiveMainTabControl.addTab(Path.Combine(lMain.mUnzippedPath, "KRC/R1/Folgen/Folge1.src")))
+            Dim lBox As FolgeTextBox = CType(finde(lMain.mActiveMainTabControl.SelectedTab), FolgeTextBox)
+            markiere(lBox, 1, 0)
+            Assert.True(CType(lBox, EditorBase).insertSpsRow(SpsUnit.SpsTypes.userType))
+            markiere(lBox, 2, 0)
+            Assert.True(lBox.handleDoubleClick())
+            Assert.Equal("Auf 1", lGezeigt)
+            Assert.Contains("Greifer.Auf P1= 5 P2= 1", lBox.Lines(2))
+            Dim lMov As SrcUnit = lBox.mFolgeUnit.getMovSrcUnitAt(1)
+            Assert.Contains("Greifer.Auf P1= 5 P2= 1", lMov.mSrcUnits(0).mStartLine)
+            Assert.Contains("VW_USER(#USR_ADV,101,5,1,", String.Join("|", lMov.mSrcUnits(1).mSrcUnits.Cast(Of SrcUnit).Select(Function(u) u.mStartLine)))
+            Assert.Null(lBox.mErrClass)
+        Next
+        Antworten.Remove("vw_user_spsDialog")
+    End Sub
+
 End Class
