@@ -23,7 +23,7 @@ Public Class FanucAbbTests
         Return New MainFormExt(Hauptfenster().mSettings.mFont, ordner, "", "", "")
     End Function
 
-    Private Shared ReadOnly FanucGrund() As String = {
+    Friend Shared ReadOnly FanucGrund() As String = {
         "VERSION.DG", "$VERSION:   V8.30P/35 7DC3",
         "ARGNAME.DT", "[MAIN1]|NAME=""Greifer""|SUB1=""Zu""",
         "FOLGE1.LS", "/PROG  FOLGE1|/ATTR|COMMENT = ""Test"";|/MN|   1:  UFRAME_NUM=1 ;|   2:J P[1] 100% FINE    ;|/POS|P[1]{|   GP1:|	UF : 1, UT : 1,		CONFIG : 'N U T, 0, 0, 0',|	X =   100.000  mm,	Y =     0.000  mm,	Z =   500.000  mm,|	W =   180.000 deg,	P =     0.000 deg,	R =     0.000 deg|};|/END"}
