@@ -101,7 +101,8 @@ Public Class SaveExportTests
 
     ''' <summary>
     ''' Word export of a Fanuc archive (ExportFanuc) and of a VKRC archive through its machine data page
-    ''' (ExportIngoldstadt); the Word stand-in writes the document as text.
+    ''' (ExportIngoldstadt); the Word stand-in writes the document as text. With Folgen unticked in
+    ''' ExportDlg, File > WordExport (MainFormExt.Export) leaves the Folgen out.
     ''' </summary>
     <Fact>
     Public Sub WordExportFanucUndVkrc()
@@ -127,6 +128,16 @@ Public Class SaveExportTests
         Dim lText As String = File.ReadAllText(exportDatei).Replace(vbCr, "")
         Assert.Contains("Folge1 <Testfolge>" & vbLf & "Nr" & vbTab & "Zeile" & vbTab & "Punkt" & vbLf & "1" & vbTab & "DEF Folge1( )", lText)
         Assert.Contains("A1" & vbTab & vbTab & vbTab & "200", lText)
+        Antworten("ExportDlg") = Sub(f)
+                                     f.Controls.OfType(Of CheckBox).Single(Function(c) c.Text = "Folgen").Checked = False
+                                     f.AcceptButton.PerformClick()
+                                 End Sub
+        File.Delete(exportDatei)
+        Assert.True(lMain.Export())
+        Antworten.Remove("ExportDlg")
+        lText = File.ReadAllText(exportDatei).Replace(vbCr, "")
+        Assert.Contains("A1" & vbTab & vbTab & vbTab & "200", lText)
+        Assert.DoesNotContain("Folge1", lText)
     End Sub
 
     Private Shared Function menue(ByVal aName As String, Optional ByVal aItems As ToolStripItemCollection = Nothing) As ToolStripMenuItem
