@@ -199,7 +199,8 @@ Public Class SaveExportTests
 
     ''' <summary>
     ''' Print preview of the active editor counts 150 lines as 3 pages in its title; print goes through
-    ''' PrintDialog. Mono's printing refuses both without a printer (InvalidPrinterException).
+    ''' PrintDialog to the default printer (cups-pdf, see .ci/run), which writes the pages as a PDF
+    ''' into the PDF folder of the printing user.
     ''' </summary>
     <Fact>
     Public Sub DruckUndVorschau()
@@ -210,16 +211,26 @@ Public Class SaveExportTests
                                               lTitel = f.Text
                                               If Meldungen.Where(Function(m) m = f.GetType.Name).Count > 2 Then f.Close()
                                           End Sub
-        Meldungen.Clear()
         menue("PrintPreviewToolStripMenuItem").PerformClick()
+        Assert.Equal(String.Format(MDPrviewPages, 3), lTitel)
+        Dim lHome As String = File.ReadAllLines("/etc/passwd").Select(Function(l) l.Split(":"c)).First(Function(f) f(0) = Environment.UserName)(5)
+        Dim lPdfDir As String = Path.Combine(lHome, "PDF")
+        Dim lVorher As Date = Date.Now.AddSeconds(-1)
+        Meldungen.Clear()
         menue("PrintToolStripMenuItem").PerformClick()
-        Dim lDrucker As New Printing.PrinterSettings
-        If lDrucker.IsValid Then
-            Assert.Equal(String.Format(MDPrviewPages, 3), lTitel)
-        Else
-            Dim lFehler As String = New Printing.InvalidPrinterException(lDrucker).Message
-            Assert.Equal({lFehler, "Printing error:" & vbCrLf & lFehler}, Meldungen.Where(Function(m) m.Contains(lFehler)))
-        End If
+        Assert.Equal({"DialogForm"}, Meldungen)
+        Dim lPdf As FileInfo = Nothing
+        For i As Integer = 1 To 120
+            lPdf = If(Directory.Exists(lPdfDir), New DirectoryInfo(lPdfDir).GetFiles("*.pdf").FirstOrDefault(Function(f) f.LastWriteTime >= lVorher), Nothing)
+            If lPdf IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.NotNull(lPdf)
+        Threading.Thread.Sleep(1000)
+        Dim lText As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & lPdf.FullName & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim lLines As String() = lText.StandardOutput.ReadToEnd().Split({vbLf, vbFormFeed}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Contains("druck.txt", lLines(0))
+        Assert.Equal(Enumerable.Range(1, 10).Select(Function(i) CStr(i)), lLines.Skip(1).Take(10))
     End Sub
 
     ''' <summary>

@@ -673,6 +673,8 @@ uebergehen:
                     End With
                     mPages = 0
                     minitPrint = True
+                    ' Mono's preview leaves its own controller in the document; print to the printer.
+                    PrintDocument1.PrintController = New PrintControllerWithStatusDialog(New System.Drawing.Printing.StandardPrintController)
                     PrintDocument1.Print()
 
                 Catch ex As Exception
