@@ -47,8 +47,11 @@ Public Class SaveExportTests
         Dim lMain As MainFormExt = oeffne(lMdi, "zu.txt", "x")
         lMain.Activate()
         Assert.Equal(1, lMain.mActiveMainTabControl.TabPages.Count)
-        lMain.mActiveMainTabControl.closeTab()
+        ' The caret stands in the editor, as when the user closes the tab he works in.
+        lMain.getActiveBaseTabPage().mTextBox.Focus()
+        lMdi.Schliessen()
         Assert.Equal(0, lMain.mActiveMainTabControl.TabPages.Count)
+        Assert.Null(lMain.mActiveMainTabControl.SelectedTab)
     End Sub
 
     <Fact>

@@ -8,6 +8,10 @@ Public Class KrcTabPage
         ToolTipText = aFilename
 
         mTextBox = New KrcTextBox(aMainForm, aFilename)
+        ' The box has its window already (highlightAll in its constructor asks for its Handle). Mono
+        ' moves it onto the page on Controls.Add only if the page has its window by then; a tab added
+        ' behind others got that from drawLineNumbers, never moved the box, and showed no text.
+        CreateHandle()
         Controls.Add(mTextBox)
 
     End Sub

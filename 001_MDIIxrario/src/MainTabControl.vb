@@ -1088,6 +1088,9 @@ NoTab:
         ' A page without a text box is removed without a prompt, and one with a text box only when
         ' saveOrSaveAs returns True.
         If Not SelectedTab Is Nothing Then
+            ' The focus leaves the page first: else Mono's TabControl moves it while removing the
+            ' page and reads SelectedTab at the index of the removed last page, which throws.
+            Focus()
             If TypeOf SelectedTab Is BaseTabPage Then
                 If Not (TryCast(SelectedTab, BaseTabPage)).mTextBox Is Nothing Then
                     If (TryCast(SelectedTab, BaseTabPage)).mTextBox.saveOrSaveAs(BaseTextBox.saveTypes.closeSingle) Then

@@ -208,6 +208,9 @@ Public Class SchrittTextBox
 
 			SendMessage(Handle, WM_SETREDRAW, 0, New IntPtr(0))
 			Rtf = mRtf
+			' The caret starts at the beginning: Mono leaves it at the end, and UpdateView's restoring
+			' it scrolled the still narrow box sideways ("IRITT 1").
+			SelectionStart = 0
 			SendMessage(Handle, WM_SETREDRAW, 1, New IntPtr(0))
 			' The control's own undo history is dropped; undo and redo use the SrcUnit snapshots
 			' instead.
