@@ -93,6 +93,23 @@ Public Class EditTests
         Assert.Contains("SPSMAKRO1", lBox.Lines(2))
     End Sub
 
+    ''' <summary>
+    ''' Each block of the shipped SPS library (menu SPS-Bausteine) inserts all its rows under the PTP.
+    ''' </summary>
+    <Fact>
+    Public Sub SpsBausteineEinfuegen()
+        Dim lBox As FolgeTextBox = oeffneFolge()
+        Dim lSpsZeilen = Function() lBox.Lines.Count(Function(z) z.StartsWith(" ") AndAlso z.Trim.Length > 2)
+        Assert.NotEmpty(Hauptfenster().mSpsBausteine)
+        For Each lBaustein As SrcUnit In Hauptfenster().mSpsBausteine
+            Dim lZeilen As Integer = lSpsZeilen()
+            zeile(lBox, 2)
+            lBox.mMainForm.insertSpsBaust(lBaustein.mStartLine)
+            Assert.Equal(lZeilen + lBaustein.mSrcUnits.Count, lSpsZeilen())
+        Next
+        Assert.Null(lBox.mErrClass)
+    End Sub
+
     Private Shared Sub markiere(ByVal aBox As FolgeTextBox, ByVal aZeile As Integer, ByVal aLaenge As Integer)
         aBox.SelectionStart = aBox.GetFirstCharIndexFromLine(aZeile)
         aBox.SelectionLength = aLaenge
@@ -224,6 +241,36 @@ Public Class EditTests
             Assert.Null(lBox.mErrClass)
         Next
         Antworten.Remove("vw_user_spsDialog")
+    End Sub
+
+    ''' <summary>
+    ''' With a 10-parameter vw_user.ini (VKRC 8.3) the inserted USER row takes the ini's subgroup name;
+    ''' Ändern… opens vw_user_spsDialog83 on it and the chosen subgroup goes into the row, its fold and the VW_USER call.
+    ''' </summary>
+    <Fact>
+    Public Sub UserZeileAendern10()
+        Dim lGezeigt As String = ""
+        Antworten("vw_user_spsDialog83") = Sub(f)
+                                               Dim lUnterGruppe As ComboBox = f.Controls.OfType(Of ComboBox)()(1)
+                                               lGezeigt = lUnterGruppe.Text
+                                               lUnterGruppe.SelectedIndex = 1
+                                               f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                                           End Sub
+        Dim lMain As MainFormExt = PointTests.vkrcArchiv("8.3", 10)
+        Assert.True(lMain.mActiveMainTabControl.addTab(Path.Combine(lMain.mUnzippedPath, "KRC/R1/Folgen/Folge1.src")))
+        Dim lBox As FolgeTextBox = CType(finde(lMain.mActiveMainTabControl.SelectedTab), FolgeTextBox)
+        markiere(lBox, 1, 0)
+        Assert.True(CType(lBox, EditorBase).insertSpsRow(SpsUnit.SpsTypes.userType))
+        Assert.Contains("Greifer.Auf CN=101 P1=1", lBox.Lines(2))
+        markiere(lBox, 2, 0)
+        Assert.True(lBox.handleDoubleClick())
+        Antworten.Remove("vw_user_spsDialog83")
+        Assert.Equal("Auf", lGezeigt)
+        Assert.Contains("Greifer.Zu CN=102 P1=0", lBox.Lines(2))
+        Dim lMov As SrcUnit = lBox.mFolgeUnit.getMovSrcUnitAt(1)
+        Assert.Contains("%P 2:Greifer.Zu CN=102 P1=0", lMov.mSrcUnits(0).mStartLine)
+        Assert.Contains("VW_USER(#USR_ADV,102,0,0,0,0,0,0,0,0,0,TRUE)", String.Join("|", lMov.mSrcUnits(1).mSrcUnits.Cast(Of SrcUnit).Select(Function(u) u.mStartLine)))
+        Assert.Null(lBox.mErrClass)
     End Sub
 
 End Class

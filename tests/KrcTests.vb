@@ -86,9 +86,21 @@ Public Class KrcTests
                                  End Sub
         lBox.SelectionStart = lBox.GetFirstCharIndexFromLine(1)
         lBox.OnLineChanged()
-        GetType(FolgeTextBoxKrc).GetMethod("handleDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lBox, Nothing)
+        CType(Hauptfenster().MainMenuStrip.Items("EditMenu"), ToolStripMenuItem).DropDownItems("ÄndernToolStripMenuItem").PerformClick()
         Antworten.Remove("KrcLinDlg")
         Assert.Contains("KrcLinDlg", Meldungen)
         Assert.Contains("DECL LDAT LCPDAT2={VEL 1.0,ACC 50.0,", String.Join(vbLf, lBox.mDatFileKrc.mLines))
+    End Sub
+
+    ''' <summary>
+    ''' Speichern unter writes the program and its .dat under the new name, DEF and DEFDAT renamed.
+    ''' </summary>
+    <Fact>
+    Public Sub SpeichernUnter()
+        Dim lBox As FolgeTextBoxKrc = oeffneProgramm()
+        Dim lAlt As String = Path.Combine(lBox.mMainForm.mUnzippedPath, "KRC/R1/Program/Prog1")
+        Assert.True(lBox.SaveAs(lAlt.Replace("Prog1", "Prog2.src")))
+        Assert.Equal(File.ReadAllLines(lAlt & ".src").Select(Function(z) z.Replace("DEF Prog1", "DEF Prog2")), File.ReadAllLines(lAlt.Replace("Prog1", "Prog2.src")))
+        Assert.Equal(File.ReadAllLines(lAlt & ".dat").Select(Function(z) z.Replace("DEFDAT  PROG1", "DEFDAT  Prog2")), File.ReadAllLines(lAlt.Replace("Prog1", "Prog2.dat")))
     End Sub
 End Class

@@ -103,17 +103,18 @@ Public Class PointTests
     ''' <summary>
     ''' A VKRC archive (vw_user.ini, VW_USER, one Folge with a comment fold and P1, a MOVE8 PTP from 8 on) opened as MDIParent1.openFile opens it.
     ''' </summary>
-    Friend Shared Function vkrcArchiv(Optional ByVal aVersion As String = "5.5") As MainFormExt
+    Friend Shared Function vkrcArchiv(Optional ByVal aVersion As String = "5.5", Optional ByVal aUserParas As Integer = 7) As MainFormExt
         Dim lOrdner As String = Path.Combine(Path.GetTempPath, "pointtests" & Guid.NewGuid.ToString("N"))
         Dim v As String = "&PARAM TPVW_VERSION = " & aVersion & vbLf
-        For Each lDatei As String() In {({"KRC/R1/System/vw.src", "DEF VW( )"}), ({"KRC/R1/VW_User/vw_user.src", "DEF VW_USER(P1:IN,P2:IN,P3:IN,P4:IN,P5:IN,P6:IN,P7:IN,P8:IN,P9:IN)"}),
+        For Each lDatei As String() In {({"KRC/R1/System/vw.src", "DEF VW( )"}), ({"KRC/R1/VW_User/vw_user.src", "DEF VW_USER(" & String.Join(",", Enumerable.Range(1, aUserParas + 2).Select(Function(i) "P" & i & ":IN")) & ")"}),
                 ({"KRC/R1/Folgen/Folge1.src", "DEF Folge1( )" & vbLf & ";FOLD ;%{H}" & vbLf & ";ENDFOLD" & vbLf & ";FOLD ;%{H}" & vbLf & "SWITCH VW_SPS" & vbLf & "CASE 1" & vbLf & ";FOLD SPS_TRIG1{H}" & vbLf & ";ENDFOLD" & vbLf & "ENDSWITCH" & vbLf & ";ENDFOLD" & vbLf &
                   ";FOLD -- Kleben Naht 3 -- ;%{PSE}%MKUKATPVW,%CVW_COM,%VCOMMENT,%P 1:Comment:, 2:Kleben Naht 3" & vbLf & ";ENDFOLD" & vbLf & If(aVersion.StartsWith("8"), EditTests.ptp(0).Replace(" Wzg=1", " RobWzg=1 Base=0").Replace("%CMOVE,", "%CMOVE8,").Replace("11: Wzg=, 12:1, 13: SPSTrig=, 14:0, 15:[1/100s], 16: , 17:0, 18:-1, 19:1", "11: RobWzg=, 12:1, 13: Base=, 14:0, 15: SPSTrig=, 16:0, 17:[1/100s], 18: , 19:0, 20:-1, 21:1"), EditTests.ptp(0))})}
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(lOrdner, lDatei(0))))
             File.WriteAllText(Path.Combine(lOrdner, lDatei(0)), v & lDatei(1) & vbLf & "END" & vbLf)
         Next
         Directory.CreateDirectory(Path.Combine(lOrdner, "C/KRC/Roboter/Init"))
-        File.WriteAllText(Path.Combine(lOrdner, "C/KRC/Roboter/Init/vw_user.ini"), "TITEL=Greifer" & vbLf & "[UNTERGRUPPE1]" & vbLf & "NAME=Auf" & vbLf & "[P1]" & vbLf & "[P2]" & vbLf & "[P3]" & vbLf & "[P4]" & vbLf & "[P5]" & vbLf & "[P6]" & vbLf & "[P7]" & vbLf)
+        Dim lParas As String = String.Concat(Enumerable.Range(1, aUserParas).Select(Function(i) "[P" & i & "]" & vbLf))
+        File.WriteAllText(Path.Combine(lOrdner, "C/KRC/Roboter/Init/vw_user.ini"), "TITEL=Greifer" & vbLf & "[UNTERGRUPPE1]" & vbLf & "NAME=Auf" & vbLf & lParas & "[UNTERGRUPPE2]" & vbLf & "NAME=Zu" & vbLf & lParas)
         File.WriteAllText(Path.Combine(lOrdner, "KRC/R1/Folgen/Folge1.dat"), v & "DEFDAT Folge1" & vbLf & "INT VW_MAX_SPS = 1" & vbLf & EditTests.dat(0) & "ENDDAT" & vbLf)
         For Each lChild As Form In Hauptfenster().MdiChildren
             lChild.Close()

@@ -101,18 +101,20 @@ Public Class SaveExportTests
 
     ''' <summary>
     ''' Word export of a Fanuc archive (ExportFanuc) and of a VKRC archive through its machine data page
-    ''' (ExportIngoldstadt); the Word stand-in writes the document as text. With Folgen unticked in
+    ''' (ExportIngoldstadt); the Word stand-in writes the document as text. The Fanuc Makros follow
+    ''' their own tick box (bit 8), with the Ups unticked. With Folgen unticked in
     ''' ExportDlg, File > WordExport (MainFormExt.Export) leaves the Folgen out.
     ''' </summary>
     <Fact>
     Public Sub WordExportFanucUndVkrc()
-        Dim lMain As MainFormExt = archiv("FOLGE1.LS", "/PROG  FOLGE1|/ATTR|COMMENT = ""Test"";|/MN|   1:  UFRAME_NUM=1 ;|/POS|/END",
+        Dim lMain As MainFormExt = archiv("FOLGE1.LS", "/PROG  FOLGE1|/ATTR|COMMENT = ""Test"";|/MN|   1:  UFRAME_NUM=1 ;|/POS|/END", "MAKRO1.LS", "/PROG  MAKRO1|/ATTR|COMMENT = ""Auf"";|/MN|/POS|/END",
             "VERSION.DG", "$VERSION:   V8.30P/35 7DC3", "ARGNAME.DT", "[MAIN1]|NAME=""Greifer""", "SYSTEM.VA", "", "SYMOTN.VA", "$SCR_GRP[1].$NUM_AXES = 6|$SCR.$NUM_GROUP = 1|$PARAM_GROUP[1].$LOWERLIMS|" & String.Join("|", Enumerable.Repeat(" [1] = -170", 9)) &
                 "|$PARAM_GROUP[1].$UPPERLIMS|" & String.Join("|", Enumerable.Repeat(" [1] = 170", 9)) & "|$MRR_GRP[1].$ARMLOAD  ARRAY[3] OF REAL| [1] = 25.0|$PLST_GRP1 ARRAY[0]",
             "SYSMAST.VA", "  Field: $DMR_GRP[1].$MASTER_DONE  Access: RW: BOOLEAN = TRUE")
-        Hauptfenster().mSettings.ExportTeile = 1 Or 4 Or 16 Or 32
+        Hauptfenster().mSettings.ExportTeile = 1 Or 4 Or 8 Or 16 Or 32
         Call New ExportFanuc(lMain).Export()
         Assert.Contains("FOLGE1 <Test>" & vbLf & "Nr" & vbTab & "Zeile" & vbLf & "1" & vbTab & "UFRAME_NUM=1", File.ReadAllText(exportDatei).Replace(vbCr, ""))
+        Assert.Contains("Makros" & vbLf & "MAKRO1 <Auf>", File.ReadAllText(exportDatei).Replace(vbCr, ""))
         Dim v As String = "&PARAM TPVW_VERSION = 8.3"
         Dim lMoment As String = v & String.Concat(Enumerable.Range(1, 6).Select(Function(i) "|$TORQMON_DEF[" & i & "]=200"))
         lMain = archiv("KRC\R1\System\vw.src", v & "|DEF VW( )|END",

@@ -170,7 +170,7 @@ Partial Public Class ExportFanuc
             oDoc.Bookmarks.Item("\endofdoc").Range.InsertParagraphAfter()
 
             Try
-                ' ExportTeile is a bit set: 1 = Folgen, 2 = Ups and Makros, 4 = Langtexte, 16 =
+                ' ExportTeile is a bit set: 1 = Folgen, 2 = Ups, 4 = Langtexte, 8 = Makros, 16 =
                 ' machine data.
                 If (mMDIParent.mSettings.ExportTeile And 1) <> 0 Then
                     mProgressDlg.Label1.Text = "Folgen werden exportiert"
@@ -198,7 +198,7 @@ Partial Public Class ExportFanuc
             End Try
 
             Try
-                If (mMDIParent.mSettings.ExportTeile And 2) <> 0 Then
+                If (mMDIParent.mSettings.ExportTeile And 8) <> 0 Then
                     mProgressDlg.Label1.Text = "Makros werden exportiert"
                     mProgressDlg.Update()
                     printMakros(oDoc)

@@ -320,12 +320,28 @@ Public Class FolgeTextBoxKrc
         Next
     End Sub
 
+    ''' <summary>
+    ''' Writes a copy of the program with DEF renamed to aFilename and its dat lines with DEFDAT
+    ''' renamed to the .dat beside it; the open units keep their name.
+    ''' </summary>
     Public Overrides Function SaveAs(ByVal aFilename As String) As Boolean
         Dim newDefName = Path.GetFileNameWithoutExtension(aFilename)
-
-
-        Return False
-
+        Dim lSrcUnit As SrcUnitKrc = CType(mSrcUnit.copySrcUnit(), SrcUnitKrc)
+        setNewDefName(lSrcUnit, aFilename)
+        Dim lLines As New List(Of String)
+        For Each lUnit As SrcUnitKrc In lSrcUnit.mSrcUnits
+            lLines.AddRange(lUnit.GetLines().Cast(Of String))
+        Next
+        File.WriteAllLines(aFilename, lLines, Encoding.Default)
+        Dim lDatLines As List(Of String) = mDatFileKrc.copyLines()
+        For i As Integer = 0 To lDatLines.Count - 1
+            If lDatLines(i).Trim.StartsWith("DEFDAT ") Then
+                lDatLines(i) = lDatLines(i).Replace(lDatLines(i).Split(" ".ToCharArray, StringSplitOptions.RemoveEmptyEntries)(1), newDefName)
+                Exit For
+            End If
+        Next
+        File.WriteAllLines(Path.ChangeExtension(aFilename, ".dat"), lDatLines, Encoding.Default)
+        Return True
     End Function
 
     Public Function updateRow(ByVal aRow As String, ByVal aRowNum As Integer) As Boolean
@@ -821,7 +837,7 @@ Public Class FolgeTextBoxKrc
         Return True
     End Function
 
-    Private Function handleDoubleClick() As Boolean
+    Function handleDoubleClick() As Boolean
         If mFolgeUnit Is Nothing Then Return True
         If mCurrentRow <> -1 Then
             Try

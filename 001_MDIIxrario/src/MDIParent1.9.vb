@@ -171,11 +171,13 @@ Partial Public Class MDIParent1
     End Sub
 
     ''' <summary>
-    ''' As the editors' context item "Ändern…": the editors that expose handleDoubleClick.
+    ''' As the editors' context item "Ändern…": the editors that expose handleDoubleClick. The KRC
+    ''' editor is no EditorBase and is taken as insertKrcUnit takes it.
     ''' </summary>
     Private Sub ÄndernToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ÄndernToolStripMenuItem.Click
         Dim lEditor As Object = getActiveEditorBase()
-        If TypeOf lEditor Is FolgeTextBox OrElse TypeOf lEditor Is FolgeTextBoxF OrElse TypeOf lEditor Is MakroTextBox Then
+        If lEditor Is Nothing Then lEditor = getActiveKrcTextBox()
+        If TypeOf lEditor Is FolgeTextBox OrElse TypeOf lEditor Is FolgeTextBoxF OrElse TypeOf lEditor Is MakroTextBox OrElse TypeOf lEditor Is FolgeTextBoxKrc Then
             lEditor.handleDoubleClick()
         End If
     End Sub

@@ -153,4 +153,59 @@ Public Class FolgeTextBox8
     Public Sub New(ByVal aMainForm As MainFormExt, ByVal aPath As String)
         MyBase.New(aMainForm, aPath)
     End Sub
+
+    ''' <summary>
+    ''' With the 10-parameter vw_user.ini (mUserParas 10, from which the default USER row is made)
+    ''' a USER row takes mUserIniFile10 and UserSpsUnit83; with 7 parameters the base's.
+    ''' </summary>
+    Public Overrides Sub handleUserType(ByVal aSpsSrcUnit As SrcUnit, ByVal aLine As String)
+        If mMainForm.mUserParas <> 10 Then
+            MyBase.handleUserType(aSpsSrcUnit, aLine)
+            Return
+        End If
+        If mMainForm.mIoSettings.mUserIniFile10 Is Nothing Then Throw New Exception(FTBNoUserini)
+        aSpsSrcUnit.mStartLine = aLine
+        Dim lUserSps As New UserSpsUnit83(aSpsSrcUnit, mMainForm, mSrcUnit.mArchivType, SpsUnit.SpsTypes.UserPara_10)
+        lUserSps.createStartLine()
+        lUserSps.createUserTrigLines(lUserSps.createParaLine)
+    End Sub
+
+    ''' <summary>
+    ''' As handleUserType: with 10 parameters vw_user_spsDialog83 on mUserIniFile10. A row that
+    ''' cannot be parsed shows a message and is left unchanged.
+    ''' </summary>
+    Public Overrides Function userSpsDialog(ByVal movIndex As Integer) As Boolean
+        If mMainForm.mUserParas <> 10 Then Return MyBase.userSpsDialog(movIndex)
+        If mMainForm.mIoSettings.mUserIniFile10 Is Nothing Then
+            If MsgBox(FTBNoUserEdit1 & vbNewLine & FTBNoUserEdit2, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                mMainForm.selectUserIniFile10()
+            End If
+            Return False
+        End If
+        Dim lUserSpsUnit As UserSpsUnit83 = Nothing
+        Try
+            lUserSpsUnit = New UserSpsUnit83(Me.Lines(mCurrentRow), mMainForm, mSrcUnit.mArchivType, SpsUnit.SpsTypes.UserPara_10)
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Return False
+        End Try
+        Dim lDlg As New vw_user_spsDialog83(mMainForm.mIoSettings.mUserIniFile10, lUserSpsUnit)
+        If lDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+            MDIParent1.mIsCommitting = True
+            mErrClass = Nothing
+            Me.setDirtyFlag()
+            Me.SaveUndo()
+            lUserSpsUnit.createStartLine()
+            Me.replaceLine(mCurrentRow, lUserSpsUnit.getShortSpsRow)
+            Me.mLines = Me.getLines()
+            Dim lRowNum As Integer = mCurrentRow
+            If updateMovSection(mCurrentRow) Then
+                updateParaBlocks()
+                UpdateView()
+            End If
+            Me.SelectionStart = Me.GetFirstCharIndexFromLine(lRowNum)
+            MDIParent1.mIsCommitting = False
+        End If
+        Return True
+    End Function
 End Class
