@@ -26,8 +26,8 @@ Public MustInherit Class BaseProjectTree
         mMainForm = aMainForm
         Me.Font = mMainForm.mFont
         ' mZipname is the last segment of mUnzippedPath. For example, "C:\arch\robot1" gives
-        ' "robot1". A path without a backslash gives the whole string.
-        Dim ende As Integer = mMainForm.mUnzippedPath.LastIndexOf("\")
+        ' "robot1". A path without a separator gives the whole string.
+        Dim ende As Integer = Math.Max(mMainForm.mUnzippedPath.LastIndexOf("\"), mMainForm.mUnzippedPath.LastIndexOf("/"))
         mZipname = mMainForm.mUnzippedPath.Substring(ende + 1)
         ''Kontextmenü zusammenbauen
         tsOeffnen.Text = PTOpen

@@ -3238,7 +3238,7 @@ Public Class FolgeTextBox
         End If
         lPunktExportDlg.TbTextPart.Text = MDIParent1.mSettings.ExportKommentarTeil
         ' The default robot name is the last segment of the unzipped path.
-        lPunktExportDlg.TbRobName.Text = mMainForm.mUnzippedPath.Substring(mMainForm.mUnzippedPath.LastIndexOf("\") + 1)
+        lPunktExportDlg.TbRobName.Text = IO.Path.GetFileName(mMainForm.mUnzippedPath)
 
         If lPunktExportDlg.ShowDialog() = DialogResult.OK Then
             If lPunktExportDlg.RbPunkt.Checked Then

@@ -196,9 +196,8 @@ Partial Public Class MDIParent1
             openFileDialog1.Filter = "Archive (*.zip)|*.zip|Alle Dateien (*.*)|*.*"
 
             If openFileDialog1.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
-                ' Keeps only the folder part, up to the last "\", so the next zip dialog starts
-                ' there.
-                mSettings.LastZipFolder = openFileDialog1.FileName.Substring(0, openFileDialog1.FileName.LastIndexOf("\"))
+                ' Keeps only the folder part, so the next zip dialog starts there.
+                mSettings.LastZipFolder = Path.GetDirectoryName(openFileDialog1.FileName)
                 Dim aFileName As String = openFileDialog1.FileName
                 OpenZip(aFileName)
 

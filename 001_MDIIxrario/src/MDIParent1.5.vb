@@ -541,9 +541,9 @@ uebergehen:
         Kopf2 = ""
 
         aFilename = mPrintingTextBox.mFilename
-        ' With no backslash in the file name, LastIndexOf returns -1 and Substring(0) keeps the
-        ' whole name.
-        aletzerBackslash = aFilename.LastIndexOf("\")
+        ' With no separator in the file name, the index is -1 and Substring(0) keeps the whole
+        ' name.
+        aletzerBackslash = Math.Max(aFilename.LastIndexOf("\"), aFilename.LastIndexOf("/"))
         Long_Name = aFilename.Substring(aletzerBackslash + 1)
 
         ' If the active child has a ProjectTree, the header names its zip archive as well as the

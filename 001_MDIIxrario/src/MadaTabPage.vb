@@ -56,9 +56,8 @@ Public Class MadaTabPage
         lLabel.Location = New System.Drawing.Point(5, 20)
         lGroupBox.Controls.Add(lLabel)
         mTBRoboter = New MyTextBox
-        ' The robot name is the last path segment, so C:\Backups\R17 gives R17. With no backslash
-        ' LastIndexOf returns -1 and the whole string is used.
-        mTBRoboter.Text = unzippedFolder.Substring(unzippedFolder.LastIndexOf("\") + 1)
+        ' The robot name is the last path segment, so C:\Backups\R17 gives R17.
+        mTBRoboter.Text = IO.Path.GetFileName(unzippedFolder)
         mTBRoboter.Size = lSize
         mTBRoboter.Location = New System.Drawing.Point(70, 20)
         ' Header boxes are disabled, so they only display values.

@@ -2775,7 +2775,7 @@ Partial Public Class MainFormExt
         punkteDlg.TbUser.Text = Globals.mMDIParent.mSettings.ExportUser
         ' The robot name defaults to the last path segment of mUnzippedPath: "D:\Archive\R17"
         ' gives "R17".
-        punkteDlg.TbRobName.Text = Me.mUnzippedPath.Substring(Me.mUnzippedPath.LastIndexOf("\") + 1)
+        punkteDlg.TbRobName.Text = IO.Path.GetFileName(Me.mUnzippedPath)
         If punkteDlg.ShowDialog() = DialogResult.OK Then
             If punkteDlg.RbPunkt.Checked Then
                 Globals.mMDIParent.mSettings.ExportKomma = False

@@ -448,7 +448,7 @@ Public Class ProjectTree
 
         destPath = aFilename
         Dim newFileName As String = ""
-        Dim numberIndex As Integer = destPath.LastIndexOf("\") + 1
+        Dim numberIndex As Integer = Math.Max(destPath.LastIndexOf("\"), destPath.LastIndexOf("/")) + 1
         For i = numberIndex To destPath.Length - 1
             If Ziffern.Contains(CChar(destPath(i))) Then
                 Exit For
@@ -525,7 +525,7 @@ Public Class ProjectTree
         Dim defNr As String = ""
         Dim result As Integer = 0
 
-        Dim numberIndex As Integer = aFilename.LastIndexOf("\") + 1
+        Dim numberIndex As Integer = Math.Max(aFilename.LastIndexOf("\"), aFilename.LastIndexOf("/")) + 1
         For i = numberIndex To aFilename.Length - 1
             If Ziffern.Contains(CChar(aFilename(i))) Then
                 Exit For
