@@ -96,6 +96,20 @@ Public Class SearchTests
         CType(lDlg, Form).Close()
     End Sub
 
+    ''' <summary>
+    ''' A search hit opens its file under KRC/R1/Folgen as the archive spells it.
+    ''' </summary>
+    <Fact>
+    Public Sub SuchtrefferOeffnetDateiUnterKrc()
+        Dim lMain As MainFormExt = oeffnen(sVkrc)
+        Dim lDlg As Object = suche(lMain, "Testfolge")
+        CType(feld(lDlg, "ListView1"), ListView).Items(0).Selected = True
+        CType(feld(lDlg, "BtZeigen"), Button).PerformClick()
+        CType(lDlg, Form).Close()
+        Assert.True(Meldungen.Count = 0, String.Join(" || ", Meldungen))
+        Assert.Equal(Path.Combine(sVkrc, "KRC/R1/Folgen/folge1.src"), CType(lMain.mActiveMainTabControl.SelectedTab, BaseTabPage).mFileName)
+    End Sub
+
     <Fact>
     Public Sub ErsetzenUndAlleErsetzen()
         File.WriteAllLines(Path.Combine(sVkrc, "notiz.txt"), {"alt eins", "alt zwei", "alt drei"})

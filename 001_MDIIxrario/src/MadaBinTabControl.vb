@@ -37,8 +37,8 @@ Public Class MadaBinPropertyClass
         ' If "\KRC\" is missing or starts the string, nothing is loaded and both lists stay empty.
         If foundPosition > 0 Then
             ' Keeps the path through the first "\KRC\" and appends the system path, e.g.
-            ' "C:\a\KRC\Steu\MADA\$custom.dat" becomes "C:\a\KRC\r1\system\$config.dat".
-            Dim neuePosition As String = acustomdat.Substring(0, foundPosition + 5) & "r1\system\$config.dat"
+            ' "C:\a\KRC\Steu\MADA\$custom.dat" becomes "C:\a\KRC\R1\System\$config.dat".
+            Dim neuePosition As String = acustomdat.Substring(0, foundPosition + 5) & "R1\System\$config.dat"
             ' Below 65 the B_FBIT/B_LEN/B_PAR arrays of $config.dat are read; otherwise the
             ' $BIN_IN/$BIN_OUT declarations of the given file.
             If Globals.getArchivType(neuePosition) < 65 Then

@@ -65,7 +65,7 @@ Public Class ProfibusProperties
 
         Dim result As String = "Netzwerk Archivpfad nicht gefunden"
 
-        Dim fileName As String = Path.Combine(mUnzippedPath, "c\krc\roboter\rdc\RobotData.xml")
+        Dim fileName As String = Path.Combine(mUnzippedPath, "C\KRC\Roboter\Rdc\RobotData.xml")
 
         Dim reader As New XmlTextReader(fileName)
 
@@ -82,7 +82,7 @@ Public Class ProfibusProperties
     End Function
     Private Function getSafetyInfoCrc() As String
         Dim result As String = "Crc nicht gefunden"
-        Dim fileName As String = Path.Combine(mUnzippedPath, "c\krc\roboter\config\user\common\sctlcrc.xml")
+        Dim fileName As String = Path.Combine(mUnzippedPath, "C\KRC\Roboter\Config\User\Common\sctlcrc.xml")
         Dim reader As New XmlTextReader(fileName)
         If xmlSetElement(reader, "SafetyInfo") _
             AndAlso reader.MoveToAttribute("ParameterCrc") Then

@@ -118,8 +118,8 @@ Public Class ProgSuchDlg
         Item.Text = aFile.Name
         Item.SubItems.Add(mBlock)
         Item.SubItems.Add(aLine.Trim())
-        ' The path is stored lowercased, and renumListItems groups hits by this value.
-        Item.SubItems.Add(aFile.FullName.ToLower())
+        ' renumListItems groups hits by this path.
+        Item.SubItems.Add(aFile.FullName)
         Item.SubItems.Add(counter)
         Item.SubItems.Add(aWort)
 

@@ -63,7 +63,7 @@ Public Class SearchClass
     End Function
     Private Function searchHere() As Boolean
         mWortListe.Clear()
-        Dim ThisFilename As String = mTextBox.mFilename.ToLower
+        Dim ThisFilename As String = mTextBox.mFilename
         Dim lines As String() = mTextBox.Lines
         ' Runs backwards so the nearest declaration above the current line wins. Only when none is
         ' found is the whole file searched for "def" plus the name.
@@ -144,7 +144,7 @@ Public Class SearchClass
             For Each mFile As FileInfo In mFiles
                 ' Counts restart for each file.
                 mWortListe.Clear()
-                If selectSearchMethod(mFile.FullName.ToLower) Then
+                If selectSearchMethod(mFile.FullName) Then
                     Return True
                 End If
             Next
