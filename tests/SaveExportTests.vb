@@ -121,8 +121,8 @@ Public Class SaveExportTests
             "KRC\R1\Folgen\Folge1.src", "&COMMENT Testfolge|" & v & "|DEF Folge1( )|;FOLD ;%{H}|;ENDFOLD|;FOLD ;%{H}|SWITCH VW_SPS|CASE 1|;FOLD SPS_TRIG1{H}|;ENDFOLD|ENDSWITCH|;ENDFOLD|END",
             "KRC\R1\Folgen\Folge1.dat", v & "|DEFDAT Folge1|INT VW_MAX_SPS = 1|ENDDAT", "KRC\R1\Folgen\cell.src", v & "|LOOP|Folge1()",
             "KRC\R1\MADA\$machine.dat", v, "KRC\R1\System\$config.dat", v & "|DEF_ZANGE[1]={TYP 1}|DEF_IBSZANGE[1]={SEGMENT 1}",
-            "KRC\STEU\Mada\$custom.dat", lMoment, "KRC\Steu\MADA\$custom.dat", lMoment, "KRC\R1\MADA\$robcor.dat", v,
-            "KRC\STEU\Mada\$machine.dat", v, "KRC\STEU\Mada\$option.dat", v, "am.ini", "")
+            "KRC\Steu\MADA\$custom.dat", lMoment, "KRC\R1\MADA\$robcor.dat", v,
+            "KRC\Steu\MADA\$machine.dat", v, "KRC\Steu\MADA\$option.dat", v, "am.ini", "")
         lMain.mActiveMainTabControl.AddMadaTab(lMain.mUnzippedPath)
         Call CType(lMain.mActiveMainTabControl.SelectedTab, MadaTabPage).Export()
         Dim lText As String = File.ReadAllText(exportDatei).Replace(vbCr, "")

@@ -1967,7 +1967,7 @@ Public Class AllScanner
                 End If
             Next
 
-            Dim di2 As New IO.DirectoryInfo(mMainForm.mUnzippedPath & "\KRC\R1\Ups")
+            Dim di2 As New IO.DirectoryInfo(mMainForm.mUnzippedPath & "\KRC\R1\UPs")
             Dim fi2 As IO.FileInfo
             For Each fi2 In di2.GetFiles
                 If fi2.FullName.ToLower.EndsWith(".src") Then

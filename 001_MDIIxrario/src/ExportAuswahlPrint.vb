@@ -91,7 +91,7 @@ Partial Public Class ExportAuswahl
 
     Public Function printUps(ByVal aDoc As Word.Document) As Boolean
         printHeading(aDoc, "Ups", 1)
-        Return printAllProgsOfFolder(aDoc, Path.Combine(mMainForm.mUnzippedPath, "KRC\R1\Ups"))
+        Return printAllProgsOfFolder(aDoc, Path.Combine(mMainForm.mUnzippedPath, "KRC\R1\UPs"))
     End Function
 
     Public Function printMakros(ByVal aDoc As Word.Document) As Boolean

@@ -320,7 +320,7 @@ Public Class LangTexteTree
     End Sub
 
     Public Sub loadUpTexte()
-        loadProgTexte(IoTypes.up, "up", ".src", Path.Combine(mMainForm.mUnzippedPath, "KRC\R1\Ups"))
+        loadProgTexte(IoTypes.up, "up", ".src", Path.Combine(mMainForm.mUnzippedPath, "KRC\R1\UPs"))
     End Sub
 
     Public Sub loadMakroTexte5()

@@ -1894,7 +1894,7 @@ Partial Public Class MainFormExt
     End Sub
     ''' <summary>
     ''' Returns the number that directly follows aLimitString on the first line of
-    ''' KRC\STEU\Mada\$custom.dat starting with it (after trimming). With the prefix "INT
+    ''' KRC\Steu\MADA\$custom.dat starting with it (after trimming). With the prefix "INT
     ''' $COUNT_I[", the line "INT $COUNT_I[128]" gives 128. No digits, no such line, or a read error
     ''' return the default 64; a read error also shows a message.
     ''' </summary>
@@ -1902,7 +1902,7 @@ Partial Public Class MainFormExt
         Dim numbers As String = "0123456789"
         Dim aCount As Integer = 64
         Dim number As String = ""
-        Dim aFilename As String = Path.Combine(Me.mUnzippedPath, "KRC\STEU\Mada\$custom.dat")
+        Dim aFilename As String = Path.Combine(Me.mUnzippedPath, "KRC\Steu\MADA\$custom.dat")
         Dim fs As FileStream = Nothing
         Dim sr As StreamReader = Nothing
         Try
@@ -1941,7 +1941,7 @@ Partial Public Class MainFormExt
     ''' </summary>
     Private Function readIoSize() As Integer
         Dim aCount As Integer = 4096
-        Dim aFilename As String = Path.Combine(Me.mUnzippedPath, "KRC\STEU\Mada\$option.dat")
+        Dim aFilename As String = Path.Combine(Me.mUnzippedPath, "KRC\Steu\MADA\$option.dat")
         Try
             Dim aFs As FileStream = New FileStream(aFilename, FileMode.Open, FileAccess.Read)
             Dim aSr As StreamReader = New StreamReader(aFs)
@@ -2607,7 +2607,7 @@ Partial Public Class MainFormExt
         'shows all Folgen for a given archiv: alle vorhandenen tabs show
         Dim aFolgen As String = "\KRC\R1\"
         Dim aFolder As String = Me.mUnzippedPath & aFolgen
-        Dim aSubPath As String = Path.Combine(aFolder, "folgen")
+        Dim aSubPath As String = Path.Combine(aFolder, "Folgen")
         Dim aDirInfo As New DirectoryInfo(aSubPath)
         If aDirInfo.Attributes <> -1 Then
             Dim aFiles() As FileInfo
@@ -2623,7 +2623,7 @@ Partial Public Class MainFormExt
                 End If
             Next
         End If
-        aSubPath = Path.Combine(aFolder, "ups")
+        aSubPath = Path.Combine(aFolder, "UPs")
         aDirInfo = New DirectoryInfo(aSubPath)
         If aDirInfo.Attributes <> -1 Then
             Dim aFiles() As FileInfo

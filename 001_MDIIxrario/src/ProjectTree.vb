@@ -248,7 +248,7 @@ Public Class ProjectTree
         Dim unzippedPath As String = mMainForm.mUnzippedPath
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\Folgen")
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\Makros")
-        checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\Ups")
+        checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\UPs")
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\VW_User")
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\System")
         Return True
@@ -310,7 +310,7 @@ Public Class ProjectTree
         Dim unzippedPath As String = mMainForm.mUnzippedPath
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\Folgen")
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\Makros")
-        setPathVersions(aVersion, unzippedPath & "\KRC\R1\Ups")
+        setPathVersions(aVersion, unzippedPath & "\KRC\R1\UPs")
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\VW_User")
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\System")
     End Sub
