@@ -41,23 +41,15 @@ Public Class SearchTests
         For Each lMada As String In {"KRC\R1\MADA\$machine.dat", "KRC\Steu\MADA\$custom.dat", "KRC\Steu\MADA\$option.dat", "KRC\Steu\MADA\$machine.dat"}
             datei(v, lMada, "DEFDAT X", "ENDDAT")
         Next
-        ' The program names these folders in two spellings (Windows does not tell them apart).
-        For Each lLink As String() In {({"KRC/STEU", "Steu"}), ({"KRC/Steu/Mada", "MADA"}), ({"KRC/r1", "R1"}), ({"KRC/R1/system", "System"})}
-            Process.Start("ln", "-s " & lLink(1) & " " & Path.Combine(v, lLink(0))).WaitForExit()
-        Next
     End Sub
 
     Shared Sub New()
         vkrcArchiv(sVkrc)
-        For Each lName As String In {"KRC\R1\System\$config.dat", "KRC\STEU\Mada\$custom.dat", "KRC\STEU\Mada\$option.dat", "KRC\R1\Program\prog1.src", "KRC\R1\Program\prog1.dat"}
+        For Each lName As String In {"KRC\R1\System\$config.dat", "KRC\Steu\MADA\$custom.dat", "KRC\Steu\MADA\$option.dat", "KRC\R1\Program\prog1.src", "KRC\R1\Program\prog1.dat"}
             datei(sKrc, lName, "DEFDAT X", "ENDDAT")
         Next
         datei(sKrc, "KRC\R1\Program\prog1.src", "DEF prog1( )", "zaehler = 1", "END")
         datei(sKrc, "KRC\R1\Program\prog1.dat", "DEFDAT prog1", "DECL INT zaehler = 0", "ENDDAT")
-        ' SearchClass lowercases the paths it reads: Windows finds them so, Linux through these links.
-        For Each lLink As String() In {({"krc", "KRC"}), ({"KRC/r1", "R1"}), ({"KRC/R1/program", "Program"})}
-            Process.Start("ln", "-s " & lLink(1) & " " & Path.Combine(sKrc, lLink(0))).WaitForExit()
-        Next
     End Sub
 
     Private Shared Function oeffnen(ByVal aPfad As String) As MainFormExt
