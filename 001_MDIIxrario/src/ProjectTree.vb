@@ -248,7 +248,7 @@ Public Class ProjectTree
         Dim unzippedPath As String = mMainForm.mUnzippedPath
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\Folgen")
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\Makros")
-        checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\Ups")
+        checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\UPs")
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\VW_User")
         checkPathVersions(searchVersion, unzippedPath & "\KRC\R1\System")
         Return True
@@ -310,7 +310,7 @@ Public Class ProjectTree
         Dim unzippedPath As String = mMainForm.mUnzippedPath
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\Folgen")
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\Makros")
-        setPathVersions(aVersion, unzippedPath & "\KRC\R1\Ups")
+        setPathVersions(aVersion, unzippedPath & "\KRC\R1\UPs")
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\VW_User")
         setPathVersions(aVersion, unzippedPath & "\KRC\R1\System")
     End Sub
@@ -448,7 +448,7 @@ Public Class ProjectTree
 
         destPath = aFilename
         Dim newFileName As String = ""
-        Dim numberIndex As Integer = destPath.LastIndexOf("\") + 1
+        Dim numberIndex As Integer = Math.Max(destPath.LastIndexOf("\"), destPath.LastIndexOf("/")) + 1
         For i = numberIndex To destPath.Length - 1
             If Ziffern.Contains(CChar(destPath(i))) Then
                 Exit For
@@ -525,7 +525,7 @@ Public Class ProjectTree
         Dim defNr As String = ""
         Dim result As Integer = 0
 
-        Dim numberIndex As Integer = aFilename.LastIndexOf("\") + 1
+        Dim numberIndex As Integer = Math.Max(aFilename.LastIndexOf("\"), aFilename.LastIndexOf("/")) + 1
         For i = numberIndex To aFilename.Length - 1
             If Ziffern.Contains(CChar(aFilename(i))) Then
                 Exit For
