@@ -1859,14 +1859,21 @@ Public Class DatFileKrc
     End Sub
     Public Sub SaveAsDatFile(ByVal aFileName As String)
         Dim datFilenameLong As String = ""
-        ' The whole path is lowered, and every ".src" in it is replaced, including in folder
-        ' names. "Prog.SRC" becomes "prog.dat". mdatFilenameLong is not changed, so save still
-        ' writes to the loaded path.
-        datFilenameLong = aFileName.ToLower.Replace(".src", ".dat")
+        ' The .dat beside aFileName, in the case it has: "Prog2.src" gives "Prog2.dat", whose
+        ' DEFDAT line takes the name Prog2. mdatFilenameLong is not changed, so save still writes
+        ' to the loaded path.
+        datFilenameLong = System.IO.Path.ChangeExtension(aFileName, ".dat")
+        Dim lNewName As String = System.IO.Path.GetFileNameWithoutExtension(aFileName)
+        Dim lRenamed As Boolean = False
         ' Encoding.Default is the system ANSI code page. The target file is overwritten.
         Dim sw As New System.IO.StreamWriter(datFilenameLong, False, System.Text.Encoding.Default)
         For Each aLine As String In mLines
-            sw.WriteLine(aLine)
+            If Not lRenamed AndAlso aLine.Trim.StartsWith("DEFDAT ") Then
+                lRenamed = True
+                sw.WriteLine(aLine.Replace(aLine.Split(" ".ToCharArray, StringSplitOptions.RemoveEmptyEntries)(1), lNewName))
+            Else
+                sw.WriteLine(aLine)
+            End If
         Next
         sw.Close()
     End Sub

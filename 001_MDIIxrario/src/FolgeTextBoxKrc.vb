@@ -333,14 +333,7 @@ Public Class FolgeTextBoxKrc
             lLines.AddRange(lUnit.GetLines().Cast(Of String))
         Next
         File.WriteAllLines(aFilename, lLines, Encoding.Default)
-        Dim lDatLines As List(Of String) = mDatFileKrc.copyLines()
-        For i As Integer = 0 To lDatLines.Count - 1
-            If lDatLines(i).Trim.StartsWith("DEFDAT ") Then
-                lDatLines(i) = lDatLines(i).Replace(lDatLines(i).Split(" ".ToCharArray, StringSplitOptions.RemoveEmptyEntries)(1), newDefName)
-                Exit For
-            End If
-        Next
-        File.WriteAllLines(Path.ChangeExtension(aFilename, ".dat"), lDatLines, Encoding.Default)
+        mDatFileKrc.SaveAsDatFile(aFilename)
         Return True
     End Function
 
