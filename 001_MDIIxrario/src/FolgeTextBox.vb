@@ -2234,26 +2234,34 @@ Public Class FolgeTextBox
 
         lDlg = New vw_user_spsDialog(mMainForm.mIoSettings.mUserIniFile7, lUserSpsUnit)
         If lDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
-            MDIParent1.mIsCommitting = True
-            mErrClass = Nothing
-            Me.setDirtyFlag()
-            Me.SaveUndo()
             lUserSpsUnit.mSpsParas = lDlg.mUserSpsUnit.mSpsParas
-            lUserSpsUnit.createStartLine()
-            Dim ltext = lUserSpsUnit.getShortSpsRow
-            Me.replaceLine(mCurrentRow, ltext)
-            Me.mLines = Me.getLines()
-            Dim lRowNum As Integer = mCurrentRow
-            If updateMovSection(mCurrentRow) Then
-                updateParaBlocks()
-                UpdateView()
-            End If
-            Me.SelectionStart = Me.GetFirstCharIndexFromLine(lRowNum)
-            MDIParent1.mIsCommitting = False
+            writeUserRow(lUserSpsUnit)
         End If
-        'mIsCommitting ignoriert clicks - wird eingeschaltet undzurueckgesetzt - stattdessen kann mman sonst disable setzen
         Return True
     End Function
+
+    ''' <summary>
+    ''' Puts the USER row of aUserSpsUnit in place of the current row, as one undo step, and
+    ''' compiles its move section.
+    ''' </summary>
+    Protected Sub writeUserRow(ByVal aUserSpsUnit As UserSpsUnit)
+        'mIsCommitting ignoriert clicks - wird eingeschaltet undzurueckgesetzt - stattdessen kann mman sonst disable setzen
+        MDIParent1.mIsCommitting = True
+        mErrClass = Nothing
+        Me.setDirtyFlag()
+        Me.SaveUndo()
+        aUserSpsUnit.createStartLine()
+        Dim ltext = aUserSpsUnit.getShortSpsRow
+        Me.replaceLine(mCurrentRow, ltext)
+        Me.mLines = Me.getLines()
+        Dim lRowNum As Integer = mCurrentRow
+        If updateMovSection(mCurrentRow) Then
+            updateParaBlocks()
+            UpdateView()
+        End If
+        Me.SelectionStart = Me.GetFirstCharIndexFromLine(lRowNum)
+        MDIParent1.mIsCommitting = False
+    End Sub
 
     ''' <summary>
     ''' Used when a movement's type changes. The old dat entries are removed and re-inserted at the

@@ -190,22 +190,7 @@ Public Class FolgeTextBox8
             Return False
         End Try
         Dim lDlg As New vw_user_spsDialog83(mMainForm.mIoSettings.mUserIniFile10, lUserSpsUnit)
-        If lDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
-            MDIParent1.mIsCommitting = True
-            mErrClass = Nothing
-            Me.setDirtyFlag()
-            Me.SaveUndo()
-            lUserSpsUnit.createStartLine()
-            Me.replaceLine(mCurrentRow, lUserSpsUnit.getShortSpsRow)
-            Me.mLines = Me.getLines()
-            Dim lRowNum As Integer = mCurrentRow
-            If updateMovSection(mCurrentRow) Then
-                updateParaBlocks()
-                UpdateView()
-            End If
-            Me.SelectionStart = Me.GetFirstCharIndexFromLine(lRowNum)
-            MDIParent1.mIsCommitting = False
-        End If
+        If lDlg.ShowDialog = Windows.Forms.DialogResult.OK Then writeUserRow(lUserSpsUnit)
         Return True
     End Function
 End Class
