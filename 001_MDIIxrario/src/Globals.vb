@@ -102,6 +102,14 @@ Public Module Globals
     End Function
 
     ''' <summary>
+    ''' True when two paths name the same file, without regard to case and to the kind of separator
+    ''' ("\" from the project tree, "/" from folder listings).
+    ''' </summary>
+    Public Function sameFileName(ByVal aFilename1 As String, ByVal aFilename2 As String) As Boolean
+        Return aFilename1.ToLower.Replace("\", "/") = aFilename2.ToLower.Replace("\", "/")
+    End Function
+
+    ''' <summary>
     ''' The editor kind of a file path, or of a program's "DEF name(" line.
     ''' </summary>
     Public Function getFileType(ByVal aFilename As String) As FileTypes

@@ -1195,7 +1195,7 @@ Partial Public Class MainFormExt
         'Get EditorBase from aTabControl with following(include) aFilename
         For i As Integer = 0 To aTabControl.TabPages.Count - 1
             Dim aBaseTabpage As BaseTabPage = CType(aTabControl.TabPages.Item(i), BaseTabPage)
-            If aFilename.ToLower.Replace("\", "/") = aBaseTabpage.mFileName.ToLower.Replace("\", "/") Then
+            If sameFileName(aFilename, aBaseTabpage.mFileName) Then
                 Return aBaseTabpage.mTextBox
             End If
         Next

@@ -228,7 +228,7 @@ NewTab:
         End If
         For i = 0 To TabPages.Count - 1
             tPage = TabPages(i)
-            If filename.ToLower.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+            If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                 'auf bereits geöffneten Tab positionieren
                 SelectTab(i)
                 'Focus dem aktiven Fenster übergeben
@@ -293,7 +293,7 @@ NewTab:
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                If (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") = filename.ToLower.Replace("\", "/") Then
+                If sameFileName((TryCast(tPage, BaseTabPage)).mFileName, filename) Then
                     'auf bereits geöffneten Tab positionieren
                     SelectTab(i)
                     ' On a reused page, either a search hit or a line number greater than 0
@@ -346,7 +346,7 @@ NewTab:
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                If filename.ToLower.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+                If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                     'auf bereits geöffneten Tab positionieren
                     SelectTab(i)
                     'Focus dem aktiven Fenster übergeben
@@ -393,7 +393,7 @@ NewTab:
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                If filename.ToLower.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+                If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                     'auf bereits geöffneten Tab positionieren
                     SelectTab(i)
                     'Focus dem aktiven Fenster übergeben
@@ -440,7 +440,7 @@ NewTab:
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                If filename.ToLower.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+                If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                     'auf bereits geöffneten Tab positionieren
                     SelectTab(i)
                     'Focus dem aktiven Fenster übergeben
@@ -490,7 +490,7 @@ NewTab:
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                If filename.ToLower.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+                If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                     'auf bereits geöffneten Tab positionieren
                     SelectTab(i)
                     If findCounter > 0 Then
@@ -545,7 +545,7 @@ NewTab:
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                If filename.ToLower.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+                If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                     'auf bereits geöffneten Tab positionieren
                     SelectTab(i)
                     If findCounter > 0 Or aLineNo > 0 Then
@@ -597,7 +597,7 @@ NewTab:
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                If filename.ToLower.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+                If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                     'auf bereits geöffneten Tab positionieren
                     SelectTab(i)
                     If findCounter > 0 Then
@@ -805,7 +805,7 @@ NewTab:
         For i = 0 To TabPages.Count - 1
             tPage = TabPages(i)
             ' Selecting the matching page is a side effect of this query.
-            If aFilename.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+            If sameFileName(aFilename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                 'auf bereits geöffneten Tab positionieren
                 SelectTab(tPage)
                 'alten Filetype zurückgeben
@@ -824,7 +824,7 @@ NewTab:
         End If
         For i = 0 To TabPages.Count - 1
             tPage = TabPages(i)
-            If aFilename.Replace("\", "/") = (TryCast(tPage, BaseTabPage)).mFileName.ToLower.Replace("\", "/") Then
+            If sameFileName(aFilename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                 ' Removed without any save prompt, unlike closeTab. Only the first match is
                 ' removed, and returning right away keeps the loop index valid after the removal.
                 TabPages.Remove(tPage)
