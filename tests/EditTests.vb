@@ -273,4 +273,18 @@ Public Class EditTests
         Assert.Null(lBox.mErrClass)
     End Sub
 
+    ''' <summary>
+    ''' Speichern unter writes the Folge and its .dat under the new name, in its case, with DEF and
+    ''' DEFDAT renamed.
+    ''' </summary>
+    <Fact>
+    Public Sub SpeichernUnterMitDat()
+        Dim lBox As FolgeTextBox = oeffneFolge()
+        Dim lZiel As String = Path.Combine(Path.GetDirectoryName(lBox.mFilename), "Folgen", "Folge12.src")
+        Directory.CreateDirectory(Path.GetDirectoryName(lZiel))
+        Assert.True(lBox.SaveAs(lZiel))
+        Assert.Contains("DEF Folge12()", File.ReadAllLines(lZiel))
+        Assert.Equal("DEFDAT Folge12", File.ReadAllLines(Path.ChangeExtension(lZiel, ".dat"))(0))
+    End Sub
+
 End Class

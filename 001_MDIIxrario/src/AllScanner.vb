@@ -49,8 +49,8 @@ Public Class AllScanner
     End Structure
 
     ''' <summary>
-    ''' mName is stored upper-cased. subItems holds child calls keyed by the shared counter n, which
-    ''' keeps them in call order.
+    ''' mName is the file as its folder spells it (see Globals.findFileName). subItems holds child
+    ''' calls keyed by the shared counter n, which keeps them in call order.
     ''' </summary>
     Public Class StructItem
         Public mName As String
@@ -58,7 +58,7 @@ Public Class AllScanner
         Public subItems As SortedList
         Public Sub New(ByVal aName As String)
             subItems = New SortedList
-            mName = aName.ToUpper
+            mName = Globals.findFileName(aName)
         End Sub
     End Class
 
@@ -1813,7 +1813,7 @@ Public Class AllScanner
                             xSub &= xLine(pos)
                         Next
 
-                        Dim xFilename As String = mMainForm.mUnzippedPath & "\KRC\R1\program\" & xSub & ".src"
+                        Dim xFilename As String = mMainForm.mUnzippedPath & "\KRC\R1\Program\" & xSub & ".src"
                         xNewSub = New StructItem(xFilename)
 
                         aStructItem.subItems.Add(n, xNewSub)

@@ -521,9 +521,9 @@ Public Class DatFile
         Dim lcopySrcUnit As SrcUnit = CType(mSrcUnit.copySrcUnit(), SrcUnit)
         Dim lNewName As String = ""
 
-        ' The whole path is lowercased and ".src" becomes ".dat", e.g. "C:\Prog\Weld1.SRC" becomes
-        ' "c:\prog\weld1.dat".
-        lNewName = aFileName.ToLower().Replace(".src", ".dat")
+        ' The .dat beside aFileName, in the case it has: "C:\Prog\Weld1.src" gives
+        ' "C:\Prog\Weld1.dat", whose DEFDAT line takes the name Weld1.
+        lNewName = System.IO.Path.ChangeExtension(aFileName, ".dat")
 
         setNewDefName(lcopySrcUnit, lNewName)
         Dim lContent As New ArrayList

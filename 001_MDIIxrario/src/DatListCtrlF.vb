@@ -1435,7 +1435,7 @@ Public Class DatListCtrlF
 
 
 	''' <summary>
-	''' The whole path is lowercased before ".ls" is replaced with ".dat". The file is overwritten
+	''' The path takes ".dat" for its extension. The file is overwritten
 	''' and written in the system ANSI code page. Points follow the program order from getPointList.
 	''' An unknown point number stops the export with a message and returns False.
 	''' </summary>
@@ -1443,7 +1443,7 @@ Public Class DatListCtrlF
 		Dim anItem As New ListViewItem
 		Dim path As String = ""
 		Try
-			path = aCoordPath.ToLower().Replace(".ls", ".dat")
+			path = System.IO.Path.ChangeExtension(aCoordPath, ".dat")
 			Dim aSW As New StreamWriter(path,
 										 False, Encoding.Default)
 			aSW.WriteLine("PFAD " & mFolgeTextBox.mFilename)

@@ -290,8 +290,8 @@ Public Class DatListCtrlKrc
     End Sub
 
     ''' <summary>
-    ''' The target is the lower-cased path with ".src" replaced by ".dat", so "C:\R1\Weld.SRC"
-    ''' becomes "c:\r1\weld.dat". The file is overwritten in the system ANSI code page. Only X
+    ''' The target is the path with ".dat" for its extension, so "C:\R1\weld.src" becomes
+    ''' "C:\R1\weld.dat". The file is overwritten in the system ANSI code page. Only X
     ''' to C are written, for example "DECL E6POS P1={X 10,Y 20,Z 30,A 0,B 90,C 0}". S, T and E1
     ''' to E6 are left out.
     ''' </summary>
@@ -300,7 +300,7 @@ Public Class DatListCtrlKrc
         Dim lRow As New ListViewItem
 
         Try
-            lDatFilename = aFileName.ToLower.Replace(".src", ".dat")
+            lDatFilename = Path.ChangeExtension(aFileName, ".dat")
             Dim lSW As New StreamWriter(lDatFilename, False, System.Text.Encoding.Default)
 
             ' The first line names the dat file the points came from.

@@ -110,6 +110,20 @@ Public Module Globals
     End Function
 
     ''' <summary>
+    ''' The file in aFilename's folder whose name matches it without regard to case, as a call
+    ''' names a program ("UP3", "Greifen") in its own spelling; aFilename itself when there is none.
+    ''' </summary>
+    Public Function findFileName(ByVal aFilename As String) As String
+        Try
+            For Each lFile As String In IO.Directory.GetFiles(IO.Path.GetDirectoryName(aFilename))
+                If sameFileName(lFile, aFilename) Then Return lFile
+            Next
+        Catch ex As Exception
+        End Try
+        Return aFilename
+    End Function
+
+    ''' <summary>
     ''' The editor kind of a file path, or of a program's "DEF name(" line.
     ''' </summary>
     Public Function getFileType(ByVal aFilename As String) As FileTypes

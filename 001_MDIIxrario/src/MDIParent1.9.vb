@@ -279,7 +279,7 @@ Partial Public Class MDIParent1
             lDxDlg.ShowDialog()
             mSettings.DirectXDlg = lDxDlg.CheckBox1.Checked
         End If
-        Dim lSrc As String = Path.Combine(Path.GetTempPath(), Path.GetFileName(lBox.mFilename)).ToLower
+        Dim lSrc As String = Path.Combine(Path.GetTempPath(), Path.GetFileName(lBox.mFilename).ToLower)
         Dim lDat As String = Path.ChangeExtension(lSrc, ".dat")
         If Not lList.SaveForVisualize(If(TypeOf lList Is DatListCtrl, lDat, lSrc)) Then Return
         Try

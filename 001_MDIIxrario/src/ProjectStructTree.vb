@@ -96,11 +96,11 @@ Public Class ProjectStructTree
 
     ''' <summary>
     ''' Adds one node for aStructItem and then recurses through its subItems with no depth limit.
-    ''' For example, "C:\prog\main.src" with comment "Start" gets the label "main &lt;Start&gt;".
+    ''' For example, "C:\prog\main.src" with comment "Start" gets the label "MAIN &lt;Start&gt;".
     ''' </summary>
     Private Sub addNode(ByVal aNode As TreeNode, ByVal aStructItem As AllScanner.StructItem)
 
-        Dim mText As String = Path.GetFileNameWithoutExtension(aStructItem.mName)
+        Dim mText As String = Path.GetFileNameWithoutExtension(aStructItem.mName).ToUpper
         Dim tmpComment As String = getComment(aStructItem.mName)
 
          If tmpComment <> "" Then
@@ -152,7 +152,7 @@ Public Class ProjectStructTree
                 zeichen = CType(d.Value, AllScanner.StructItem).mName
 
                 Dim tmpComment As String = getComment(zeichen)
-                Dim mText As String = Path.GetFileNameWithoutExtension(zeichen)
+                Dim mText As String = Path.GetFileNameWithoutExtension(zeichen).ToUpper
 
                 If tmpComment <> "" Then
                     mText &= " <" + tmpComment + ">"

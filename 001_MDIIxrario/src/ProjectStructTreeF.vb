@@ -83,7 +83,7 @@ Public Class ProjectStructTreeF
     ''' </summary>
     Private Sub addNode(ByVal aNode As TreeNode, ByVal aStructItem As AllScanner.StructItem)
 
-        Dim mText As String = Path.GetFileNameWithoutExtension(aStructItem.mName)
+        Dim mText As String = Path.GetFileNameWithoutExtension(aStructItem.mName).ToUpper
         Dim tmpComment As String = getComment(aStructItem.mName)
 
         If tmpComment <> "" Then
@@ -139,7 +139,7 @@ Public Class ProjectStructTreeF
             For Each d In mSortedList
 
                 zeichen = CType(d.Value, AllScanner.StructItem).mName
-                txtLabel = Path.GetFileNameWithoutExtension(zeichen)
+                txtLabel = Path.GetFileNameWithoutExtension(zeichen).ToUpper
                 tmpComment = getComment(zeichen)
 
                 If tmpComment <> "" Then

@@ -100,7 +100,7 @@ Public Class ProjectStructTreeKrc
             For Each d In mSortedList
 
                 zeichen = CType(d.Value, AllScanner.StructItem).mName
-                mText = Path.GetFileNameWithoutExtension(zeichen)
+                mText = Path.GetFileNameWithoutExtension(zeichen).ToUpper
                 tmpComment = getComment(zeichen)
 
                 If tmpComment <> "" Then
@@ -135,7 +135,7 @@ Public Class ProjectStructTreeKrc
     ''' </summary>
     Private Sub addNode(ByVal aNode As TreeNode, ByVal aStructItem As AllScanner.StructItem)
 
-        Dim mText As String = Path.GetFileNameWithoutExtension(aStructItem.mName)
+        Dim mText As String = Path.GetFileNameWithoutExtension(aStructItem.mName).ToUpper
         Dim tmpComment As String = getComment(aStructItem.mName)
 
         If tmpComment <> "" Then

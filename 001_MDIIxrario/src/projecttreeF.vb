@@ -603,8 +603,8 @@ Public Class ProjectTreeF
 	Public Overrides Function rename2(ByVal aFilename As String, ByVal newNumbers As String, ByVal newComment As String) As Integer
 		Try
 			Dim numbers = "0123456789"
-			' All comparisons and the new name use the lower-cased path. Example: "C:\p\UP12.LS"
-			' with "034" gives "up034.ls".
+			' All comparisons and the new name use the lower-cased path, the files the path as it is.
+			' Example: "C:\p\UP12.LS" with "034" gives "C:\p\up034.ls".
 			Dim cFilename As String = aFilename.ToLower
 			Dim nFilename As String = ""
 
@@ -623,7 +623,7 @@ Public Class ProjectTreeF
 				Dim lShortFilename As String
 				lShortFilename = cFilename.Substring(cFilename.LastIndexOf("\") + 1)
 				Dim lnewFilename As String
-				lnewFilename = cFilename.Replace(lShortFilename, nFilename)
+				lnewFilename = aFilename.Substring(0, aFilename.Length - lShortFilename.Length) & nFilename
 
 				Try
 					Dim lfs As Object
@@ -644,10 +644,10 @@ Public Class ProjectTreeF
 			' The header is rewritten in the old file first, and the file is renamed only when
 			' that succeeds. RenameFile takes a bare name, not a path. The result is 1 unless the
 			' user cancels (2).
-			If Me.setComment(cFilename, newNumbers, newComment) Then
+			If Me.setComment(aFilename, newNumbers, newComment) Then
 				Try
 					If Not cFilename.Contains(nFilename) Then
-						My.Computer.FileSystem.RenameFile(cFilename, nFilename)
+						My.Computer.FileSystem.RenameFile(aFilename, nFilename)
 					End If
 				Catch lE As Exception
 					MsgBox(lE.Message)
