@@ -111,9 +111,11 @@ Public Module Globals
 
     ''' <summary>
     ''' The file in aFilename's folder whose name matches it without regard to case, as a call
-    ''' names a program ("UP3", "Greifen") in its own spelling; aFilename itself when there is none.
+    ''' names a program ("UP3", "Greifen") in its own spelling; aFilename itself when it exists as
+    ''' given or there is none. The folder is listed only when the file is not found as given.
     ''' </summary>
     Public Function findFileName(ByVal aFilename As String) As String
+        If IO.File.Exists(aFilename) Then Return aFilename
         Try
             For Each lFile As String In IO.Directory.GetFiles(IO.Path.GetDirectoryName(aFilename))
                 If sameFileName(lFile, aFilename) Then Return lFile
