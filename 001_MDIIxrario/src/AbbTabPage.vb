@@ -66,6 +66,7 @@ Public Class AbbTabPage
                 g.DrawString(CStr(i + 1), mTextBox.Font, Brushes.Black, 0.0F, yPos)
                 yPos = CInt(yPos + LineHeight)
             Next
+            g.Dispose()
         End If
     End Sub
 
@@ -84,6 +85,7 @@ Public Class AbbTabPage
             g.DrawString(CStr(i + 1), mTextBox.Font, Brushes.Black, 0.0F, yPos)
             yPos = CInt(yPos + LineHeight)
         Next
+        g.Dispose()
     End Sub
 
     'Redraw the line numbers
