@@ -128,7 +128,8 @@ Public Class AllScanner
     Private malleMakros As New List(Of String)
     Private mReadyStructItems As New List(Of StructItem)
     ''' <summary>
-    ''' Current nesting depth for getSubCalls; getProgStruct resets it for each released Folge.
+    ''' Current nesting depth for getSubCalls, getSubCallsF and getSubCallsKrc; getProgStruct resets
+    ''' it for each released Folge.
     ''' </summary>
     Private mSubcalls As Integer = 0
     ''' <summary>
@@ -381,7 +382,7 @@ Public Class AllScanner
         Dim xStreamReader As IO.StreamReader
         Dim xAdd As Boolean = False
 
-        xFilestream = New IO.FileStream(aFilename, IO.FileMode.Open)
+        xFilestream = New IO.FileStream(aFilename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         xStreamReader = New IO.StreamReader(xFilestream)
 
         While xStreamReader.Peek <> -1
@@ -415,7 +416,7 @@ Public Class AllScanner
         Dim xLine As String
         Dim xResult As New List(Of String)
 
-        xFilestream = New IO.FileStream(aFilename, IO.FileMode.Open)
+        xFilestream = New IO.FileStream(aFilename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         xStreamReader = New IO.StreamReader(xFilestream)
         While xStreamReader.Peek <> -1
             xLine = xStreamReader.ReadLine
@@ -438,7 +439,7 @@ Public Class AllScanner
         Dim xStreamReader As IO.StreamReader
         Dim xResult As New List(Of String)
         Dim xLine As String = ""
-        xFilestream = New IO.FileStream(aFilename, IO.FileMode.Open)
+        xFilestream = New IO.FileStream(aFilename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         xStreamReader = New IO.StreamReader(xFilestream)
         While xStreamReader.Peek <> -1
             xLine = xStreamReader.ReadLine
@@ -469,7 +470,7 @@ Public Class AllScanner
                     xResult.Add(xMov.getShortMovRow(xRowNr))
                 Else
                     If xSrcunit.mStartLine.Trim.StartsWith(";FOLD") Then
-                        xResult.Add(xSrcunit.mStartLine.Substring(5).Trim)
+                        xResult.Add(xSrcunit.mStartLine.Trim.Substring(5).Trim)
                     Else
                         xResult.Add(xSrcunit.mStartLine.Trim)
                     End If
@@ -599,11 +600,10 @@ Public Class AllScanner
     End Sub
 
     ''' <summary>
-    ''' The .dat name comes from a case-sensitive Replace: ".SRC" stays unchanged, and every ".src"
-    ''' in the path is replaced.
+    ''' The .dat name replaces the ".src" extension at the end of the path, in any letter case.
     ''' </summary>
     Private Sub LoadFolge(ByVal aFilename As String)
-        mDatFilename = aFilename.Replace(".src", ".dat")
+        mDatFilename = Regex.Replace(aFilename, "\.src$", ".dat", RegexOptions.IgnoreCase)
         mSrcUnit = New SrcUnit(aFilename, aFilename)
         mFolgeUnit = New FolgeUnit(mSrcUnit, Nothing, mSrcUnit.mArchivType)
         mDatFile = New DatFile(mDatFilename)
@@ -1001,7 +1001,7 @@ Public Class AllScanner
     ''' comment text is cleared once it has been exported with a point.
     ''' </summary>
     Private Sub copyPointsByMakroF()
-        Dim xrxParam As New Regex("MAKRO" & Globals.mMDIParent.mSettings.ExportMakroNr)
+        Dim xrxParam As New Regex("MAKRO" & Globals.mMDIParent.mSettings.ExportMakroNr & "\b")
         ' Matches an F-program call line with its line-number prefix, such as "  12:  CALL
         ' VW_USER(...)".
         Dim xrxCall As New Regex("^\s*\d*\s*:\s*CALL\s*VW_USER")
@@ -1131,6 +1131,9 @@ Public Class AllScanner
                                 ' The row stays armed until a point with coordinates has been
                                 ' written.
                                 xCommentFound = False
+                            Else
+                                xComment = Globals.mMDIParent.mSettings.ExprotRobname
+                                xComment &= xSeparator & IO.Path.GetFileName(mSrcUnit.mStartLine)
                             End If
                         End If
                     End If
@@ -1279,7 +1282,7 @@ Public Class AllScanner
     ''' </summary>
     Private Sub addGlobalPosAxis(ByVal aFile As IO.FileInfo)
         Try
-            Dim xFilestream As New IO.FileStream(aFile.FullName, IO.FileMode.Open)
+            Dim xFilestream As New IO.FileStream(aFile.FullName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             Dim xStreamReader As New IO.StreamReader(xFilestream)
             Dim xLine As String = ""
 
@@ -1307,7 +1310,7 @@ Public Class AllScanner
         Dim xrxStruct As New Regex("record ")
 
         Try
-            Dim xFilestream As New IO.FileStream(aFile.FullName, IO.FileMode.Open)
+            Dim xFilestream As New IO.FileStream(aFile.FullName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             Dim xStreamReader As New IO.StreamReader(xFilestream)
             Dim xLine As String = ""
             Dim myPos As Integer
@@ -1345,7 +1348,7 @@ Public Class AllScanner
         Dim xrxStruct As New Regex("(global )*struc ")
 
         Try
-            Dim xFilestream As New IO.FileStream(aFile.FullName, IO.FileMode.Open)
+            Dim xFilestream As New IO.FileStream(aFile.FullName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             Dim xStreamReader As New IO.StreamReader(xFilestream)
             Dim xLine As String = ""
             Dim myPos As Integer
@@ -1656,7 +1659,7 @@ Public Class AllScanner
                     'Suche ob die Makro schon in bearbeitet und gelöscht wurde
                     For Each xMakro As String In malleMakros
                         ' Substring(3) drops "SPS", so "SPSMAKRO12" becomes "MAKRO12".
-                        If xMakro.ToUpper.Contains(xzahl.Substring(3)) Then
+                        If IO.Path.GetFileName(xMakro).ToUpper = xzahl.Substring(3) & ".SRC" Then
                             'macro.src entfernen aus der Liste
                             malleMakros.Remove(xMakro)
                             Exit For
@@ -1686,6 +1689,12 @@ Public Class AllScanner
     ''' than its descendants.
     ''' </summary>
     Private Function getSubCallsF(ByRef aStructItem As StructItem, ByRef n As Integer) As Boolean
+        mSubcalls += 1
+        If mSubcalls > 8 Then
+            mSubcalls -= 1
+            Return True
+        End If
+
         Dim erlaubteZeichen As String = "MAKROUP0123456789"
         mFileType = Globals.getFileType(aStructItem.mName)
         Dim xList As List(Of String) = getLinesOfProg(aStructItem.mName)
@@ -1706,7 +1715,7 @@ Public Class AllScanner
                 If xzahl.Contains("UP") Then
                     'Suche ob die UP der Folge schon in abgearbeitet und gelöscht wurde
                     For Each xup As String In malleUps
-                        If xup.ToUpper.Contains(xzahl) Then
+                        If IO.Path.GetFileNameWithoutExtension(xup).ToUpper = xzahl Then
                             'entfernen aus der Liste
                             malleUps.Remove(xup)
                             Exit For
@@ -1726,7 +1735,7 @@ Public Class AllScanner
                 ElseIf xzahl.Contains("MAKRO") Then
                     'Suche ob die Makro schon in bearbeitet und gelöscht wurde
                     For Each xMakro As String In malleMakros
-                        If xMakro.ToUpper.Contains(xzahl) Then
+                        If IO.Path.GetFileNameWithoutExtension(xMakro).ToUpper = xzahl Then
                             'macro.src entfernen aus der Liste
                             malleMakros.Remove(xMakro)
                             Exit For
@@ -1745,6 +1754,7 @@ Public Class AllScanner
                 End If
             End If
         Next
+        mSubcalls -= 1
         Return True
     End Function
 
@@ -1775,6 +1785,12 @@ Public Class AllScanner
     ''' is the word before the first "(", resolved to program\&lt;name&gt;.src.
     ''' </summary>
     Private Function getSubCallsKrc(ByRef aStructItem As StructItem, ByRef n As Integer) As Boolean
+        mSubcalls += 1
+        If mSubcalls > 8 Then
+            mSubcalls -= 1
+            Return True
+        End If
+
         mFileType = Globals.getFileType(aStructItem.mName)
         Dim xrxCall As New Regex("(?<!WAIT FOR.*)\(\s*[a-zA-Z0-9_]*\s*\)")
         Dim xList As List(Of String) = getLinesOfProg(aStructItem.mName)
@@ -1826,6 +1842,7 @@ Public Class AllScanner
             End If
 
         Next
+        mSubcalls -= 1
     End Function
 
     ''' <summary>
