@@ -84,12 +84,12 @@ Public Class Automatic_Test
         ' the root. Both files must exist, because FileMode.Open throws otherwise.
         Dim pathOriginal As String = pathBearbeitet.Replace(mTestIstPfad, mTestOriginalPfad)
         ' Keeps the last 20 characters of the root plus the relative path for the log. A root
-        ' shorter than 20 characters makes Substring throw.
-        Dim bearbeitetUnterVerz As String = pathBearbeitet.Substring(mTestIstPfad.Length - 20)
-        Dim originalUnterVerz As String = pathOriginal.Substring(mTestOriginalPfad.Length - 20)
-        Dim inFile As New System.IO.FileStream(pathBearbeitet, System.IO.FileMode.Open)
+        ' shorter than 20 characters is kept whole.
+        Dim bearbeitetUnterVerz As String = pathBearbeitet.Substring(Math.Max(0, mTestIstPfad.Length - 20))
+        Dim originalUnterVerz As String = pathOriginal.Substring(Math.Max(0, mTestOriginalPfad.Length - 20))
+        Dim inFile As New System.IO.FileStream(pathBearbeitet, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
         Dim Zeile As New System.IO.StreamReader(inFile)
-        Dim outFile As New System.IO.FileStream(pathOriginal, System.IO.FileMode.Open)
+        Dim outFile As New System.IO.FileStream(pathOriginal, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
         Dim originalZeile As New System.IO.StreamReader(outFile)
         Dim protokollPath As String = protokolFolder & "\protokol.txt"
         Dim writer As New StreamWriter(protokollPath, True, System.Text.Encoding.Default)
@@ -189,7 +189,11 @@ Public Class Automatic_Test
                 For Each fi In folgenPath.GetFiles
                     ' Files ending in "cell.src" are not converted.
                     If fi.FullName.ToLower.EndsWith(".src") And Not fi.FullName.ToLower.EndsWith("cell.src") Then
-                        Me.auslesen(fi, mTestIstPfad)
+                        Try
+                            Me.auslesen(fi, mTestIstPfad)
+                        Catch ex As Exception
+                            meldeFehler(fi.FullName)
+                        End Try
                     End If
                 Next
             Catch ex As Exception
@@ -200,7 +204,11 @@ Public Class Automatic_Test
                 Dim fi As System.IO.FileInfo
                 For Each fi In makrosPath.GetFiles
                     If fi.FullName.ToLower.EndsWith(".src") Then
-                        auslesen(fi, mTestIstPfad)
+                        Try
+                            auslesen(fi, mTestIstPfad)
+                        Catch ex As Exception
+                            meldeFehler(fi.FullName)
+                        End Try
                     End If
                 Next
             Catch ex As Exception
@@ -211,7 +219,11 @@ Public Class Automatic_Test
                 Dim fi As System.IO.FileInfo
                 For Each fi In uPsPath.GetFiles
                     If fi.FullName.ToLower.EndsWith(".src") Then
-                        Me.auslesen(fi, mTestIstPfad)
+                        Try
+                            Me.auslesen(fi, mTestIstPfad)
+                        Catch ex As Exception
+                            meldeFehler(fi.FullName)
+                        End Try
                     End If
                 Next
             Catch ex As Exception
@@ -228,7 +240,11 @@ Public Class Automatic_Test
                 Dim fi As System.IO.FileInfo
                 For Each fi In fanucPath.GetFiles
                     If fi.FullName.ToLower.EndsWith(".ls") Then
-                        auslesen(fi, mTestIstPfad)
+                        Try
+                            auslesen(fi, mTestIstPfad)
+                        Catch ex As Exception
+                            meldeFehler(fi.FullName)
+                        End Try
                     End If
                 Next
             Catch ex As Exception
