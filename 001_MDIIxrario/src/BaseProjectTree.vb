@@ -308,7 +308,7 @@ Public MustInherit Class BaseProjectTree
                 ' gives "folge".
                 ende = lNode.Text.IndexOf(".")
                 Dim rootName As String = ""
-                If i > ende Then
+                If ende >= 0 AndAlso i > ende Then
                     rootName = lNode.Text.Substring(0, ende)
                 Else
                     rootName = lNode.Text.Substring(0, i)
@@ -381,8 +381,13 @@ Public MustInherit Class BaseProjectTree
                     ' Success is judged by the first copy only.
                     If myBack < 2 Then
                         RefreshTree()
-                        mMainForm.mLangTexteTree.loadMakroTexte5()
-                        mMainForm.mLangTexteTree.loadUpTexte()
+                        If laFiletype = FileTypes.fileTypeFProg Then
+                            mMainForm.mLangTexteTree.loadMakroTexteF()
+                            mMainForm.mLangTexteTree.loadUpTexteF()
+                        Else
+                            mMainForm.mLangTexteTree.loadMakroTexte5()
+                            mMainForm.mLangTexteTree.loadUpTexte()
+                        End If
                         mMainForm.mLangTexteTree.RefreshTree()
                         mMainForm.mDirtyArchiv = True
                     End If
