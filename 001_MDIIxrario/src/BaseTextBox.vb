@@ -146,7 +146,7 @@ Public MustInherit Class BaseTextBox
 
         Me.SelectionStart = charIndex
         Me.SelectionLength = lineLength
-        Me.SelectedText = aLine & vbCrLf
+        Me.SelectedText = aLine
         Me.SelectionLength = 0
 
     End Sub
@@ -288,6 +288,7 @@ Public MustInherit Class BaseTextBox
 
     Public Sub SetViewPos(ByVal aScrollPos As UInt32, ByVal aSelectionStart As Integer)
         SetScrollPos(Me.Handle, SB_VERT, CInt(aScrollPos), True)
+        SendMessage(Me.Handle, WM_VSCROLL, SB_THUMBPOSITION Or (CInt(aScrollPos) << 16), IntPtr.Zero)
         Me.SelectionLength = 0
         Me.SelectionStart = aSelectionStart
         mLastFilename = mFilename
@@ -317,7 +318,10 @@ Public MustInherit Class BaseTextBox
             For rowCount = 0 To mlines.Length - 1
                 If rowCount = lineNo Then
                     Dim pos1 As Integer = mlines(rowCount).IndexOf(atext)
-                    tq += pos1
+                    If pos1 <> -1 Then
+                        tq += pos1
+                        matchLength = atext.Length
+                    End If
                     Exit For
                 Else
                     tq += mlines(rowCount).Length + 1
@@ -416,7 +420,7 @@ Public MustInherit Class BaseTextBox
 
     Private Function calcTargetScrollpos(ByVal aBaseEditor As BaseTextBox, ByVal trueScrollPos As Single) As Single
         Dim targetHeight As Single = 65535
-        Dim abaseTextBoxHeigth As Single = mLineHeight * aBaseEditor.Lines.Length
+        Dim abaseTextBoxHeigth As Single = aBaseEditor.mLineHeight * aBaseEditor.Lines.Length
         If abaseTextBoxHeigth > targetHeight Then
             Dim faktor As Single = targetHeight / abaseTextBoxHeigth
             Return trueScrollPos * faktor
@@ -453,12 +457,13 @@ Public MustInherit Class BaseTextBox
                     Dim targetPos As Int32 = 0
                     If Me Is MDIParent1.mSecondActiveEditor Then
                         targetPos = calcTargetScrollpos(MDIParent1.mFirstActiveEditor, trueScrollPos)
-                        PostMessageA(MDIParent1.mFirstActiveEditor.Handle, WM_VSCROLL, SB_THUMBPOSITION + 65536 * targetPos, 0)
+                        PostMessageA(MDIParent1.mFirstActiveEditor.Handle, WM_VSCROLL, CUInt(SB_THUMBPOSITION) Or (CUInt(targetPos) << 16), 0)
                     ElseIf Me Is MDIParent1.mFirstActiveEditor Then
                         targetPos = calcTargetScrollpos(MDIParent1.mSecondActiveEditor, trueScrollPos)
-                        PostMessageA(MDIParent1.mSecondActiveEditor.Handle, WM_VSCROLL, SB_THUMBPOSITION + 65536 * targetPos, 0)
+                        PostMessageA(MDIParent1.mSecondActiveEditor.Handle, WM_VSCROLL, CUInt(SB_THUMBPOSITION) Or (CUInt(targetPos) << 16), 0)
                     End If
                 Catch ex As Exception
+                    MDIParent1.missyncscroll = False
                 End Try
             End If
         End If
