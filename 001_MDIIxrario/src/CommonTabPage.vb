@@ -60,6 +60,7 @@ Public Class CommonTabPage
             ' one pixel per line.
             aPosition = CInt(aPosition + fontSpacing)
         Next
+        targetContainer.Dispose()
     End Sub
 
     ''' <summary>
