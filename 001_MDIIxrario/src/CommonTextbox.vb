@@ -128,7 +128,7 @@ Public Class CommonTextBox
                 ins.Close()
             Catch ex As Exception
                 Try
-                    ins = New FileStream(mFilename, FileMode.Open, FileAccess.Read)
+                    ins = New FileStream(mFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FileRead = New StreamReader(CType(ins, Stream), System.Text.Encoding.Default)
                     mText = FileRead.ReadToEnd
                     FileRead.Close()
@@ -327,7 +327,7 @@ Public Class CommonTextBox
     End Sub
 
     Public Overrides Sub saveRedo()
-        mRedoBuffer.LimitedPush(mrtf)
+        mRedoBuffer.LimitedPush(Rtf)
         mrtf = Rtf
     End Sub
 
@@ -344,7 +344,7 @@ Public Class CommonTextBox
             mrtf = CType(mUndoBuffer.Pop, String)
             SendMessage(Handle, (WM_SETREDRAW), 0, IntPtr.Zero)
             Rtf = mrtf
-            Dim wscr As UInteger = CUInt(SB_THUMBPOSITION + &H10000 * yoffset)
+            Dim wscr As UInteger = CUInt(SB_THUMBPOSITION + &H10000L * yoffset)
             If SetScrollPos(Handle, SB_VERT, yoffset, True) <> -1 Then
                 PostMessageA(Handle, WM_VSCROLL, wscr, 0)
             End If
@@ -367,7 +367,7 @@ Public Class CommonTextBox
             Dim selStart As Integer = SelectionStart
             SendMessage(Handle, (WM_SETREDRAW), 0, IntPtr.Zero)
             Rtf = mrtf
-            Dim wscr As UInteger = CUInt(SB_THUMBPOSITION + &H10000 * yoffset)
+            Dim wscr As UInteger = CUInt(SB_THUMBPOSITION + &H10000L * yoffset)
             If SetScrollPos(Handle, SB_VERT, yoffset, True) <> -1 Then
                 PostMessageA(Handle, WM_VSCROLL, wscr, 0)
             End If
