@@ -97,7 +97,7 @@ Public Class CoordUnit
         Dim sLine As String
         ' "(DECL )*" allows zero or more "DECL " prefixes before E6POS.
         Dim reg As New Regex("^\s*(DECL )*E6POS")
-        If Not reg.IsMatch(mSrcUnit.mStartLine) Then
+        If mSrcUnit Is Nothing OrElse mSrcUnit.mStartLine Is Nothing OrElse Not reg.IsMatch(mSrcUnit.mStartLine) Then
             MsgBox(MyLocals.CUNoData)
             Return False
         End If
