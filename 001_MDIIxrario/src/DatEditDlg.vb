@@ -59,7 +59,7 @@ Public Class DatEditDlg
             Return False
         End If
 
-        Dim cString As String = "1"
+        Dim cString As String = aText
         Dim cc As Char = NumberFormatInfo.CurrentInfo.NumberDecimalSeparator(0)
         ' Commas were rejected above, so on a comma-decimal culture the point is swapped in: "1.5"
         ' becomes "1,5" and parses as 1.5.
