@@ -54,7 +54,7 @@ Public Class DatFile
         Try
 
             'Open a streamreader to load the DatFile
-            Dim fileStream As New IO.FileStream(mdatFilenameLong, IO.FileMode.Open)
+            Dim fileStream As New IO.FileStream(mdatFilenameLong, IO.FileMode.Open, IO.FileAccess.Read)
             Dim sr As New IO.StreamReader(CType(fileStream, IO.Stream))
             'Create temporary list of SrcUnits for the .DATfile
             mSrcUnit.mSrcUnits.Clear()
@@ -77,9 +77,9 @@ Public Class DatFile
     Public Sub replaceCoordSrcUnit(ByVal aCoordSrcUnit As SrcUnit)
         Dim lParts() As String = aCoordSrcUnit.mStartLine.Split("="c)
 
-        ' The text before the first "=" is used as the pattern, and every matching line is
-        ' replaced, not just the first.
-        Dim lRegExNewCoord As New Text.RegularExpressions.Regex(lParts(0))
+        ' The text before the first "=", followed by "=", is used as the pattern, and every
+        ' matching line is replaced, not just the first.
+        Dim lRegExNewCoord As New Text.RegularExpressions.Regex(lParts(0).TrimEnd() & "\s*=")
         For Each lSrcUnit As SrcUnit In mSrcUnit.mSrcUnits
             If lRegExNewCoord.IsMatch(lSrcUnit.mStartLine) Then
                 lSrcUnit.mStartLine = aCoordSrcUnit.mStartLine
@@ -184,7 +184,7 @@ Public Class DatFile
         ' written as para, coord, so it stays a plain point.
         For Each lMovPoint As MovPoints In aPointList
             ' All lookups run before removeCoordSrcUnits. After that call these units can no
-            ' longer be found. A missing parameter adds Nothing, while a missing coordinate
+            ' longer be found. A missing parameter is skipped, while a missing coordinate
             ' throws.
             Dim lParamSrcUnit As SrcUnit = getParaSrcUnitOfPoint(lMovPoint.p1)
             Dim lPointSrcUnit As SrcUnit = getCoordSrcUnitOfPoint(CInt(lMovPoint.p1))
@@ -193,10 +193,10 @@ Public Class DatFile
                 Dim lPointSrcUnit2 As SrcUnit = getCoordSrcUnitOfPoint(CInt(lMovPoint.p2))
                 lNewSrcUnits.Add(lPointSrcUnit)
                 lNewSrcUnits.Add(lPointSrcUnit2)
-                lNewSrcUnits.Add(lParamSrcUnit)
-                lNewSrcUnits.Add(lParamSrcUnit2)
+                If lParamSrcUnit IsNot Nothing Then lNewSrcUnits.Add(lParamSrcUnit)
+                If lParamSrcUnit2 IsNot Nothing Then lNewSrcUnits.Add(lParamSrcUnit2)
             Else
-                lNewSrcUnits.Add(lParamSrcUnit)
+                If lParamSrcUnit IsNot Nothing Then lNewSrcUnits.Add(lParamSrcUnit)
                 lNewSrcUnits.Add(lPointSrcUnit)
             End If
         Next
@@ -546,10 +546,11 @@ Public Class DatFile
             If lFound = False Then
                 If lRegEx.IsMatch(lSrcUnit.mStartLine) Then
                     lFound = True
-                    ' Expects the line to start with "DEFDAT ". The old name runs to the first
-                    ' "(", or to the line end, so "DEFDAT OLD()" becomes "DEFDAT NEW()".
-                    Dim lName As String = lSrcUnit.mStartLine.Substring("DEFDAT ".Length)
-                    Dim lOldNameIndex As Integer = lName.IndexOf("(")
+                    ' Expects the line to start with "DEFDAT ". The old name, after any further
+                    ' spaces, runs to the first "(" or space, or to the line end, so "DEFDAT OLD()"
+                    ' becomes "DEFDAT NEW()".
+                    Dim lName As String = lSrcUnit.mStartLine.Substring("DEFDAT ".Length).TrimStart()
+                    Dim lOldNameIndex As Integer = lName.IndexOfAny(New Char() {"("c, " "c})
                     If lOldNameIndex <> -1 Then lName = lName.Substring(0, lOldNameIndex)
                     lSrcUnit.mStartLine = (lSrcUnit.mStartLine.Replace(lName, lNameOnly))
                     Exit For
