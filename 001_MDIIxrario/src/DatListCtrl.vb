@@ -500,7 +500,7 @@ Gref:   updateAll()
                 Dim myCoordUnit As New CoordUnit(pCoordUnit)
                 Dim pointNum As String = myCoordUnit.getPointNum()
                 Dim myParaSourceUnit As ParaUnit = New ParaUnit(mDatFile.getParaSrcUnitOfPoint(pointNum))
-                Dim valPairList As List(Of ParaValuePair) = myParaSourceUnit.getParaValuePairsOfSrcUnit()
+                Dim valPairList As List(Of ParaValuePair) = If(myParaSourceUnit.mSrcUnit Is Nothing, New List(Of ParaValuePair), myParaSourceUnit.getParaValuePairsOfSrcUnit())
                 ' The first two parameter values are used only when more than six are present;
                 ' otherwise Base and Wzg stay empty. E1Val is passed as aToolNo and lands in the
                 ' Wzg column. E2Val is passed as aBaseNo and lands in the Base column.
@@ -890,8 +890,9 @@ Gref:   updateAll()
         If mMDIParent.mSettings.ExportKomma Then
             mySt = mySt.Replace(".", ",")
         End If
-        ' With nothing selected the text is empty and Clipboard.SetText throws, so mCopyCoords
+        ' With nothing selected the text is empty, so nothing is copied and mCopyCoords
         ' keeps its previous contents.
+        If mySt.Length = 0 Then Return
         Clipboard.SetText(mySt)
         mMDIParent.mCopyCoords = myCopy
     End Sub
