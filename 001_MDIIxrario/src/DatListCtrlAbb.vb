@@ -219,6 +219,7 @@ Partial Public Class DatListCtrlAbb
     Private Sub ToolBaseVerschiebungAbb()
         If mFolgeTextBox.mMainForm.Text = MyLocals.StrKeinArchiv Then
             MsgBox("Tool-Base Verschiebung nur mit Archiv")
+            Exit Sub
         End If
         Dim aBaseToolDlgAbb As New BaseToolDlgAbb(mFolgeTextBox.mMainForm)
         aBaseToolDlgAbb.ShowDialog()
