@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Lists the taught points of a program with their values. Edits are written back into the
@@ -129,12 +130,12 @@ Public Class DatListCtrlKrc
         End If
     End Sub
     ''' <summary>
-    ''' Case-insensitive substring match, and the first hit wins. "P1" also matches an entry for
-    ''' "P10" if that entry comes first. Returns Nothing when no entry matches.
+    ''' Case-insensitive match, and the first hit wins. The name must not be followed by a letter,
+    ''' digit or underscore, so "P1" does not match "P10". Returns Nothing when no entry matches.
     ''' </summary>
     Public Function getCoordfromConfig(ByVal aPointName As String) As String
         For Each lCoord As String In mTextBox.mMainForm.mGlobalAxPos
-            If lCoord.ToLower.Contains(aPointName.ToLower) Then
+            If Regex.IsMatch(lCoord, Regex.Escape(aPointName) & "(?![A-Za-z0-9_])", RegexOptions.IgnoreCase) Then
                 Return lCoord
             End If
         Next
