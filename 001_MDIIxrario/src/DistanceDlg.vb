@@ -5,6 +5,7 @@ Public Class DistanceDlg
     Dim x2 As Double
     Dim y2 As Double
     Dim z2 As Double
+    Dim parseFailed As Boolean
 
     Public Sub New(ByVal aDistDat As DistDat)
 
@@ -35,9 +36,11 @@ Public Class DistanceDlg
 
     ''' <summary>
     ''' If parseDouble throws, the message is shown and the failing field and those after it keep
-    ''' their previous values (zero on first use), and recalc still uses them.
+    ''' their previous values (zero on first use), and recalc clears the result instead of using
+    ''' them.
     ''' </summary>
     Private Sub parseValues()
+        Me.parseFailed = False
         Try
             Me.x1 = parseDouble(TbX1.Text)
             Me.y1 = parseDouble(TbY1.Text)
@@ -46,11 +49,16 @@ Public Class DistanceDlg
             Me.y2 = parseDouble(TbY2.Text)
             Me.z2 = parseDouble(TbZ2.Text)
         Catch ex As Exception
+            Me.parseFailed = True
             MsgBox(ex.Message)
         End Try
     End Sub
     Private Sub recalc()
         Me.parseValues()
+        If Me.parseFailed Then
+            TbDiff.Text = ""
+            Exit Sub
+        End If
         Dim xDiff As Double = Me.x2 - Me.x1
         Dim yDiff As Double = Me.y2 - Me.y1
         Dim lenXY As Double = Math.Sqrt((xDiff ^ 2 + yDiff ^ 2))
