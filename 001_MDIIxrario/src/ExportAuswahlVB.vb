@@ -72,6 +72,7 @@ Partial Public Class ExportAuswahl
 		Catch ex As Exception
             MsgBox(EAWordStartErr & vbCrLf & ex.Message)
             mProgressScreen.Hide()
+            oWord.Quit()
             Return False
         End Try
         oDoc = NewDocument
@@ -281,6 +282,14 @@ Partial Public Class ExportAuswahl
 		Catch ex As Exception
 			MsgBox(ex.Message)
 			mProgressScreen.Hide()
+			Try
+				oDoc.Close( SaveChanges:= Microsoft.VisualBasic.TriState.False)
+			Catch
+			End Try
+			Try
+				oWord.Quit( SaveChanges:= Microsoft.VisualBasic.TriState.False)
+			Catch
+			End Try
 			Return False
 		End Try
 		Return True
@@ -475,7 +484,7 @@ End Function
 
         Dim search As String = "&COMMENT"
 		Try
-			Dim fs As New FileStream(fileName, FileMode.Open)
+			Dim fs As New FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 			Dim sr As New StreamReader(fs)
 			Dim inLine As String
 			Dim trueAsText As Boolean = False
@@ -570,9 +579,9 @@ End Function
 					sort = sort & fi.FullName & vbCrLf
 				End If
 			Next
-			' Splitting on Cr leaves a leading Lf on each name and an empty last entry, which is
-			' why the loop below trims and skips blanks.
-			Dim strFolder() As String = sort.Split(ControlChars.Cr)
+			' Splitting on CrLf leaves an empty last entry, which is why the loop below trims and
+			' skips blanks.
+			Dim strFolder() As String = sort.Split(New String() {vbCrLf}, StringSplitOptions.None)
 			Try
 				' Natural order puts prog2 before prog10. If sorting fails, the GetFiles order is
 				' kept.
