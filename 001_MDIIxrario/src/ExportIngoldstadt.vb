@@ -70,6 +70,7 @@ Partial Public Class ExportIngoldstadt
             Catch ex As Exception
                 MsgBox("Microsoft Word konnte nicht gestartet werden:" & vbCrLf & ex.Message)
                 mProgressScreen.Hide()
+                oWord.Quit(SaveChanges:=Microsoft.VisualBasic.TriState.False)
                 Return False
             End Try
 
@@ -179,7 +180,7 @@ Partial Public Class ExportIngoldstadt
                 End If
             Catch ex As Exception
                 MsgBox(ex.Message)
-                mProgressScreen.Hide()
+                mProgressDlg.Hide()
                 oWord.Visible = True
                 Return False
             End Try
@@ -193,7 +194,7 @@ Partial Public Class ExportIngoldstadt
                 End If
             Catch ex As Exception
                 MsgBox(ex.Message)
-                mProgressScreen.Hide()
+                mProgressDlg.Hide()
                 oWord.Visible = True
                 Return False
             End Try
@@ -298,6 +299,11 @@ Partial Public Class ExportIngoldstadt
             Catch ex As Exception
                 MsgBox(ex.Message)
                 mProgressScreen.Hide()
+                Try
+                    aDoc.Close(SaveChanges:=Microsoft.VisualBasic.TriState.False)
+                    oWord.Quit(SaveChanges:=Microsoft.VisualBasic.TriState.False)
+                Catch
+                End Try
                 Return False
             End Try
             Return True
@@ -450,7 +456,7 @@ Partial Public Class ExportIngoldstadt
         ' error, and the function returns False.
         mFlagData.Clear()
         Try
-            Dim objFileStream As New System.IO.FileStream(dateiName, System.IO.FileMode.Open)
+            Dim objFileStream As New System.IO.FileStream(dateiName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
             Dim objStreamReader As New System.IO.StreamReader(objFileStream)
             Dim line As String = ""
             Dim start As Integer
