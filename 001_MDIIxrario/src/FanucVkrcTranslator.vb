@@ -423,7 +423,7 @@ Public Class FanucVkrcTranslator
         Dim dblwert As Double
         dblwert = parseDouble(valuestring)
 
-        item.time = dblwert * (-10)
+        item.time = dblwert * 10
         Dim bolFound As Boolean = False
         For Each time As timertime In Me.times
             If time.timer = item.timer Then
