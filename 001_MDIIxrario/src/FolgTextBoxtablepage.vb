@@ -34,6 +34,7 @@ Public Class FolgeTabPage
                     lGraphics.DrawString(CStr(i + 1), Me.mTextBox.Font, Drawing.Brushes.Black, 0, ypos)
                     ypos = CInt((ypos + lLineheight))
                 Next i
+                lGraphics.Dispose()
             End If
         End If
     End Sub
@@ -59,6 +60,7 @@ Public Class FolgeTabPage
             lGraphics.DrawString(CStr(i + 1), Me.mTextBox.Font, Drawing.Brushes.Black, 0, ypos)
             ypos = CInt((ypos + lLineheight))
         Next i
+        lGraphics.Dispose()
     End Sub
 
     Public Overrides Sub setFont(ByVal aFont As System.Drawing.Font)
