@@ -46,7 +46,7 @@ Public Class FolgeTabPageF
         ' Numbers are painted by hand only for the plain editor, and never while highlighting
         ' runs.
         If Not Globals.mMDIParent.mSettings._avalonedit AndAlso Not BaseTextBox.mIsHighlighting Then
-            Dim g As System.Drawing.Graphics = mSplitContainer.Panel1.CreateGraphics()
+            Using g As System.Drawing.Graphics = mSplitContainer.Panel1.CreateGraphics()
             Dim yStart As Single, firstLine As Integer, lastLine As Integer
             Dim lh As Single
             Dim linePos As Integer
@@ -68,6 +68,7 @@ Public Class FolgeTabPageF
                 g.DrawString(CStr(i + 1), mTextBox.Font, Brushes.Black, 0, linePos)
                 linePos = CInt(linePos + lh)
             Next i
+            End Using
         End If
     End Sub
 
