@@ -91,6 +91,7 @@ Partial Public Class FolgeTabPageKrc
                 gc.DrawString((i + 1).ToString, Me.mTextBox.Font, Brushes.Black, 0, aYPos)
                 aYPos += aLineHeight
             Next
+            gc.Dispose()
 
         End If
 
@@ -101,7 +102,7 @@ Partial Public Class FolgeTabPageKrc
         Dim myRectangle As Rectangle
         myRectangle = mSplitContainer.Panel1.DisplayRectangle
 
-        Dim aNewSize As SizeF = gc.MeasureString(aRowNum, mTextBox.Font)
+        Dim aNewSize As SizeF = gc.MeasureString((aRowNum + 1).ToString, mTextBox.Font)
         If aNewSize.Width <> mTextWidth.Width Then
             mTextWidth = aNewSize
         End If
