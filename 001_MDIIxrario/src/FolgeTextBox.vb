@@ -53,14 +53,16 @@ Public Class FolgeTextBox
         Me.ForeColor = SystemColors.WindowText
         ' LoadFolge creates mSpsUnit, which renewRx uses on the next line.
         LoadFolge()
-        mSpsUnit.renewRx()
+        If mSpsUnit IsNot Nothing Then
+            mSpsUnit.renewRx()
+        End If
     End Sub
 
     Public Sub LoadFolge()
         Try
-            ' The dat path is the source path with ".src" replaced, e.g. "folge12.src" becomes
-            ' "folge12.dat". Every occurrence in the path is replaced.
-            mDatFilenameLong = mFilename.Replace(".src", ".dat")
+            ' The dat path is the source path with its ".src" extension replaced regardless of
+            ' case, e.g. "folge12.src" and "folge12.SRC" both become "folge12.dat".
+            mDatFilenameLong = Regex.Replace(mFilename, "\.src$", ".dat", RegexOptions.IgnoreCase)
             isDirty = False
             ' Must run before the SpsUnit and MovUnit are created below, which take their archive
             ' type from mSrcUnit.
@@ -70,7 +72,8 @@ Public Class FolgeTextBox
             mMovUnit = createMovUnit(Nothing, mMainForm, mSrcUnit.mArchivType)
             UpdateView()
         Catch ex As Exception
-            MsgBox("Fehler beim Öffnen der Datei")
+            mErrClass = New ErrClass(-1, ex.Message)
+            MsgBox("Fehler beim Öffnen der Datei" & vbNewLine & ex.Message)
         End Try
 
     End Sub
@@ -102,7 +105,7 @@ Public Class FolgeTextBox
             ' A stored maximum that differs from the last case in the sequence is written back to
             ' the dat and marks the document dirty.
             If mMaxSps <> lTestSps Then
-                lTestSps = lTestSps
+                mMaxSps = lTestSps
                 mDatFile.setMaxSps(mMaxSps)
                 setDirtyFlag()
             End If
@@ -238,7 +241,7 @@ Public Class FolgeTextBox
         End If
         Dim lDatParaList As List(Of String) = mDatFile.getParamLines()
         If lDatParaList.Count <> movParaList.Count Then
-            Return False
+            Return True
         Else
             ' Parameter lines are compared with all spaces removed, so differences in spacing
             ' alone do not count as a mismatch.
@@ -1310,6 +1313,7 @@ Public Class FolgeTextBox
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            Return False
         End Try
 
         Return True
@@ -2197,7 +2201,7 @@ Public Class FolgeTextBox
             End If
             mDatListCtrl.updateView()
             setDirtyFlag()
-            Dim lKeyParam As UInteger = 4 + (65536 * lFirstVisibleRow)
+            Dim lKeyParam As UInteger = 4 + (65536L * lFirstVisibleRow)
             If SetScrollPos(Me.Handle, 1, lFirstVisibleRow, True) <> -1 Then
                 PostMessageA(Me.Handle, WM_VSCROLL, lKeyParam, 0)
             End If
@@ -2418,7 +2422,7 @@ Public Class FolgeTextBox
         If mFolgeUnit Is Nothing Then
             Return True
         End If
-        If mCurrentRow <> -1 Then
+        If mCurrentRow <> -1 AndAlso mCurrentRow < Lines.Length Then
             mLines = getLines()
             If mLines Is Nothing Then
                 Return False
@@ -3057,6 +3061,7 @@ Public Class FolgeTextBox
                 Else
                     If movSrcUnits.Count > 0 Then
                         newList.AddRange(drehen(movSrcUnits))
+                        movSrcUnits.Clear()
                     End If
                     newList.Add(lSrcUnit)
                 End If
@@ -3205,7 +3210,7 @@ Public Class FolgeTextBox
             End If
             mDatListCtrl.updateView()
             setDirtyFlag()
-            Dim lKeyParam As UInteger = 4 + (65536 * lFirstVisibleRow)
+            Dim lKeyParam As UInteger = 4 + (65536L * lFirstVisibleRow)
             If SetScrollPos(Me.Handle, 1, lFirstVisibleRow, True) <> -1 Then
                 PostMessageA(Me.Handle, WM_VSCROLL, lKeyParam, 0)
             End If
@@ -3254,6 +3259,8 @@ Public Class FolgeTextBox
             Else
                 MDIParent1.mSettings.ExportKomma = True
             End If
+        Else
+            Exit Sub
         End If
         MDIParent1.mSettings.ExportKommentarTeil = lPunktExportDlg.TbTextPart.Text
         MDIParent1.mSettings.ExprotRobname = lPunktExportDlg.TbRobName.Text
