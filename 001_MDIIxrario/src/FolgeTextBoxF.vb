@@ -273,7 +273,7 @@ Public Class FolgeTextBoxF
             Case "AO" : value = mMainForm.mLangTexteTree.mLTAnalogAusgaenge(n)
             Case "p"
             Case "GO" : value = mMainForm.mLangTexteTree.mLTBinAusgaenge(n)
-            Case "GI" : value = mMainForm.mLangTexteTree.mLTAnalogTimer(n)
+            Case "GI" : value = mMainForm.mLangTexteTree.mLTBinEingaenge(n)
             Case "MAKRO" : value = mMainForm.mLangTexteTree.mLTMakros(n)
             Case "UP" : value = mMainForm.mLangTexteTree.mLTUps(n)
             Case Else
@@ -1002,7 +1002,7 @@ Public Class FolgeTextBoxF
             SelectionLength = Lines(mLastModifiedRow + 1).Length
         End If
         If SetScrollPos(Handle, SB_VERT, pos, True) <> -1 Then
-            PostMessageA(Handle, CType(WM_VSCROLL, UInt32), CType(4 + 65536 * pos, UInt32), 0)
+            PostMessageA(Handle, CType(WM_VSCROLL, UInt32), CType(4 + 65536L * pos, UInt32), 0)
         End If
 
     End Sub
@@ -1051,7 +1051,7 @@ Public Class FolgeTextBoxF
             mDatListCtrl.updateView()
             setDirtyFlag()
             If SetScrollPos(Handle, SB_VERT, pos, True) <> -1 Then
-                PostMessageA(Handle, CType(WM_VSCROLL, UInt32), CType(4 + 65536 * pos, UInt32), 0)
+                PostMessageA(Handle, CType(WM_VSCROLL, UInt32), CType(4 + 65536L * pos, UInt32), 0)
             End If
             MyBase.Select()
         Catch ex As Exception
@@ -1607,9 +1607,9 @@ Public Class FolgeTextBoxF
             Else
                 Globals.mMDIParent.mSettings.ExportKomma = True
             End If
+        Else
+            Exit Sub
         End If
-        ' These two settings are saved even when the dialog is cancelled; the separator choice
-        ' only on OK.
         Globals.mMDIParent.mSettings.ExportKommentarTeil = pDlg.TbTextPart.Text
         Globals.mMDIParent.mSettings.ExprotRobname = pDlg.TbRobName.Text
 

@@ -21,7 +21,8 @@ Public Class LangTexteTree
     Public mLTAnalogTimer(mMaxIo) As String
     Public mLTMakros(mMaxIo) As String
     Public mLTUps(mMaxIo) As String
-    Private mLTZaehler(mMaxIo), mLTProzessPara(mMaxIo), mLTBinEingaenge(mMaxIo), mLTNumreg(mMaxIo), mLTPosreg(mMaxIo) As String
+    Public mLTBinEingaenge(mMaxIo) As String
+    Private mLTZaehler(mMaxIo), mLTProzessPara(mMaxIo), mLTNumreg(mMaxIo), mLTPosreg(mMaxIo) As String
     Private mAbbTexte As New Dictionary(Of IoTypes, SortedDictionary(Of String, String))
     Private mMainForm As MainFormExt
 
