@@ -91,9 +91,9 @@ Public Class FolgeTextBoxKrc
     End Sub
 
     Private Sub LoadFolge()
-        ' String.Replace is case-sensitive and replaces every occurrence. "Folge1.src" becomes
-        ' "Folge1.dat", but a name ending in ".SRC" is left unchanged.
-        mDatFilenameLong = mFilename.Replace(".src", ".dat")
+        ' The ".src" extension at the end of the name is replaced regardless of case. "Folge1.src"
+        ' and "Folge1.SRC" both become "Folge1.dat".
+        mDatFilenameLong = Regex.Replace(mFilename, "\.src$", ".dat", RegexOptions.IgnoreCase)
         isDirty = False
         mDatFileKrc = New DatFileKrc(mDatFilenameLong)
 
@@ -189,7 +189,7 @@ Public Class FolgeTextBoxKrc
             Else
                 If mSrcUnit.mStartLine.Trim.StartsWith(";FOLD") Then
                     ' The ";FOLD" marker is dropped, so a fold shows only its caption.
-                    mText &= mSrcUnit.mStartLine.Substring(5).Trim + vbCrLf
+                    mText &= mSrcUnit.mStartLine.Trim.Substring(5).Trim + vbCrLf
                 Else
                     mText &= mSrcUnit.mStartLine & vbCrLf
                 End If
@@ -219,7 +219,7 @@ Public Class FolgeTextBoxKrc
             ' the high word, so position 7 gives wParam = SB_THUMBPOSITION + &H70000.
             Dim maxScrollPos As Integer = SetScrollPos(Me.Handle, SB_VERT, mCurrentScrollPos, True)
             If maxScrollPos <> -1 Then
-                PostMessageA(Me.Handle, &H115, SB_THUMBPOSITION + &H10000 * mCurrentScrollPos, 0)
+                PostMessageA(Me.Handle, &H115, SB_THUMBPOSITION + &H10000L * mCurrentScrollPos, 0)
             End If
         End If
 
