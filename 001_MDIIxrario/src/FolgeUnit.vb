@@ -174,6 +174,9 @@ Public Class FolgeUnit
 
     rx = New Regex(spsTrigCall)
     trigUnit = getTrigUnit()
+    If trigUnit Is Nothing Then
+      Return Nothing
+    End If
     For Each aSrcUnit As SrcUnit In trigUnit.mSrcUnits
       If rx.IsMatch(aSrcUnit.mStartLine) Then
         Return aSrcUnit
@@ -239,6 +242,9 @@ Public Class FolgeUnit
     runningIndex = 0
     aNum = 0
     lastCaseIndex = 0
+    If aTrigSrcUnit Is Nothing Then
+      Return lastCaseIndex
+    End If
     For Each aSrcUnit As SrcUnit In aTrigSrcUnit.mSrcUnits
       runningIndex += 1
       If rx.IsMatch(aSrcUnit.mStartLine) Then
@@ -271,6 +277,9 @@ Public Class FolgeUnit
     ' With the example above, CASE 3 and SPS_TRIG3 are inserted at index 4, before ENDSWITCH. This
     ' assumes cases are numbered 1 to n without gaps.
     pos = getLastCase(aNum, trigSrcUnit)
+    If trigSrcUnit Is Nothing Then
+      Return
+    End If
     defaultLines = getDefaultTrigLines(aNum + 1)
     trigSrcUnit.mSrcUnits.InsertRange(pos, defaultLines)
   End Sub
