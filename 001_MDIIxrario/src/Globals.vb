@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports System.Windows.Controls
 Imports System.Runtime.InteropServices
-Imports System.Threading
 
 Public Module Globals
 
@@ -339,11 +338,9 @@ Public Module Globals
 #Region "Dialogue box handling"
 
     Public Function ShowDialogue(wnd As Window) As Object
-        Dim thread As Thread = New Thread(New ThreadStart(Function() wnd.ShowDialog()))
-        ' WPF windows need an STA thread. Join blocks the caller until the dialog closes.
-        thread.SetApartmentState(ApartmentState.STA)
-        thread.Start()
-        thread.Join()
+        ' The window is shown on the thread that owns it. ShowDialog blocks the caller until the
+        ' dialog closes.
+        ShowDialogue = wnd.ShowDialog()
     End Function
 
 
