@@ -232,7 +232,7 @@ Public Class JustageDlg
             ' below.
             _mat2.Invert()
 
-            Dim _resmat As Matrix3D = substract(_mat1, _mat2)
+            Dim _resmat As Matrix3D = Matrix3D.Multiply(_mat1, _mat2)
             ' hier Rotationen rausziehen
             ' Mat.A + " " + Mat.B + " " + Mat.C
             ' YAW PITCH ROLL
@@ -241,26 +241,25 @@ Public Class JustageDlg
             Dim Pitch As Double = 0.0
             Dim Roll As Double = 0.0
 
-            ' current Euler angle x-axis rotation (Yaw degrees)
-            Yaw = Math.Atan2(_resmat.M21, _resmat.M11) * 180.0 / Math.PI
+            ' current Euler angle z-axis rotation (Yaw degrees)
+            Yaw = Math.Atan2(_resmat.M12, _resmat.M11) * 180.0 / Math.PI
 
             ' Wenn der Pitch nahe +90 / -90 ist siehe: http://www.geometrictools.com/Documentation/EulerAngles.pdf
             ' current Euler angle y-axis rotation (Pitch degrees)
-            Pitch = Math.Atan2(-_resmat.M31, _
-                               Math.Sqrt(Math.Pow(_resmat.M11, 2) + Math.Pow(_resmat.M21, 2))) * 180.0 / Math.PI
-            ' current Euler angle z-axis rotation (Roll degrees)
-            Roll = Math.Atan2(_resmat.M32, _resmat.M33) * 180.0 / Math.PI
+            Pitch = Math.Atan2(-_resmat.M13, _
+                               Math.Sqrt(Math.Pow(_resmat.M11, 2) + Math.Pow(_resmat.M12, 2))) * 180.0 / Math.PI
+            ' current Euler angle x-axis rotation (Roll degrees)
+            Roll = Math.Atan2(_resmat.M23, _resmat.M33) * 180.0 / Math.PI
 
             Dim _res As String
             _res = "{"
-            ' ToString follows the current culture, so the decimal separator depends on the system
-            ' settings.
-            _res = _res & "X " & _resmat.OffsetX.ToString
-            _res = _res & ",Y " & _resmat.OffsetY.ToString
-            _res = _res & ",Z " & _resmat.OffsetZ.ToString
-            _res = _res & ",A " & Yaw.ToString
-            _res = _res & ",B " & Pitch.ToString
-            _res = _res & ",C " & Roll.ToString & "}"
+            ' ToString uses the invariant culture, so the decimal separator is always a point.
+            _res = _res & "X " & _resmat.OffsetX.ToString(Globalization.CultureInfo.InvariantCulture)
+            _res = _res & ",Y " & _resmat.OffsetY.ToString(Globalization.CultureInfo.InvariantCulture)
+            _res = _res & ",Z " & _resmat.OffsetZ.ToString(Globalization.CultureInfo.InvariantCulture)
+            _res = _res & ",A " & Yaw.ToString(Globalization.CultureInfo.InvariantCulture)
+            _res = _res & ",B " & Pitch.ToString(Globalization.CultureInfo.InvariantCulture)
+            _res = _res & ",C " & Roll.ToString(Globalization.CultureInfo.InvariantCulture) & "}"
             Me.TbResult.Text = _res
 
         Catch ex As Exception

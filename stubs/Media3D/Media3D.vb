@@ -62,6 +62,20 @@ Namespace System.Windows.Media.Media3D
             OffsetX = c(12) : OffsetY = c(13) : OffsetZ = c(14) : M44 = c(15)
         End Sub
 
+        Public Shared Function Multiply(a As Matrix3D, b As Matrix3D) As Matrix3D
+            Dim x = a.Cells(), y = b.Cells(), c(15) As Double
+            For i = 0 To 3
+                For j = 0 To 3
+                    For k = 0 To 3
+                        c(i * 4 + j) += x(i * 4 + k) * y(k * 4 + j)
+                    Next
+                Next
+            Next
+            Dim res As Matrix3D
+            res.SetCells(c)
+            Return res
+        End Function
+
         ' Gauss-Jordan elimination with row pivoting; a (near) zero determinant throws.
         Public Sub Invert()
             Dim a = Cells(), r = Identity.Cells(), det = 1.0
