@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 
 Module KeyStates
 
-    Declare Function GetKeyState Lib "user32" (ByVal nVirtKey As Long) As Integer
+    Declare Function GetKeyState Lib "user32" (ByVal nVirtKey As Integer) As Integer
 
     Public Const VK_DOWN = &H28
     Public Const VK_LEFT = &H25
