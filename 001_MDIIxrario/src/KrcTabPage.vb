@@ -54,6 +54,7 @@ Public Class KrcTabPage
                 g.DrawString(CStr(i + 1), mTextBox.Font, Brushes.Black, 0, linePos)
                 linePos = CInt(linePos + lh)
             Next i
+            g.Dispose()
         End If
     End Sub
 
