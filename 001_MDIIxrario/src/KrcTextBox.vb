@@ -36,6 +36,7 @@ Public Class KrcTextBox
     Public Overrides Sub Commit(Optional ByVal withSaveUndo As Boolean = True)
         ' The dirty flag is set even when the text ends up unchanged.
         setDirtyFlag()
+        If withSaveUndo Then SaveUndo()
         Dim lCrsr As Cursor = mMainForm.Cursor
         mMainForm.Cursor = Cursors.WaitCursor
         If updateAll() Then
@@ -1008,7 +1009,7 @@ Public Class KrcTextBox
 
     Public Sub openFile()
         Try
-            Dim fs As New IO.FileStream(mFilename, IO.FileMode.Open)
+            Dim fs As New IO.FileStream(mFilename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             ' The file is read with the system ANSI code page. On failure the message is shown and
             ' mText keeps its previous value.
             Dim sr As New IO.StreamReader(fs, System.Text.Encoding.Default)
@@ -1185,7 +1186,7 @@ Public Class KrcTextBox
 
     End Sub
     Public Overrides Sub saveRedo()
-        mRedoBuffer.LimitedPush(mRtf)
+        mRedoBuffer.LimitedPush(Rtf)
         mRtf = Rtf
     End Sub
 
