@@ -234,15 +234,15 @@ Partial Public Class MDIParent1
 
             End Try
 
-            ' On any unpack error the progress screen is hidden and the error text shown. No child
+            ' On any unpack error the progress screen is closed and the error text shown. No child
             ' window is created.
             Try
                 Dim unZip As New UnzipClass(aFileName, aUnzippedPath)
                 unZip.UnzipNow()
             Catch ex As Exception
 
-                m_MruList.Remove(aFileName)
-                ps.Hide()
+                m_MruList.Remove(aUnzippedPath)
+                ps.Close()
                 MsgBox(ex.Message, , "Fehler beim Entpacken")
                 Exit Sub
             End Try
@@ -252,7 +252,7 @@ Partial Public Class MDIParent1
             ps.Label1.Text = MyLocals.MDLongexts
             ps.Update()
 
-            ps.Hide()
+            ps.Close()
             mfe.Show()
             ' Set after Show.
             mfe.mProjectTree.mZipname = aZipName
@@ -289,7 +289,7 @@ Partial Public Class MDIParent1
             Dim mfe As MainFormExt = New MainFormExt(mSettings.mFont, aUnzippedPath, "", "", "")
 
             mfe.MdiParent = Me
-            ps.Hide()
+            ps.Close()
             mfe.Show()
 
 
