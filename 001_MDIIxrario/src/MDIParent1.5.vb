@@ -381,12 +381,12 @@ Partial Public Class MDIParent1
         Dim i2 As Integer = 0
         Dim strings() As String = aSettingString.Split(",")
 
-        If strings.Length < 10 Then
+        If strings.Length < 11 Then
             MsgBox("Zu wenig Fenstereinstellungen")
             Return
         End If
         ' A saved window whose directory no longer exists is skipped without a message.
-        If Directory.Exists(strings(0)) = False Then Return
+        If strings(0) <> "" AndAlso Directory.Exists(strings(0)) = False Then Return
 
         ' If a number cannot be parsed, a message is shown but the window is still opened. Values
         ' not yet read stay 0.
@@ -493,6 +493,7 @@ uebergehen:
         Try
             ' A new preview dialog is created for each preview, so no page state carries over from
             ' an earlier dialog.
+            If PrintPreviewDialog1 IsNot Nothing Then PrintPreviewDialog1.Dispose()
             PrintPreviewDialog1 = New PrintPreviewDialog()
             PrintPreviewDialog1.Document = PrintDocument1
             PrintPreviewDialog1.ShowDialog()
@@ -510,6 +511,7 @@ uebergehen:
     Private Sub PrintDocument1_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.BeginPrint
         m_nFirstCharOnPage = 0
         mPage = 0
+        bj = 0
     End Sub
     Private Sub PrintDocument1_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
 
@@ -629,6 +631,8 @@ uebergehen:
             e.HasMorePages = False
             bj = 0
         End If
+        printFont.Dispose()
+        penRect.Dispose()
     End Sub
 
     ''' <summary>
