@@ -132,6 +132,9 @@ Partial Public Class MDIParent1
             MadaToolStripMenuItem.Enabled = True
             WordExportToolStripMenuItem.Enabled = True
 
+            Me.KRCBefehleToolStripMenuItem.Enabled = False
+            Me.KRCTechnologieToolStripMenuItem.Enabled = False
+
             Me.UserIniFile7ParameterToolStripMenuItem.Visible = True
             Me.UserIniFile10ParameterToolStripMenuItem.Visible = True
             Me.MakroUserRIniFile10ParameterToolStripMenuItem.Visible = True
@@ -157,6 +160,9 @@ Partial Public Class MDIParent1
 
             MadaToolStripMenuItem.Enabled = False
             WordExportToolStripMenuItem.Enabled = False
+
+            Me.KRCBefehleToolStripMenuItem.Enabled = False
+            Me.KRCTechnologieToolStripMenuItem.Enabled = False
 
             Me.UserIniFile7ParameterToolStripMenuItem.Visible = True
             Me.UserIniFile10ParameterToolStripMenuItem.Visible = True
