@@ -376,7 +376,7 @@ Partial Public Class MDIParent1
     ' SpsBausteineF on error.
     Dim sp As New SrcUnit("Dummy")
     Try
-      Dim stream As New FileStream(aFilename, FileMode.Open)
+      Dim stream As New FileStream(aFilename, FileMode.Open, FileAccess.Read)
       Dim tstream As New StreamReader(stream)
       Do While tstream.Peek <> -1
         Dim line As String
@@ -418,7 +418,7 @@ Partial Public Class MDIParent1
     ' so they are dropped.
     Dim sp As New SrcUnit("Dummy")
     Try
-      Dim stream As New FileStream(aFilename, FileMode.Open)
+      Dim stream As New FileStream(aFilename, FileMode.Open, FileAccess.Read)
       Dim tstream As New StreamReader(stream)
       Do While tstream.Peek <> -1
         Dim line As String
