@@ -193,6 +193,6 @@ Partial Public Class MDIParent1
     ''' that text the function writes into lpUserName is copied back into the caller's string. That
     ''' string must therefore already hold enough characters for the result.
     ''' </summary>
-    Public Declare Function WNetGetUser Lib "mpr.dll" Alias "WNetGetUserA" (ByVal lpName As String, ByVal lpUserName As String, ByVal lpnLength As Long) As Long
+    Public Declare Function WNetGetUser Lib "mpr.dll" Alias "WNetGetUserA" (ByVal lpName As String, ByVal lpUserName As String, ByRef lpnLength As Integer) As Long
 
 End Class
