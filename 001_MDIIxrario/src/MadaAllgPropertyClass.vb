@@ -34,7 +34,7 @@ Public Class MadaAllgPropertyClass
         Dim zeile As String
 
         '$machine.dat
-        Dim fs As IO.FileStream = New IO.FileStream(unzippedFolder & "\KRC\R1\MADA\$machine.dat", IO.FileMode.Open)
+        Dim fs As IO.FileStream = New IO.FileStream(unzippedFolder & "\KRC\R1\MADA\$machine.dat", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         Dim rd As IO.StreamReader = New IO.StreamReader(fs)
         Dim ergebnis As Integer = 0
 
@@ -82,7 +82,7 @@ Public Class MadaAllgPropertyClass
                     ' This stays True from the first line containing LOOP onward, so only calls
                     ' after that line are listed.
                     Dim sOnlyProgOfLoop As Boolean = False
-                    fs = New IO.FileStream(unzippedFolder & "\KRC\R1\cell.src", IO.FileMode.Open)
+                    fs = New IO.FileStream(unzippedFolder & "\KRC\R1\cell.src", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                     rd = New IO.StreamReader(fs)
                     Dim regexObj As New Regex("^\s*\w+\s*\(\s*\)")
                     While (Not rd.Peek = -1)
@@ -118,14 +118,14 @@ Public Class MadaAllgPropertyClass
 
                 ' This branch is not inside a Try, so a missing file throws out of the
                 ' constructor.
-                fs = New IO.FileStream(unzippedFolder & "\KRC\R1\Folgen\cell.src", IO.FileMode.Open)
+                fs = New IO.FileStream(unzippedFolder & "\KRC\R1\Folgen\cell.src", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                 rd = New IO.StreamReader(fs)
                 Dim regexObj As New Regex("FOLGE\d+\s*\(\s*\)")
                 While (Not rd.Peek = -1)
                     zeile = rd.ReadLine
 
-                    ' Upper-casing makes "Folge" match. Trimming lets the ';' test and index 5
-                    ' work on indented lines.
+                    ' Upper-casing makes "Folge" match. Trimming lets the ';' test work on
+                    ' indented lines.
                     zeile = zeile.ToUpper.Trim
 
                     If Not zeile.StartsWith(";") Then
@@ -133,7 +133,7 @@ Public Class MadaAllgPropertyClass
                         If regexObj.IsMatch(zeile) Then
 
                             ' 5 is the length of "FOLGE", so "FOLGE12()" gives "12".
-                            For pos = 5 To zeile.Length - 1
+                            For pos = regexObj.Match(zeile).Index + 5 To zeile.Length - 1
                                 If Not mInZahlen.Contains(zeile(pos)) Then
                                     Exit For
                                 Else
