@@ -64,9 +64,9 @@ Public Class MadaBasePropertyClass
     ''' </summary>
     Private Function isUsedBase(ByVal i As Integer, ByVal aBaseData As BaseData) As Boolean
 
-        If aBaseData.mBaseName.Trim <> "B" & (i + 1) Then Return True
+        If Trim(aBaseData.mBaseName) <> "B" & (i + 1) Then Return True
         ' mBaseType holds everything after '=' including spaces, hence the Trim.
-        If aBaseData.mBaseType.Trim <> "#NONE" Then Return True
+        If Trim(aBaseData.mBaseType) <> "#NONE" Then Return True
 
         If aBaseData.mBaseDataX <> "0.0" Then Return True
         If aBaseData.mBaseDataY <> "0.0" Then Return True
@@ -109,7 +109,7 @@ Public Class MadaBasePropertyClass
         ' the list before BASE_NAME, BASE_TYPE and BASE_DATA lines can be indexed into it.
         Dim StringArray As New List(Of String)
         Try
-            Dim fs As New System.IO.FileStream(mBaseFileName, System.IO.FileMode.Open)
+            Dim fs As New System.IO.FileStream(mBaseFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim rd As New System.IO.StreamReader(fs)
             Do While rd.Peek <> -1
                 StringArray.Add(rd.ReadLine)
