@@ -87,8 +87,7 @@ Public Class MadaBinPropertyClass
 
         Try
             ' FileMode.Open throws on a missing file; the catch only shows the message.
-            Dim subFileStream As New FileStream(apath, FileMode.Open)
-            Dim subStreamReader As New StreamReader(subFileStream)
+            Using subFileStream As New FileStream(apath, FileMode.Open, FileAccess.Read), subStreamReader As New StreamReader(subFileStream)
             Dim  f As Integer = 0
             Dim i As Integer = 0
             Dim aLine As String
@@ -169,6 +168,7 @@ Public Class MadaBinPropertyClass
 
             subStreamReader.Close()
             subFileStream.Close()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -190,14 +190,14 @@ Public Class MadaBinPropertyClass
         Dim fo2 As String = "DECL BIN_TYPE $BIN_IN"
         Dim anz As String = ""
         Try
-            Dim subFileStream As New FileStream(acustomdat, FileMode.Open)
-            Dim subStreamReader As New StreamReader(subFileStream)
+            Using subFileStream As New FileStream(acustomdat, FileMode.Open, FileAccess.Read), subStreamReader As New StreamReader(subFileStream)
             Dim alineString As String
             Dim i As Integer = 0
 
 
             While subStreamReader.Peek <> -1
                 alineString = subStreamReader.ReadLine
+                anz = ""
                 If alineString.Contains(fo2) Then
 
                     i = fo2.Length
@@ -244,6 +244,7 @@ Public Class MadaBinPropertyClass
 
             subStreamReader.Close()
             subFileStream.Close()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -259,8 +260,7 @@ Public Class MadaBinPropertyClass
 
         setBinCount(acustomdat)
         Try
-            Dim subFileStream As New FileStream(acustomdat, FileMode.Open)
-            Dim subStreamReader As New StreamReader(subFileStream)
+            Using subFileStream As New FileStream(acustomdat, FileMode.Open, FileAccess.Read), subStreamReader As New StreamReader(subFileStream)
             Dim i As Integer = 0
 
 
@@ -415,6 +415,7 @@ Public Class MadaBinPropertyClass
 
             subStreamReader.Close()
             subFileStream.Close()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -429,14 +430,19 @@ Public Class MadaBinPropertyClass
         End Get
         Set(ByVal value As String)
 
-            ' Inputs and outputs are updated independently; if the index is beyond one list, that
-            ' side keeps the values of the previously selected group.
+            ' Inputs and outputs are updated independently; if the index is beyond the input list,
+            ' the input fields are emptied; beyond the output list, that side keeps the values of
+            ' the previously selected group.
             If mBinInDatas.Count > Integer.Parse(value) Then
 
                 _BinNo = CInt(value)
                 _InFbit = mBinInDatas.Item(_BinNo).fbit
                 _InLen = mBinInDatas.Item(_BinNo).len
                 _InParity = mBinInDatas.Item(_BinNo).parity
+            Else
+                _InFbit = ""
+                _InLen = ""
+                _InParity = ""
             End If
             If mBinOutDatas.Count > Integer.Parse(value) Then
 
