@@ -94,7 +94,7 @@ Public Class MadaCalTabPage
         mGroupBx.Controls.Add(mFevAchse6Tb)
         AddControlSet(mGroupBx)
         mGroupBx = New GroupBox()
-        If aArchivType = ArchivTypes.VKRC5 Or aArchivType = ArchivTypes.VKRC3 Then
+        If aArchivType = ArchivTypes.VKRC5 Or aArchivType = ArchivTypes.VKRC3 Or aArchivType = ArchivTypes.Krc Then
             mGroupBx.Text = "Calib Difference Tool"
         Else
             mGroupBx.Text = "Motor Difference Tool"
@@ -309,7 +309,7 @@ Public Class MadaCalTabPage
         Dim calFileName As String = unzippedFolder
         Dim lFevSection As String
         Dim lDiffSection As String
-        Dim fileStream As FileStream
+        Dim fileStream As FileStream = Nothing
         Dim streamReader As StreamReader
         Dim lLine As String
         Dim lData As String = ""
@@ -332,7 +332,7 @@ Public Class MadaCalTabPage
             Else
                 Throw New Exception(MCTPInvalidArchiv)
             End If
-            fileStream = New FileStream(calFileName, FileMode.Open)
+            fileStream = New FileStream(calFileName, FileMode.Open, FileAccess.Read)
             streamReader = New StreamReader(fileStream)
             Do While streamReader.Peek <> -1
                 lLine = streamReader.ReadLine
@@ -419,6 +419,7 @@ Public Class MadaCalTabPage
             streamReader.Close()
             fileStream.Close()
         Catch ex As Exception
+            If fileStream IsNot Nothing Then fileStream.Close()
 
         End Try
         Return False
