@@ -24,7 +24,7 @@ Public Class MadaClassF
         Dim done As Boolean = False
         Dim filepath As String
         filepath = Path.Combine(mUnzippedFolder, "SYSTEM.VA")
-        Dim fs As New FileStream(filepath, FileMode.Open)
+        Dim fs As New FileStream(filepath, FileMode.Open, FileAccess.Read)
         Dim sr As New StreamReader(fs)
 
         While sr.Peek <> -1 And done = False
@@ -69,7 +69,7 @@ Public Class MadaClassF
         Dim roboTyp As String = ""
         Dim filepath As String
         filepath = Path.Combine(mUnzippedFolder, "SYMOTN.VA")
-        Dim fs As New FileStream(filepath, FileMode.Open)
+        Dim fs As New FileStream(filepath, FileMode.Open, FileAccess.Read)
         Dim sr As New StreamReader(fs)
 
         While sr.Peek <> -1 And done = False
@@ -95,26 +95,29 @@ Public Class MadaClassF
         Dim done As Boolean = False
         Dim filepath As String
         filepath = Path.Combine(mUnzippedFolder, "SYSTEM.VA")
-        Dim fs As New FileStream(filepath, FileMode.Open)
+        Dim fs As New FileStream(filepath, FileMode.Open, FileAccess.Read)
         Dim sr As New StreamReader(fs)
 
-        While sr.Peek <> -1 And done = False
-            l = sr.ReadLine
-            If l.Contains("$APPLICATION") Then
-                ' The version sits two lines below the $APPLICATION line. mAppversion is set only
-                ' if that line comes before the FNO line, because the loop stops at FNO.
+        Try
+            While sr.Peek <> -1 And done = False
                 l = sr.ReadLine
-                l = sr.ReadLine
-                mAppversion = getData(l)
-            End If
-            If l.Contains("FNO") Then
-                done = True
-                Dim en As String = Mid(getData(l), 2)
-                applic = Mid(en, 1, Len(en) - 1)
-            End If
-        End While
-        sr.Close()
-        fs.Close()
+                If l.Contains("$APPLICATION") Then
+                    ' The version sits two lines below the $APPLICATION line. mAppversion is set
+                    ' only if that line comes before the FNO line, because the loop stops at FNO.
+                    l = sr.ReadLine
+                    l = sr.ReadLine
+                    mAppversion = getData(l)
+                End If
+                If l.Contains("FNO") Then
+                    done = True
+                    Dim en As String = Mid(getData(l), 2)
+                    applic = Mid(en, 1, Len(en) - 1)
+                End If
+            End While
+        Finally
+            sr.Close()
+            fs.Close()
+        End Try
         Return applic
 
     End Function
@@ -132,13 +135,13 @@ Public Class MadaClassF
         Dim l As String = ""
         Dim filepath As String
         filepath = Path.Combine(mUnzippedFolder, "SYMOTN.VA")
-        Dim fs As New FileStream(filepath, FileMode.Open)
+        Dim fs As New FileStream(filepath, FileMode.Open, FileAccess.Read)
         Dim sr As New StreamReader(fs)
         Dim gruppendatei As String = ""
 
         ' Each line is tested on the pass after it is read. The first pass tests the empty
         ' starting value.
-        While sr.Peek <> -1
+        While l IsNot Nothing
 
             For acht = 1 To 4
                 If InStr(UCase(l), "$SCR_GRP[" & acht & "].$NUM_AXES") <> 0 Then
