@@ -47,9 +47,9 @@ Public Class MadaInterbusPropertyClass
         Dim mInterbusStRead As StreamReader
 
         Try
-            ' The archive root is joined with a fixed relative path. This FileStream overload asks
-            ' for read/write access, so a missing or read-only file ends in False.
-            mInterbusFile = New FileStream(unzippedFolder & "\C\KRC\Roboter\Init\ibspci1.ini", FileMode.Open)
+            ' The archive root is joined with a fixed relative path. The file is opened for reading
+            ' only, so a missing file ends in False.
+            mInterbusFile = New FileStream(unzippedFolder & "\C\KRC\Roboter\Init\ibspci1.ini", FileMode.Open, FileAccess.Read)
             mInterbusStRead = New StreamReader(mInterbusFile)
 
             Dim location As Integer
