@@ -37,9 +37,9 @@ Public Class MadaSoftEndPropertyClass
         ' all.
         Dim vZahlCharacters As String = "-.0123456789"
         Try
-            ' This FileStream overload opens with read/write access. A missing, read-only or
-            ' locked file throws and lands in the Catch below.
-            Dim tmpFST As New IO.FileStream(mTorqFileName, IO.FileMode.Open)
+            ' The file is opened for reading only. A missing or locked file throws and lands in
+            ' the Catch below.
+            Dim tmpFST As New IO.FileStream(mTorqFileName, IO.FileMode.Open, IO.FileAccess.Read)
             Dim mReader As New IO.StreamReader(tmpFST)
 
 
@@ -93,7 +93,7 @@ Public Class MadaSoftEndPropertyClass
         End Try
 
         Try
-            Dim tmpFST As New IO.FileStream(mSoftEndFileName, IO.FileMode.Open)
+            Dim tmpFST As New IO.FileStream(mSoftEndFileName, IO.FileMode.Open, IO.FileAccess.Read)
             Dim mReader As New IO.StreamReader(tmpFST)
 
 
@@ -105,9 +105,9 @@ Public Class MadaSoftEndPropertyClass
             ' the twelfth $SOFTP_END are never read.
             While (mReader.Peek <> -1 And tmpCounterCom <= 12)
                 Dim tmpLine As String = mReader.ReadLine
-                ' Positive limits are only searched for after all twelve negative limits have been
-                ' found. A $SOFTP_END line that appears before the twelfth $SOFTN_END is skipped.
-                If tmpCounter < 13 Then
+                ' A line that is not the next expected $SOFTN_END is checked for the next
+                ' expected $SOFTP_END.
+                If tmpCounter < 13 AndAlso tmpLine.StartsWith(String.Format(tmpString, tmpCounter)) Then
                     Dim tmpBeginn As String = String.Format(tmpString, tmpCounter)
                     If tmpLine.StartsWith(tmpBeginn) Then
                         Dim tmpZahl As String = ""
