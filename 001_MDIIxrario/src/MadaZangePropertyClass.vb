@@ -54,7 +54,7 @@ Public Class MadaZangePropertyClass
 
         ' Any exception ends parsing, and entries added before it stay in the lists.
         Try
-            Dim fs As New FileStream(mZangeFileName, FileMode.Open)
+            Dim fs As New FileStream(mZangeFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim rd As New StreamReader(fs)
 
             Do While rd.Peek <> -1
