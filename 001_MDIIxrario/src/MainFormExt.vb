@@ -231,14 +231,14 @@ Partial Public Class MainFormExt
 
 
     ''' <summary>
-    ''' Re-reads the type-dependent settings for the current mUnzippedPath. Types below 128 use
-    ''' kuka_con.mdb and vw_user.ini. Types from 128 upward use RefListe.txt, vw_user.ini and the
-    ''' macro ini files.
+    ''' Re-reads the type-dependent settings for the current mUnzippedPath. Types below 128 other
+    ''' than Fanuc and Abb use kuka_con.mdb and vw_user.ini. Types from 128 upward use RefListe.txt,
+    ''' vw_user.ini and the macro ini files.
     ''' </summary>
     Public Sub initializeTest()
         mArchivType = getArchivType()
         'Set mLangTextQuelle to default vaue to read to read kuka_con.mdb
-        If mArchivType < 128 Then
+        If mArchivType < 128 AndAlso mArchivType <> Globals.ArchivTypes.Fanuc AndAlso mArchivType <> Globals.ArchivTypes.Abb Then
             If Me.mLangTextQuelle = "" Then
                 Me.mLangTextQuelle = Me.mUnzippedPath & "\C\KRC\Data\kuka_con.mdb"
             End If
@@ -388,16 +388,20 @@ Partial Public Class MainFormExt
             ' vw_user.ini; a mismatch only shows a message. An ini with exactly 7 parameters goes
             ' to mUserIniFile7, any other count to mUserIniFile10.
             Me.mUserParas = countUserParas()
-            Dim vkrcStandard7 As New UserIniFile(Me.mUnzippedPath & "\C\KRC\Roboter\Init\vw_user.ini")
-            'Check for same paramaetercount
-            If Me.mUserParas <> vkrcStandard7.mParaCount Then
-                MsgBox("Different number of parameters defined at vw_user.ini and vw_user.src")
-            End If
-            If vkrcStandard7.mParaCount = 7 Then
-                Me.mIoSettings.mUserIniFile7 = vkrcStandard7
-            Else
-                Me.mIoSettings.mUserIniFile10 = vkrcStandard7
-            End If
+            Try
+                Dim vkrcStandard7 As New UserIniFile(Me.mUnzippedPath & "\C\KRC\Roboter\Init\vw_user.ini")
+                'Check for same paramaetercount
+                If Me.mUserParas <> vkrcStandard7.mParaCount Then
+                    MsgBox("Different number of parameters defined at vw_user.ini and vw_user.src")
+                End If
+                If vkrcStandard7.mParaCount = 7 Then
+                    Me.mIoSettings.mUserIniFile7 = vkrcStandard7
+                Else
+                    Me.mIoSettings.mUserIniFile10 = vkrcStandard7
+                End If
+            Catch ex As System.Exception
+                MsgBox(ex.Message & vbCrLf & Me.mUnzippedPath & "\C\KRC\Roboter\Init\vw_user.ini")
+            End Try
         End If
         'Drawn tree oly for vkrc/VKRC3/fanuc, IO_ein... files aside
         If mArchivType = Globals.ArchivTypes.VKRC5 Or mArchivType = Globals.ArchivTypes.VKRC3 Or mArchivType = Globals.ArchivTypes.VKRC34 Or mArchivType = Globals.ArchivTypes.Krc Then
@@ -534,8 +538,8 @@ Partial Public Class MainFormExt
         Dim numbers As String = "0123456789"
         Dim i As Integer = 0
         'Reading config.dat
-        Dim fs As FileStream
-        Dim sr As StreamReader
+        Dim fs As FileStream = Nothing
+        Dim sr As StreamReader = Nothing
         Dim aFilename As String = Path.Combine(Me.mUnzippedPath, "KRC\R1\System\$config.dat")
         Dim aRex As New Regex("(POS |AXIS )X")
         Dim aRexDef As New Regex("DECL PDAT") 'for moving params: Dynamik changes breaking at ABC_2DEG.dat
@@ -546,7 +550,7 @@ Partial Public Class MainFormExt
         Dim aIbusRex As New Regex("^IBUS_SEGMENT")
         Dim aName As String = ""
         Try
-            fs = New FileStream(aFilename, FileMode.Open)
+            fs = New FileStream(aFilename, FileMode.Open, FileAccess.Read)
             sr = New StreamReader(fs)
             While sr.Peek <> -1
                 Dim s As String = sr.ReadLine
@@ -612,6 +616,8 @@ Partial Public Class MainFormExt
             sr.Close()
             fs.Close()
         Catch ex As Exception
+            If sr IsNot Nothing Then sr.Close()
+            If fs IsNot Nothing Then fs.Close()
             MsgBox(ex.Message)
             Return
         End Try
@@ -1246,16 +1252,16 @@ Partial Public Class MainFormExt
         If TypeOf Me.SplitContainer1.Panel2.Controls(0) Is SplitContainer Then
             Dim aSpltContainer As SplitContainer = CType(Me.SplitContainer1.Panel2.Controls(0), SplitContainer)
             If aSpltContainer.Panel1.Controls(0) IsNot mActiveMainTabControl Then
-                If CType(aSpltContainer.Panel1.Controls(0), MainTabControl).removeTab(afilename.ToLower) Then
+                If CType(aSpltContainer.Panel1.Controls(0), MainTabControl).isOpen(afilename.ToLower) <> FileTypes.none Then
                     Exit Sub
                 End If
             Else
-                If CType(aSpltContainer.Panel2.Controls(0), MainTabControl).removeTab(afilename.ToLower) Then
+                If CType(aSpltContainer.Panel2.Controls(0), MainTabControl).isOpen(afilename.ToLower) <> FileTypes.none Then
                     Exit Sub
                 End If
             End If
         End If
-        mActiveMainTabControl.removeTab(afilename.ToLower)
+        mActiveMainTabControl.isOpen(afilename.ToLower)
     End Sub
     ''' <summary>
     ''' Same routing as addTab: the non-active pane is asked first, and the active one only if the
@@ -1852,7 +1858,7 @@ Partial Public Class MainFormExt
         Dim found As Boolean = False
         Dim aCycFound As Boolean = False
         Try
-            fs = New FileStream(aFilename, FileMode.Open)
+            fs = New FileStream(aFilename, FileMode.Open, FileAccess.Read)
             sr = New StreamReader(fs)
             Dim s As String = ""
             While Not (sr.Peek = -1 Or aCycFound)
@@ -1914,6 +1920,7 @@ Partial Public Class MainFormExt
                 s = sr.ReadLine
                 If s.Trim.StartsWith(aLimitString) Then
                     aFound = True
+                    s = s.Trim
                     For i As Integer = aLimitString.Length To s.Length - 1
                         If Not numbers.Contains(s.Chars(i)) Then
                             Exit For
@@ -1942,9 +1949,11 @@ Partial Public Class MainFormExt
     Private Function readIoSize() As Integer
         Dim aCount As Integer = 4096
         Dim aFilename As String = Path.Combine(Me.mUnzippedPath, "KRC\Steu\MADA\$option.dat")
+        Dim aFs As FileStream = Nothing
+        Dim aSr As StreamReader = Nothing
         Try
-            Dim aFs As FileStream = New FileStream(aFilename, FileMode.Open, FileAccess.Read)
-            Dim aSr As StreamReader = New StreamReader(aFs)
+            aFs = New FileStream(aFilename, FileMode.Open, FileAccess.Read)
+            aSr = New StreamReader(aFs)
             Dim s As String
             Dim aFound As Boolean = False
             Dim aSearchString As String = "INT $SET_IO_SIZE="
@@ -1965,6 +1974,8 @@ Partial Public Class MainFormExt
             aSr.Close()
             aFs.Close()
         Catch ex As Exception
+            If aSr IsNot Nothing Then aSr.Close()
+            If aFs IsNot Nothing Then aFs.Close()
             MsgBox(ex.Message)
 
         End Try
@@ -2421,7 +2432,7 @@ Partial Public Class MainFormExt
         End If
         If success = True Then
             MsgBox(MyLocals.MFUserSelected)
-        Else
+        ElseIf res = DialogResult.OK Then
             MsgBox(errorMessage & vbCrLf & aUserDefDlg.FileName)
         End If
         Me.updatePathInfo()
@@ -2451,10 +2462,11 @@ Partial Public Class MainFormExt
         Dim res As String = aText
         Dim aGraph As Graphics = aTextBox.CreateGraphics
         Dim i As Integer = 0
-        While aGraph.MeasureString(res, aTextBox.Font).Width > aTextBox.Width
+        While aText.Length >= 3 AndAlso i < aText.Length AndAlso aGraph.MeasureString(res, aTextBox.Font).Width > aTextBox.Width
             i += 1
             res = aText.Substring(0, 3) & "..." & aText.Substring(i)
         End While
+        aGraph.Dispose()
         Return res
     End Function
     Public Sub updatePathInfo()
