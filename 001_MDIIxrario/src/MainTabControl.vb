@@ -14,6 +14,7 @@ Public Class MainTabControl
     Inherits TabControl
 
     Public mMainForm As MainFormExt
+    Private mContextMenu As ContextMenuStrip
 
     ''' <summary>
     ''' The form is kept for the life of the control, and every Add method compares this control
@@ -36,7 +37,9 @@ Public Class MainTabControl
     Private Sub MainTabControl_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseClick
         If e.Button = MouseButtons.Right Then
             ' Rechtsklick
+            If mContextMenu IsNot Nothing Then mContextMenu.Dispose()
             Dim contextMenu As New ContextMenuStrip()
+            mContextMenu = contextMenu
             ' Menüeinträge erstellen 
             Dim item As New ToolStripMenuItem
             item.Text = MyLocals.MTCSchliessen    ' Schließen
@@ -71,7 +74,7 @@ Public Class MainTabControl
         If TabPages.Count > 0 Then
             For i = 0 To TabPages.Count - 1
                 tPage = TabPages(i)
-                ' Compared case-sensitively, unlike the Add methods other than AddProgTab.
+                ' Compared case-sensitively, unlike the Add methods.
                 If aEditLocation.mFilename = (TryCast(tPage, BaseTabPage)).mFileName Then
                     SelectTab(i)
                     'auf Scrollposition und Selection positionieren
@@ -81,9 +84,8 @@ Public Class MainTabControl
                 End If
             Next
         End If
-        ' True is returned whether or not a page matched, so the result does not tell the caller
-        ' whether the view moved.
-        Return True
+        ' False is returned when no page matched.
+        Return False
     End Function
 
     ''' <summary>
@@ -179,9 +181,7 @@ Public Class MainTabControl
         End If
         For i = 0 To TabPages.Count - 1
             tPage = TabPages(i)
-            ' Compared case-sensitively, so the same file given with different letter case opens a
-            ' second page.
-            If filename = (TryCast(tPage, BaseTabPage)).mFileName Then
+            If sameFileName(filename, (TryCast(tPage, BaseTabPage)).mFileName) Then
                 'auf bereits geöffneten Tab positionieren
                 SelectTab(i)
                 'Focus dem aktiven Fenster übergeben
@@ -258,6 +258,7 @@ NewTab:
                 Case 512   '10.01.2018
                     tPage = New FolgeTabPage85(mMainForm, filename) '10.01.2018
                 Case Else
+                    tPage = Nothing
                     MsgBox("Unbekannter Archivtyp")
             End Select
             If tPage IsNot Nothing Then
@@ -276,9 +277,8 @@ NewTab:
                     End If
                 End If
             End If
-            ' Also reached for an unknown archive type, so True does not prove that a page was
-            ' added.
-            Return True
+            ' True only when a page was added.
+            Return tPage IsNot Nothing
         End If
 
         Return False
@@ -320,13 +320,13 @@ NewTab:
             SelectTab(TabPages.Count - 1)
             'Focus dem Editorfenster übergeben
             If TypeOf tPage Is FolgeTabPageKrc Then
-                ' On a new page only findCounter is tested and aLineNo is not forwarded, so a line
-                ' number alone just focuses the editor.
-                If findCounter > 0 Then
+                ' On a new page either a search hit or a line number greater than 0 triggers the
+                ' jump.
+                If findCounter > 0 Or aLineNo > 0 Then
                     'Focus dem aktiven Fenster übergeben
                     Me.Focus()
                     'auf ersten gefundenen Text positionieren
-                    DirectCast(tPage, FolgeTabPageKrc).mTextBox.selectText(aText, findCounter)
+                    DirectCast(tPage, FolgeTabPageKrc).mTextBox.selectText(aText, findCounter, aLineNo)
                 Else
                     'Focus dem Editorfenster übergeben
                     DirectCast(tPage, FolgeTabPageKrc).mTextBox.Focus()
@@ -569,7 +569,7 @@ NewTab:
             SelectTab(TabPages.Count - 1)
             'Focus dem Editorfenster übergeben
             If TypeOf tPage Is KrcTabPage Then
-                ' Unlike AddFolgeTabKrc, a new page here also jumps when only aLineNo is greater
+                ' As in AddFolgeTabKrc, a new page here also jumps when only aLineNo is greater
                 ' than 0.
                 If findCounter > 0 Or aLineNo > 0 Then
                     'Focus dem aktiven Fenster übergeben
@@ -657,8 +657,7 @@ NewTab:
             Next i
         End If
 
-        ' No return value is set on this path, so the function returns False even after a page is
-        ' added.
+        ' True is returned once a page is added on this path.
         If Me Is mMainForm.mActiveMainTabControl Then
             'Neues Tab öffnen
             tPage = New SimTabPage(mMainForm, aFilename)
@@ -666,6 +665,7 @@ NewTab:
             TabPages.Add(tPage)
             'SelectTab
             SelectTab(TabPages.Count - 1)
+            Return True
         End If
     End Function
 
@@ -698,15 +698,15 @@ NewTab:
     End Function
 
     ''' <summary>
-    ''' Fanuc archives get the F variant and every other archive type the V variant. The result is
-    ''' not assigned, so this function always returns False.
+    ''' Fanuc archives get the F variant and every other archive type the V variant. The result of
+    ''' the variant is returned.
     ''' </summary>
     Public Function AddMadaTab(ByVal unzippedFolder As String) As Boolean  '3.11.2016
 
         If mMainForm.mArchivType = Globals.ArchivTypes.Fanuc Then   '3.11.2016
-            AddMadaTabF(unzippedFolder)                     '3.11.2016
+            Return AddMadaTabF(unzippedFolder)                     '3.11.2016
         Else                                                '3.11.2016
-            AddMadaTabV(unzippedFolder)                    '3.11.2016
+            Return AddMadaTabV(unzippedFolder)                    '3.11.2016
         End If                                              '3.11.2016
     End Function
 
@@ -845,7 +845,7 @@ NoTab:
             Dim aBaseTextBox As BaseTextBox = Globals.mMDIParent.getActiveBaseTextBox()
 
             ' The first matching TypeOf branch wins. Controls a branch does not assign keep their
-            ' previous state; for example mLbUser83 is set only by the 83 and 8 branches.
+            ' previous state; for example mLbUser83 is set only by the 83, 8 and 5 branches.
             Select Case mMainForm.mArchivType
                 Case Globals.ArchivTypes.None
                     If TypeOf SelectedTab Is FolgeTabPage83 Then
@@ -890,6 +890,7 @@ NoTab:
                     ElseIf TypeOf SelectedTab Is FolgeTabPage5 Then
                         mMainForm.mLbUser5.Enabled = True
                         mMainForm.mLbUser8.Enabled = False
+                        mMainForm.mLbUser83.Enabled = False
                         mMainForm.mLbUserR8.Enabled = False
                         mMainForm.mLBUserR83.Enabled = False
                         mMainForm.mLbUserS.Enabled = False
@@ -898,8 +899,10 @@ NoTab:
 
                         mMainForm.btUserIniVkrc5.Enabled = True
                         mMainForm.btUserIniVkrc8.Enabled = False
+                        mMainForm.btUserIniVkrc83.Enabled = False
 
                         mMainForm.btMakroUserR8.Enabled = False
+                        mMainForm.btMakroUserR83.Enabled = False
                         mMainForm.btMakroUserS.Enabled = False
 
                         mMainForm.btFanucUser.Enabled = False
