@@ -47,6 +47,7 @@ Public Class MakroTabPage
                 End Try
 
                 If Not g Is Nothing Then
+                    Using g
                     Dim pos As Single = mTextBox.getFirstCharPos
                     Dim lineHeight As Single = mTextBox.getLineHeight
                     ' pos is negative when scrolled. With pos -60 and line height 15, fline is 4
@@ -67,6 +68,7 @@ Public Class MakroTabPage
                         g.DrawString(i + 1, mTextBox.Font, Brushes.Black, 0, yPos)
                         yPos += lineHeight
                     Next i
+                    End Using
                 End If
             End If
         End If
