@@ -183,7 +183,7 @@ Public Class MakroTextBox
     ''' model. The error row is i + 1, which is 1-based.
     ''' </summary>
     Private Function MakroUebersetzen() As Boolean
-        If mShowFanuc Then Return False
+        If mShowFanuc OrElse mMakroUnit Is Nothing Then Return False
         Dim oldcursor As System.Windows.Forms.Cursor = Me.Cursor
         Me.mErrClass = Nothing
         Me.mLastModifiedRow = -1
@@ -539,7 +539,7 @@ Public Class MakroTextBox
 
     Function handleDoubleClick() As Boolean
         If mMakroUnit Is Nothing Then Return True
-        If Me.mCurrentRow <> -1 Then
+        If Me.mCurrentRow <> -1 AndAlso Me.mCurrentRow < Me.Lines.Length Then
             Dim Lines As String() = Me.Lines
             Select Case mSpsUnit.getSpsTypeM(Lines(Me.mCurrentRow))
                 Case SpsUnit.SpsTypes.users
@@ -581,12 +581,14 @@ Public Class MakroTextBox
             lUserSpsUnit.createStartLineM()
             Dim newrow As String = lUserSpsUnit.getShortSpsRow
             Dim Lines As String() = Me.Lines
-            ' The whole text is reassigned with the rebuilt row, then translated and redrawn.
+            ' The whole text is reassigned with the rebuilt row, then translated, and redrawn only if
+            ' that succeeds.
             Lines(Me.mCurrentRow) = newrow
             Me.Lines = Lines
             Me.SelectionStart = pos
-            MakroUebersetzen()
-            UpdateView()
+            If MakroUebersetzen() Then
+                UpdateView()
+            End If
 
         End If
     End Sub
@@ -618,8 +620,9 @@ Public Class MakroTextBox
             Lines(Me.mCurrentRow) = newrow
             Me.Lines = Lines
             Me.SelectionStart = pos
-            MakroUebersetzen()
-            UpdateView()
+            If MakroUebersetzen() Then
+                UpdateView()
+            End If
 
         End If
     End Sub
