@@ -16,7 +16,7 @@ Public Class MakroUnit
         rowTypeAnfang
     End Enum
     Public Sub New(ByVal aSrcUnit As SrcUnit, ByVal aMainForm As MainFormExt, ByVal aKrcType As Globals.ArchivTypes)
-        mSpsUnit = New SpsUnit(Nothing, aMainForm, mArchivType)
+        mSpsUnit = New SpsUnit(Nothing, aMainForm, aKrcType)
         mArchivType = aKrcType
         mMainForm = aMainForm
         mSrcUnit = aSrcUnit
