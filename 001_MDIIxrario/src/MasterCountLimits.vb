@@ -37,7 +37,7 @@ Public Class MasterCountLimits
             Dim lStr As String = ""
             Dim lFileName As String = Path.Combine(mFilename, "SYSMAST.VA")
 
-            lFileStream = New FileStream(lFileName, FileMode.Open)
+            lFileStream = New FileStream(lFileName, FileMode.Open, FileAccess.Read)
             lStreamReader = New StreamReader(lFileStream)
 
             ' Master_done 
@@ -86,15 +86,15 @@ Public Class MasterCountLimits
 
     Private Sub getMaxArmload()
         Const lcEditableValues As String = "-.eE0123456789"
+        Dim lFileStream As FileStream = Nothing
         Try
-            Dim lFileStream As FileStream
             Dim lStreamReader As StreamReader
             Dim lStr As String = ""
             Dim lPos As Integer
             Dim lNextChar As String
             Dim lFileName As String = Path.Combine(mFilename, "SYMOTN.VA")
 
-            lFileStream = New FileStream(lFileName, FileMode.Open)
+            lFileStream = New FileStream(lFileName, FileMode.Open, FileAccess.Read)
             lStreamReader = New StreamReader(lFileStream)
 
             While lStreamReader.Peek <> -1
@@ -129,6 +129,8 @@ Public Class MasterCountLimits
 
         Catch ex As Exception
 
+        Finally
+            If lFileStream IsNot Nothing Then lFileStream.Close()
         End Try
 
     End Sub
@@ -137,16 +139,16 @@ Public Class MasterCountLimits
     
     Private Sub getLimits()
         Const lcEditableValues As String = "0123456789"
+        Dim lFileStream As FileStream = Nothing
 
         Try
-            Dim lFileStream As FileStream
 
             Dim lStreamReader As StreamReader
             Dim lStr As String = ""
             Dim lIndex As Integer
             Dim lFileName As String = Path.Combine(mFilename, "SYMOTN.VA")
 
-            lFileStream = New FileStream(lFileName, FileMode.Open)
+            lFileStream = New FileStream(lFileName, FileMode.Open, FileAccess.Read)
             lStreamReader = New StreamReader(lFileStream)
 
             ' --- Anzahl der Gruppen feststellen 
@@ -175,7 +177,7 @@ Public Class MasterCountLimits
             lFileStream.Close()
 
             ' Reopened to scan from the start, since the reader only moves forward.
-            lFileStream = New FileStream(lFileName, FileMode.Open)
+            lFileStream = New FileStream(lFileName, FileMode.Open, FileAccess.Read)
             lStreamReader = New StreamReader(lFileStream)
 
             ' -- User und Main Laden
@@ -218,6 +220,8 @@ Public Class MasterCountLimits
 
         Catch ex As Exception
 
+        Finally
+            If lFileStream IsNot Nothing Then lFileStream.Close()
         End Try
 
     End Sub
@@ -246,14 +250,13 @@ Public Class MasterCountLimits
     ''' </summary>
     Private Sub getFanucPayloadData()
         Const lcZiffern As String = "0123456789"
+        Dim lFileStream As FileStream = Nothing
 
         Try
-
-            Dim lFileStream As FileStream
             Dim lStreamReader As StreamReader
             Dim lStr As String = ""
             Dim lFileName As String = Path.Combine(mFilename, "SYMOTN.VA")
-            lFileStream = New FileStream(lFileName, FileMode.Open)
+            lFileStream = New FileStream(lFileName, FileMode.Open, FileAccess.Read)
             lStreamReader = New StreamReader(lFileStream)
             While lStreamReader.Peek <> -1
                 lStr = lStreamReader.ReadLine()
@@ -351,6 +354,8 @@ Public Class MasterCountLimits
             lFileStream.Close()
         Catch ex As Exception
 
+        Finally
+            If lFileStream IsNot Nothing Then lFileStream.Close()
         End Try
     End Sub
 End Class
