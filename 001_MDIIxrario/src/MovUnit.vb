@@ -1898,7 +1898,7 @@ Public Class MovUnit
                 Exit For
             End If
         Next
-        If aRow(index) = "=" Then
+        If index < aRow.Length AndAlso aRow(index) = "=" Then
             mString.Add("=")
 
         Else
@@ -3251,7 +3251,8 @@ Public Class MovUnit
 
     ''' <summary>
     ''' Stores the call number in mParas(18), which is parameter 19, or in mParas(19) for LIN
-    ''' SUCHEN. The counter is raised before it is stored, so starting from 0 the first trigger move
+    ''' SUCHEN; archive types from 128 up move both by two, as in getPoints and updateFooter.
+    ''' The counter is raised before it is stored, so starting from 0 the first trigger move
     ''' gets 1. "-1" marks a move without a trigger.
     ''' </summary>
     Overridable Function setSpsCallCounterPara(ByRef spsCallCounter As Integer) As Boolean
@@ -3260,6 +3261,9 @@ Public Class MovUnit
         aTriggerIndex = 0
         If mMovType = movTypes.LinSuchen Then
             aTriggerIndex = 1
+        End If
+        If mArchivType >= 128 Then
+            aTriggerIndex = aTriggerIndex + 2
         End If
         If mSrcUnit.mSpsFlags.mHasSpsTrig Then
             spsCallCounter = spsCallCounter + 1
@@ -3483,8 +3487,8 @@ Public Class MovUnit
     End Sub
 
     ''' <summary>
-    ''' Returns an ErrClass reported at rownum + 1 of the last jump, or Nothing. With an empty
-    ''' Spruenge, tempSprungLabel stays Nothing and Nothing is returned.
+    ''' Returns an ErrClass reported at rownum + 1 of the first jump without a label, or Nothing.
+    ''' With an empty Spruenge, tempSprungLabel stays Nothing and Nothing is returned.
     ''' </summary>
     Function checkSpsLabelAndSpruenge( _
         ByVal Labels As UniqueElementList, _
@@ -3498,11 +3502,15 @@ Public Class MovUnit
         err = False
         tempSprungLabel = Nothing
         For Each tempSprungLabel In Spruenge
+            err = False
             For Each tempLabel As SprungLabel In Labels
                 If tempLabel.number = tempSprungLabel.number Then
                     err = True
                 End If
             Next
+            If Not err Then
+                Exit For
+            End If
         Next
         If Not err AndAlso TypeOf tempSprungLabel Is SprungLabel Then
             mErr = New ErrClass(tempSprungLabel.rownum + 1, MyLocals.MUnoGoal)
