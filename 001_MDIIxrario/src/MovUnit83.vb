@@ -49,7 +49,7 @@ Public Class MovUnit83
         Next
 
 
-        If aRow(lIndex) = "=" Then
+        If lIndex < aRow.Length AndAlso aRow(lIndex) = "=" Then
             lArrList.Add("=")
         Else
             Throw New Exception(MyLocals.MUIsExp)
