@@ -125,7 +125,6 @@ Partial Public Class MovUnitKrc
 
         tempStr = ""
         If aRow(nextChar - 1) = ":" Then
-            nextChar += 1
 
             For nextChar = nextChar To aRow.Length - 1
                 If aRow(nextChar) = " " Then Exit For
