@@ -105,7 +105,7 @@ Partial Public Class MovUnitKrc
         ' LCPDAT1)". $LOAD also takes TOOL_NO.
         mRow = "SPLINE WITH $VEL= SVEL_CP( " & mMovValues.vel & "), $TOOL= STOOL( F" & mMovValues.coord1
         mRow = mRow & ".TOOL_NO), $BASE= SBASE( F" & mMovValues.coord1 & ".BASE_NO), $IPO_MODE= SIPO_MODE( F" & mMovValues.coord1 & ".IPO_FRAME), $LOAD= SLOAD( F" & mMovValues.coord1
-        mRow = mRow & ".TOOL_NO), $ACC= SACC_CP( L" & mMovValues.pdat & "), $ORI_TYPE= SORI_TYP( L" & mMovValues.pdat & "), SCIRC_TYPE= SCIRC_TYP( L" & mMovValues.pdat & "), $JERK= SJERK( L" & mMovValues.pdat & ")"
+        mRow = mRow & ".TOOL_NO), $ACC= SACC_CP( L" & mMovValues.pdat & "), $ORI_TYPE= SORI_TYP( L" & mMovValues.pdat & "), $CIRC_TYPE= SCIRC_TYP( L" & mMovValues.pdat & "), $JERK= SJERK( L" & mMovValues.pdat & ")"
         '";FOLD SPLINE H1 Vel=1.000 m/s CPDAT1 Tool[18]:F-Ausl1a [Base]%{NCO}x;%{PE}%MKUKATPBASIS,%CMOVE,%VPTP,%P 2:H1, 3:, 5:1.000, 7:1"
         '";FOLD SPLINE H1 Vel=1.000 m/s CPDAT1 Tool[18]:F-Ausl1a[Base]:Base [aaa]%{NCO}x;%{PE}%MKUKATPBASIS,%CMOVE,%VPTP,%P 2:H1, 3:, 5:1.000, 7:1"
         If mSrcUnit.mSrcUnits.Count > 0 Then
@@ -412,7 +412,6 @@ Partial Public Class MovUnitKrc
         Next '==":MybaseName"
         mVal = ""
         If aRow(mPos - 1) = ":" Then 'MyBase 
-            mPos = mPos + 1
             For mPos = mPos To aRow.Length - 1
                 If aRow(mPos) = " " Then Exit For
                 mVal = mVal & aRow(mPos)
