@@ -145,8 +145,6 @@ Partial Public Class MovUnitKrc
 
             ' es kann ein Basename kommen, wenn es einen gibt, dann mit Doppelpunkt davor
             If aRow(ipos - 1) = ":" Then
-                ipos += 1
-
                 Do While ipos < aRow.Length
                     If aRow(ipos) = " " Then
                         Exit Do
@@ -245,7 +243,7 @@ Partial Public Class MovUnitKrc
         End If
 
         If mMovValues.arctyp = "ARC_ON" Then
-            mSrcUnit.mStartLine &= mMovValues.vel
+            mSrcUnit.mStartLine &= mMovValues.vel & ", 7:"
         Else
             mSrcUnit.mStartLine &= "2, 7:"
         End If
@@ -450,8 +448,6 @@ Partial Public Class MovUnitKrc
 
             ' es kann ein Basename kommen, wenn es einen gibt, dann mit Doppelpunkt davor
             If aRow(ipos - 1) = ":" Then
-                ipos += 1
-
                 Do While ipos < aRow.Length
                     If aRow(ipos) = " " Then
                         Exit Do
@@ -544,7 +540,7 @@ Partial Public Class MovUnitKrc
         End If
 
         If mMovValues.arctyp = "ARC_ON" Then
-            mSrcUnit.mStartLine &= mMovValues.vel
+            mSrcUnit.mStartLine &= mMovValues.vel & ", 8:"
         Else
             mSrcUnit.mStartLine &= "2, 8:"
         End If
@@ -576,7 +572,7 @@ Partial Public Class MovUnitKrc
         If mMovValues.arctyp = "ARC" Then
             tmpA20 &= "ARC_SWIP,ADEFAULT,M" & mMovValues.weldset & "," & mMovValues.prog & ")"
         ElseIf mMovValues.arctyp = "ARC_ON" Then
-            tmpA20 &= "ARC_ON,A" & mMovValues.weldset & ",MDEFAULT,M" & mMovValues.prog & ")"
+            tmpA20 &= "ARC_ON,A" & mMovValues.weldset & ",MDEFAULT," & mMovValues.prog & ")"
         Else
             tmpA20 &= mMovValues.arctyp & "_V,ADEFAULT,M" & mMovValues.weldset & "," & mMovValues.prog & ")"
         End If
