@@ -89,14 +89,16 @@ Partial Public Class MovUnitKrc
                         Case Else
                             ' An I/O keyword counts only when a token follows it. The header then
                             ' shows the keyword, that token and the quoted abbreviation from the
-                            ' language texts.
+                            ' language texts, which stands in place of a quoted text after the
+                            ' token.
                             If (mSpsValues.Count > pc + 1) Then
                                 ioTypAbb = mTextBox.mMainForm.mLangTexteTree.getLangtextAbb(ioTyp, mSpsValues(pc + 1))
                                 ioTypAbb = " '" & ioTypAbb & "'"
                                 mSrcUnit.mStartLine += " " & mSpsValues(pc)
                                 mSrcUnit.mStartLine += " " & mSpsValues(pc + 1)
                                 mSrcUnit.mStartLine += ioTypAbb
-                                pc = pc + 2
+                                pc = pc + 1
+                                If mSpsValues.Count > pc + 1 AndAlso mSpsValues(pc + 1).StartsWith("'") Then pc = pc + 1
                             End If
                     End Select
                 End If
