@@ -263,7 +263,7 @@ Partial Public Class MovUnitKrc
 
         'create SrcUnit
         mSrcUnit.mSrcUnits.Clear()
-        aString = "TRIGGER WHEN DISTANCE=1 DELAY=" & mSpsValues(6) & " DO PULSE($OUT[" & mSpsValues(1) & "]," & _
+        aString = "TRIGGER WHEN DISTANCE=" & If(mSpsValues(5) = "START", "0", "1") & " DELAY=" & mSpsValues(6) & " DO PULSE($OUT[" & mSpsValues(1) & "]," & _
                 mSpsValues(3) & "," & mSpsValues(4) & ")"
 
         Dim newSrcUnit As New SrcUnitKrc(aString)
@@ -549,6 +549,7 @@ Partial Public Class MovUnitKrc
             position = aSysval.mStartLine.IndexOf("TQM_TRIGGERID=")
             If position > 0 Then
                 position += 14
+                tmNoStr = ""
                 ' Every digit from the marker to the end of the line is collected, not only the
                 ' digits directly after "=".
                 For position = position To aSysval.mStartLine.Length - 1
