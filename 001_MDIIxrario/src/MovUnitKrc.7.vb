@@ -237,6 +237,7 @@ Partial Public Class MovUnitKrc
         Dim aText As String
         bCount = aRow.IndexOf(";")
         If bCount = -1 Then Throw New Exception("';' expected")
+        mSpsValues.Clear()
         mSpsValues.Add(";")
         ' Everything after the first ";" is kept as it stands, leading spaces included.
         aText = aRow.Substring(bCount + 1)
@@ -245,9 +246,9 @@ Partial Public Class MovUnitKrc
     End Function
     Public Sub createCommentStartLine()
         Dim st As Integer = mSrcUnit.mStartLine.IndexOf(";%")
-        Dim x As Integer = mSrcUnit.mStartLine.IndexOf("2:")
-        ' Without "2:" the row is a plain comment rather than a fold, so it is rewritten as ";"
-        ' plus the text.
+        Dim x As Integer = If(st = -1, -1, mSrcUnit.mStartLine.IndexOf("2:", st))
+        ' Without "2:" after ";%" the row is a plain comment rather than a fold, so it is rewritten
+        ' as ";" plus the text.
         If x = -1 Then
             mSrcUnit.mStartLine = ";" & mSpsValues(1)
             Return
@@ -640,6 +641,10 @@ Partial Public Class MovUnitKrc
                     Exit For
                 Else
                     stmp &= aRow(i)
+                    If aRow(i) = "(" Then
+                        i = i + 1
+                        Exit For
+                    End If
                 End If
             Next
 
