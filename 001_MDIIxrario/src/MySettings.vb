@@ -179,9 +179,9 @@ Public Class MySettings
         If (iIndexkommt > 0) Then
             iIndexkommt = iIndexkommt + 2
             For i = iIndexkommt To sPoint.Length - 1 Step 1
-                ' Only digits are taken. A minus sign ends the number at once, leaving an empty
-                ' string that fails conversion, and readall then falls back to (0, 0).
-                If Not (zahl.Contains(sPoint(i))) Then
+                ' Digits are taken, with one leading minus sign for positions left of or above
+                ' the primary screen.
+                If Not (zahl.Contains(sPoint(i)) OrElse (sPoint(i) = "-"c AndAlso sZahlX = "")) Then
                     Exit For
                 End If
                 sZahlX = sZahlX & sPoint(i)
@@ -194,7 +194,7 @@ Public Class MySettings
         If (iIndexkommt > 0) Then
             iIndexkommt = iIndexkommt + 2
             For i = iIndexkommt To sPoint.Length - 1 Step 1
-                If Not (zahl.Contains(sPoint(i))) Then
+                If Not (zahl.Contains(sPoint(i)) OrElse (sPoint(i) = "-"c AndAlso sZahlY = "")) Then
                     Exit For
                 End If
                 sZahlY = sZahlY & sPoint(i)
@@ -354,9 +354,9 @@ Public Class MySettings
         
         DokuPath = GetSetting(mApplicationName, "Files", "DokuPath", "")
         Try
-            ' A missing key gives "", which replaces the field's initial path. The Catch value
-            ' applies only if GetSetting throws.
-            VWAbbDokuPath = GetSetting(mApplicationName, "Files", "VwAbbDoku", "")
+            ' A missing key keeps the field's initial path. The Catch value applies only if
+            ' GetSetting throws.
+            VWAbbDokuPath = GetSetting(mApplicationName, "Files", "VwAbbDoku", VWAbbDokuPath)
         Catch ex As Exception
             VWAbbDokuPath = "Unbekannt"
         End Try
@@ -375,9 +375,8 @@ Public Class MySettings
         TempFolder = GetSetting(mApplicationName, "Files", "TempFolder", "")
         SpsBausteineF = GetSetting(mApplicationName, "Files", "SpsBausteineF", "")
         Try
-            ' As with VwAbbDoku, a missing key gives "" and replaces the initial value. The Catch
-            ' value applies only on an exception.
-            AbbDokuPath = GetSetting(mApplicationName, "Files", "AbbDokuPath", "")
+            ' A missing key keeps the initial value. The Catch value applies only on an exception.
+            AbbDokuPath = GetSetting(mApplicationName, "Files", "AbbDokuPath", AbbDokuPath)
         Catch ex As Exception
             AbbDokuPath = "https://library.e.abb.com/public/688894b98123f87bc1257cc50044e809/Technical%20reference%20manual_RAPID_3HAC16581-1_revJ_en.pdf"
         End Try
