@@ -198,6 +198,7 @@ Public MustInherit Class PrinterClass
         rtfhelper.Font = Me.Font
         rtfhelper.Text = " "
         Dim sl() = rtfhelper.Rtf.Split(Chr(13))
+        rtfhelper.Dispose()
         If sl.Length > 1 Then
             Dim dl() = sl(1).Split(" ")
             If dl.Length > 1 Then
@@ -318,7 +319,9 @@ Public MustInherit Class PrinterClass
 								End If
 							Else
 								If s(.mCharPos) = ControlChars.Tab Then
-									checkWordEndRow()
+									If mLabelStart = -1 Then
+										checkWordEndRow()
+									End If
 								Else
 									If s(.mCharPos) = " " Then
 										If mLabelStart = -1 Then
