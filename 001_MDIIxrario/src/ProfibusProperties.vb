@@ -44,6 +44,7 @@ Public Class ProfibusProperties
         Dim result As String = "Ip nicht gefunden"
         Dim fileName As String = System.IO.Path.Combine(mUnzippedPath, "C\KRC\Roboter\Rdc\kliconfig.xml")
         Dim reader As New XmlTextReader(fileName)
+        Try
 
         ' The elements must appear in this order in the file. A missing one ends the chain and the
         ' default text is returned.
@@ -57,7 +58,9 @@ Public Class ProfibusProperties
             result = reader.ReadContentAsString()
         End If
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
         Return result
     End Function
     Public Function getNetworkArchivPath() As String
@@ -68,6 +71,7 @@ Public Class ProfibusProperties
         Dim fileName As String = Path.Combine(mUnzippedPath, "C\KRC\Roboter\Rdc\RobotData.xml")
 
         Dim reader As New XmlTextReader(fileName)
+        Try
 
         If xmlSetElement(reader, "RdcConfiguration") _
             AndAlso reader.MoveToAttribute("NetworkArchivePath") Then
@@ -75,7 +79,9 @@ Public Class ProfibusProperties
             result = reader.ReadContentAsString()
         End If
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
         Return result
 
@@ -84,13 +90,16 @@ Public Class ProfibusProperties
         Dim result As String = "Crc nicht gefunden"
         Dim fileName As String = Path.Combine(mUnzippedPath, "C\KRC\Roboter\Config\User\Common\sctlcrc.xml")
         Dim reader As New XmlTextReader(fileName)
+        Try
         If xmlSetElement(reader, "SafetyInfo") _
             AndAlso reader.MoveToAttribute("ParameterCrc") Then
 
             result = reader.ReadContentAsString
         End If
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
         Return result
 
     End Function
