@@ -266,7 +266,12 @@ Public Class ProgSuchDlg
         Else
             mSearchText = CoSearchText.Text
         End If
-        createRegex(mSearchText)
+        Try
+            createRegex(mSearchText)
+        Catch ex As ArgumentException
+            MsgBox(ex.Message)
+            Return
+        End Try
         If mMainForm.Text = MyLocals.StrKeinArchiv Then
             startSucheOhneArchiv()
         Else
@@ -361,7 +366,9 @@ Public Class ProgSuchDlg
                     ' createRegex is reused here to build a pattern for the single word. It
                     ' overwrites mSearchRegex and mSearchRegexString, so after this loop they hold
                     ' the last word's pattern, not the user's search.
-                    mMainForm.replaceAllTextOfSearchResult(createRegex(EItem.SubItems(col.wort).Text), _
+                    Dim vWort As String = EItem.SubItems(col.wort).Text
+                    If CbRegex.Checked Then vWort = Regex.Escape(vWort)
+                    mMainForm.replaceAllTextOfSearchResult(createRegex(vWort), _
                                                            mReplaceText, EItem.SubItems(col.pfad).Text)
 
                 Catch inner As Exception
@@ -499,7 +506,7 @@ Public Class ProgSuchDlg
             Dim match As Match = mSearchRegex.Match(line, searchStartPos)
 
             If match.Success Then
-                searchStartPos = match.Index + match.Length
+                searchStartPos = match.Index + Math.Max(match.Length, 1)
 
                 ' Die Originalzeile muss übergeben werden, sonst beim Aufruf von SelectZeile
                 ' mehrfaches Auswählen
