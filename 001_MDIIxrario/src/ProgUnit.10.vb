@@ -66,7 +66,7 @@ Partial Public Class ProgUnit
         iHelp = aLine.IndexOf("RESUME_PROG")
         ' 11 is the length of "RESUME_PROG".
         iHelp += 11
-        aSb.Append("  RESUME_PROG")
+        aSb.Append("RESUME_PROG")
         For iHelp = iHelp To aLine.Length - 1
             If aLine.Chars(iHelp) <> " " Then Exit For
         Next iHelp
