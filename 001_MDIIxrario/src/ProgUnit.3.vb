@@ -17,8 +17,8 @@ Partial Public Class ProgUnit
         For i = i To (aRow.Length - 1)
             If aRow.Chars(i) <> " " Then Exit For
         Next i
-        ' An optional G mask is read first. Whether fixed-index parsing follows depends on a "("
-        ' anywhere in aRow, not only after this bracket. Otherwise parseInd2Options reads up to
+        ' An optional G mask is read first. Fixed-index parsing follows when aRow contains a "("
+        ' and the bracket at hand starts with a digit or R. Otherwise parseInd2Options reads up to
         ' ':' or ']'.
         If enableGPMask Then
             If aRow.Chars(i) = "G" Then
@@ -27,7 +27,7 @@ Partial Public Class ProgUnit
             End If
         End If
         'andere Indexoptionen, Ziffern oder Rxxxx haben Vorrang!
-        If aRow.Contains("(") Then
+        If aRow.Contains("(") AndAlso (ziffern.Contains(aRow.Chars(i)) OrElse aRow.Chars(i) = "R") Then
             '       fester Index
             res.Append(parseInd1Options(i, aRow, 32766))
         Else
@@ -412,6 +412,7 @@ Partial Public Class ProgUnit
             Dim lj As New StringBuilder(20)
             Dim firstLeftIsLog As Boolean = False
             più = False
+            reachedLogOp = False
             res.Append(getLeftIfPara(i, aRow, firstLeftIsLog))
             ' Logical or read-out left sides need an operator matching rxLogOp and a right side
             ' from getRightIfLogPara. All other left sides need rxCompOp and a number or register
