@@ -110,9 +110,9 @@ Partial Public Class ProgUnit
     ''' <returns>PULSE parameter string</returns>
     Private Function getPulsePara(ByRef i As Integer, ByVal aRow As String) As String
         Dim sb As New StringBuilder(20)
-        ' The search covers the whole row, so i moves to the first "PULSE" even if reading started
-        ' elsewhere.
-        i = aRow.IndexOf("PULSE")
+        ' The search starts at the "PULSE" just read (or at i), so an earlier "PULSE" in the row
+        ' is not taken.
+        i = aRow.IndexOf("PULSE", Math.Max(0, i - 5))
         If i >= 0 Then
             sb.Append("PULSE")
             For i = i + 5 To aRow.Length - 1
