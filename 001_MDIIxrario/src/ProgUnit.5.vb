@@ -100,7 +100,7 @@ Partial Public Class ProgUnit
             If aLine(i) <> " " Then Exit For
         Next
 
-        If aLine(i) = "," Then
+        If i < aLine.Length AndAlso aLine(i) = "," Then
             'TB Rxx[xx],xx
             sb.Append(",")
             i = i + 1
@@ -226,7 +226,7 @@ Partial Public Class ProgUnit
 
         ' The PR[..]=LPOS/JPOS part is optional. Without a comma after the label index, only
         ' ",LBL[..]" is returned.
-        If aLine(i) = "," Then
+        If i < aLine.Length AndAlso aLine(i) = "," Then
             tSB.Append(",")
             i = i + 1
         Else
@@ -611,7 +611,7 @@ Partial Public Class ProgUnit
                         If aLine(i) <> " " Then Exit For
                     Next
                     ' The ",PR[n]" part is optional; without a comma only Tool_Offset is written.
-                    If aLine(i) = "," Then
+                    If i < aLine.Length AndAlso aLine(i) = "," Then
                         MovOptSB.Append(",")
                         i = i + 1
                         For i = i To aLine.Length - 1
@@ -650,7 +650,7 @@ Partial Public Class ProgUnit
                         If aLine(i) <> " " Then Exit For
                     Next
                     ' The ",PR[n]" part is optional; without a comma only Offset is written.
-                    If aLine(i) = "," Then
+                    If i < aLine.Length AndAlso aLine(i) = "," Then
                         MovOptSB.Append(",")
                         i = i + 1
 
