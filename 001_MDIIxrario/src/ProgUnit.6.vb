@@ -166,8 +166,8 @@ Partial Public Class ProgUnit
     End Function
 
     ''' <summary>
-    ''' Linear move. It has the same step order as handleJRow, but speed digits come from ziffern
-    ''' and there are more units and termination kinds.
+    ''' Linear move. It has the same step order as handleJRow, but there are more units and
+    ''' termination kinds.
     ''' </summary>
     Private Function handleLRow(aLine As String, ByRef iMain As Integer, ByRef iSub As Integer) As String
         Dim sbVal As Object
@@ -190,7 +190,7 @@ Partial Public Class ProgUnit
         Next
         sbVal = New StringBuilder(10)
         For pos = pos To aLine.Length - 1
-            If Not ziffern.Contains(aLine(pos)) Then Exit For
+            If Not dZiffern.Contains(aLine(pos)) Then Exit For
             sbVal.Append(aLine(pos))
         Next
         If sbVal.Length = 0 Then
