@@ -135,6 +135,11 @@ Partial Public Class ProgUnit
 
         numberSb = New Text.StringBuilder(10)
         For i = i To aRow.Length - 1
+            If aRow(i) <> " " Then
+                Exit For
+            End If
+        Next
+        For i = i To aRow.Length - 1
             If ", ".Contains(aRow(i)) Then Exit For
             numberSb.Append(aRow(i))
         Next
@@ -170,6 +175,11 @@ Partial Public Class ProgUnit
         aSb.Append(numberSb.ToString)
 
         numberSb = New Text.StringBuilder(10)
+        For i = i To aRow.Length - 1
+            If aRow(i) <> " " Then
+                Exit For
+            End If
+        Next
         For i = i To aRow.Length - 1
             If ", ".Contains(aRow(i)) Then Exit For
             numberSb.Append(aRow(i))
