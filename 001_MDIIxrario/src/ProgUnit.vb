@@ -109,7 +109,7 @@ Partial Public Class ProgUnit
             "^\s*\d*\s*:\s*COL DETECT ON", "^\s*\d*\s*:\s*COL DETECT OFF", "^\s*\d*\s*:\s*COL GUARD ADJUST", _
             "^\s*\d*\s*:\s*MONITOR(?!\sEND)", "^\s*\d*\s*:\s*MONITOR END", "^\s*\d*\s*:\s*STICK DETECT ON", "^\s*\d*\s*:\s*STICK DETECT OFF", "^\s*\d*\s*:\s*PS", _
             "^\s*\d*\s*:\s*=", "^\s*\d*\s*:\s*ELSE", "^\s*\d*\s*:\s*ENDIF", "^\s*\d*\s*:\s*END(?!\s*FOR)", "^\s*\d*\s*:\s*IB", "^\s*\d*\s*:\s*PNIO", _
-            "^\s*\d*\s*:\s*(PROMPT BOX MSG|LIST MENU|OP\. ENTRY MENU|CLEAR USER PAGE|FORCE USER PAGE|HAND1 AUF|HAND2 AUF|HAND2 ENTSP|SEND EVENT|SEND DATA|SEND SYSVAR|GET DATA|REQUEST MENU|PROMPT BOX YN)", _
+            "^\s*\d*\s*:\s*(PROMPT BOX MSG|LIST MENU|STATUS MENU|OP\. ENTRY MENU|CLEAR USER PAGE|FORCE USER PAGE|HAND1 AUF|HAND1 ENTSP|HAND2 AUF|HAND2 ENTSP|SEND EVENT|SEND DATA|SEND SYSVAR|GET DATA|REQUEST MENU|PROMPT BOX YN)", _
             "^\s*\d*\s*:\s*DEFENC", _
             "^\s*\d*\s*:\s*GONE_TIME", _
             "^\s*\d*\s*:\s*LINE\[", _
@@ -413,7 +413,7 @@ Partial Public Class ProgUnit
         Try
             ' A read error only shows a message. Parsing then goes on with whatever lines were
             ' read, possibly none.
-            fs = New FileStream(mFileName, FileMode.Open)
+            fs = New FileStream(mFileName, FileMode.Open, FileAccess.Read)
             ' Encoding.Default is the system's ANSI code page, not UTF-8.
             sr = New StreamReader(fs, Encoding.Default)
             While sr.Peek() <> -1
@@ -452,6 +452,7 @@ Partial Public Class ProgUnit
                 ' line without joining.
                 If fullRow.Contains("/POS") Then
                     newLines.Add(fullRow)
+                    i += 1
                     Exit For
                 End If
                 ' Joins a statement that spans several lines until the text ends with ";". For
