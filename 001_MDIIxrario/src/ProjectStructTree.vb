@@ -140,6 +140,7 @@ Public Class ProjectStructTree
             mSortedList = mScanner.getProgStruct(count)
 
             If mSortedList Is Nothing Then
+                Me.EndUpdate()
                 Me.Cursor = currentCursor
                 Exit Sub
             End If
@@ -173,6 +174,7 @@ Public Class ProjectStructTree
             Me.EndUpdate()
 
           Catch ex As Exception
+            Me.EndUpdate()
 
 
         End Try
@@ -195,14 +197,14 @@ Public Class ProjectStructTree
         Dim tmpLine As String
         Dim tmpComment As String = "&COMMENT "
 
-        Dim myStream As FileStream
+        Dim myStream As FileStream = Nothing
         Dim strmReader As StreamReader
 
         Dim gefundenerKommentar As String = ""
 
         Try
 
-            myStream = New FileStream(aFilename, FileMode.Open)
+            myStream = New FileStream(aFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             ' Encoding.Default is the system ANSI code page, not UTF-8.
             strmReader = New StreamReader(myStream, System.Text.Encoding.Default)
             Dim foundText As Boolean = False
@@ -211,7 +213,7 @@ Public Class ProjectStructTree
             Do Until strmReader.Peek = -1 Or foundText
                 tmpLine = strmReader.ReadLine()
                 If tmpLine.Trim().StartsWith(tmpComment) Then
-                    gefundenerKommentar = tmpLine.Substring(tmpComment.Length)
+                    gefundenerKommentar = tmpLine.Trim().Substring(tmpComment.Length)
                     foundText = True
                 End If
             Loop
@@ -220,6 +222,7 @@ Public Class ProjectStructTree
             myStream.Close()
 
         Catch ex As Exception
+            If myStream IsNot Nothing Then myStream.Close()
             Console.WriteLine(aFilename)
             Return ""
         End Try
