@@ -100,7 +100,8 @@ Public Class ProjectStructTreeF
     End Sub
 
     ''' <summary>
-    ''' Rebuilds the whole tree. Any exception is swallowed and partial nodes stay in the tree.
+    ''' Rebuilds the whole tree. Any exception is shown in a message box and partial nodes stay in
+    ''' the tree.
     ''' </summary>
     Private Sub refreshTree()
 
@@ -122,6 +123,7 @@ Public Class ProjectStructTreeF
             mSortedList = mScanner.getProgStructF(count)
 
             If mSortedList Is Nothing Then
+                Me.EndUpdate()
                 Me.Cursor = currentCursor
                 Exit Sub
             End If
@@ -161,7 +163,8 @@ Public Class ProjectStructTreeF
             Me.EndUpdate()
 
         Catch ex As Exception
-
+            Me.EndUpdate()
+            MsgBox(ex.Message)
         End Try
 
         ' The cursor is restored on both success and a caught exception.
@@ -228,7 +231,7 @@ Public Class ProjectStructTreeF
         Dim ch As Char
         Dim tmpComment As String = "COMMENT|KOMMENTAR"
 
-        Dim myStream As FileStream
+        Dim myStream As FileStream = Nothing
         Dim strmReader As StreamReader
 
         Dim ret As String = ""
@@ -239,7 +242,7 @@ Public Class ProjectStructTreeF
 
         Try
 
-            myStream = New FileStream(aFilename, FileMode.Open)
+            myStream = New FileStream(aFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             strmReader = New StreamReader(myStream, System.Text.Encoding.Default)
             Dim foundText As Boolean = False
 
@@ -284,6 +287,7 @@ Public Class ProjectStructTreeF
 
         Catch ex As Exception
             ' Any read error discards text already collected and returns "".
+            If myStream IsNot Nothing Then myStream.Close()
             Return ""
         End Try
 
