@@ -88,6 +88,7 @@ Public Class ProjectStructTreeKrc
             mSortedList = mScanner.getProgStructKrc(count)
 
             If mSortedList Is Nothing Then
+                Me.EndUpdate()
                 Me.Cursor = currentCursor
                 Exit Sub
             End If
@@ -122,7 +123,7 @@ Public Class ProjectStructTreeKrc
             Me.EndUpdate()
 
         Catch ex As Exception
-
+            Me.EndUpdate()
         End Try
 
         ' The cursor is restored on both success and a caught exception.
@@ -224,12 +225,12 @@ Public Class ProjectStructTreeKrc
         Dim tmpLine As String
         Dim tmpComment As String = "&COMMENT"
 
-        Dim myStream As FileStream
+        Dim myStream As FileStream = Nothing
         Dim strmReader As StreamReader
         Dim gefundenerKommentar As String = ""
 
         Try
-            myStream = New FileStream(aFileName, FileMode.Open)
+            myStream = New FileStream(aFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             strmReader = New StreamReader(myStream, System.Text.Encoding.Default)
             Dim foundText As Boolean = False
 
@@ -237,7 +238,7 @@ Public Class ProjectStructTreeKrc
             Do Until strmReader.Peek = -1 Or foundText
                 tmpLine = strmReader.ReadLine()
                 If tmpLine.Trim().StartsWith(tmpComment) Then
-                    gefundenerKommentar = tmpLine.Substring(tmpComment.Length)
+                    gefundenerKommentar = tmpLine.TrimStart().Substring(tmpComment.Length)
                     foundText = True
                 End If
             Loop
@@ -247,6 +248,7 @@ Public Class ProjectStructTreeKrc
 
         Catch ex As Exception
             ' Any open or read error returns "", so the node shows only its file name.
+            If myStream IsNot Nothing Then myStream.Close()
             Return ""
         End Try
 
