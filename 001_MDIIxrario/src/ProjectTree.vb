@@ -414,7 +414,7 @@ Public Class ProjectTree
         Dim sr As System.IO.StreamReader
         Dim comment As String = ""
         Try
-            fs1 = New System.IO.FileStream(aFilename, System.IO.FileMode.Open)
+            fs1 = New System.IO.FileStream(aFilename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             sr = New System.IO.StreamReader(fs1, System.Text.Encoding.Default)
             Dim line As String
             Dim foundComment As Boolean = False
@@ -438,7 +438,8 @@ Public Class ProjectTree
     ''' <summary>
     ''' Gives a program a new number and comment, and does the same for its .dat partner unless the
     ''' path contains "makro". Returns 0 when the target did not exist, 1 when an existing target
-    ''' was deleted first, and 2 when the user refused to overwrite; in that case nothing changes.
+    ''' was deleted first, and 2 when the user refused to overwrite or the target could not be
+    ''' deleted; in that case nothing changes.
     ''' </summary>
     Public Overrides Function rename2(ByVal aFilename As String, ByVal newNumbers As String, ByVal newComment As String) As Integer
         Dim destPath As String
@@ -463,11 +464,13 @@ Public Class ProjectTree
             Dim shortFileName As String = destPath.Substring(numberIndex)
             Dim destPath2 As String = destPath.Replace(shortFileName, newFileName)
             Dim fs1 As System.IO.FileStream
-            ' Existence is tested by opening the file. Any failure, a missing file included,
-            ' counts as no clash and the rename goes ahead.
+            Dim clash As Boolean = False
+            ' Existence is tested by opening the file. Any failure to open it, a missing file
+            ' included, counts as no clash and the rename goes ahead.
             Try
                 fs1 = New System.IO.FileStream(destPath2, System.IO.FileMode.Open)
                 fs1.Close()
+                clash = True
                 Dim res As MsgBoxResult = MsgBox(MyLocals.PTFileExists1 + vbCrLf + _
                                                  destPath2 + vbCrLf + MyLocals.PTFileExists2, MsgBoxStyle.YesNo)
                 If res = MsgBoxResult.No Then
@@ -484,6 +487,10 @@ Public Class ProjectTree
                     result = 1
                 End If
             Catch ex As Exception
+                If clash Then
+                    MsgBox(ex.Message)
+                    Return 2
+                End If
             End Try
         End If
 
@@ -564,8 +571,8 @@ Public Class ProjectTree
 
         Dim lines As List(Of String) = New List(Of String)
         Try
-            Dim fs2 As System.IO.FileStream = New System.IO.FileStream(aFilename, System.IO.FileMode.Open)
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs2)
+            Dim fs2 As System.IO.FileStream = New System.IO.FileStream(aFilename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs2, System.Text.Encoding.Default)
             Dim line As String
             Dim foundComment As Boolean = False
             While sr.Peek <> -1
@@ -593,7 +600,7 @@ Public Class ProjectTree
             End If
 
             Dim fs As System.IO.FileStream = New System.IO.FileStream(destPath, System.IO.FileMode.Create)
-            Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(fs)
+            Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(fs, System.Text.Encoding.Default)
             For Each line In lines
                 sw.WriteLine(line)
             Next
@@ -658,7 +665,7 @@ Public Class ProjectTree
         End If
         Try
             Dim fs1 As System.IO.FileStream = New System.IO.FileStream(aFilename, System.IO.FileMode.Open)
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1)
+            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1, System.Text.Encoding.Default)
             Dim om As List(Of String) = New List(Of String)
             Dim lines As List(Of String) = New List(Of String)
             Dim newLine As String
@@ -778,7 +785,7 @@ Public Class ProjectTree
         End If
         ofd.Filter = "Fanuc Makros (*.ls)|*.ls|Alle Dateien (*.*)|*.*"
         If ofd.ShowDialog(Me) = DialogResult.OK Then
-            Globals.mMDIParent.mSettings.LastOpenFileFolder = ofd.FileName
+            Globals.mMDIParent.mSettings.LastOpenFileFolder = System.IO.Path.GetDirectoryName(ofd.FileName)
 
             ' A file with any line starting with "KOMMENTAR" is refused. A read error counts as
             ' not German.
@@ -821,7 +828,7 @@ Public Class ProjectTree
     Private Function isGerman(ByVal aFilename As String) As Boolean
         Dim result As Boolean = False
         Try
-            Dim fs1 As System.IO.FileStream = New System.IO.FileStream(aFilename, System.IO.FileMode.Open)
+            Dim fs1 As System.IO.FileStream = New System.IO.FileStream(aFilename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1, System.Text.Encoding.Default)
             While sr.Peek <> -1
                 Dim lin As String = sr.ReadLine()
@@ -849,7 +856,7 @@ Public Class ProjectTree
 
         Try
             Dim fs1 As System.IO.FileStream = New System.IO.FileStream(aFilename, System.IO.FileMode.Open)
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1)
+            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1, System.Text.Encoding.Default)
             Dim om As List(Of String) = New List(Of String)
             Dim lines As List(Of String) = New List(Of String)
             Dim newLine As String
@@ -920,7 +927,7 @@ Public Class ProjectTree
 
         Try
             Dim fs1 As System.IO.FileStream = New System.IO.FileStream(aFilename, System.IO.FileMode.Open)
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1)
+            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1, System.Text.Encoding.Default)
             Dim om As List(Of String) = New List(Of String)
             Dim lines As List(Of String) = New List(Of String)
             Dim newLine As String
@@ -970,10 +977,10 @@ Public Class ProjectTree
     Private Sub copyFile(ByVal aSrcPath As String, ByVal aDestPath As String)
         'Make a copy
         Try
-            Dim fs1 As System.IO.FileStream = New System.IO.FileStream(aSrcPath, System.IO.FileMode.Open)
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1)
+            Dim fs1 As System.IO.FileStream = New System.IO.FileStream(aSrcPath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs1, System.Text.Encoding.Default)
             Dim fs2 As System.IO.FileStream = New System.IO.FileStream(aDestPath, System.IO.FileMode.Create)
-            Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(fs2)
+            Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(fs2, System.Text.Encoding.Default)
             Dim line As String
             While sr.Peek <> -1
                 line = sr.ReadLine
@@ -1082,9 +1089,10 @@ Public Class ProjectTree
                 destPath = createNewMakroPath(aFilename, newDefNr)
             Case FileTypes.fileTypeTrigger
                 destPath = createNewMakroPath(aFilename, newDefNr)
-            ' For other types the message is shown and mUnzippedPath itself is returned.
+            ' For other types the message is shown and an empty path is returned.
             Case Else
                 MsgBox("Datei ist keine Folge, Up oder Makro")
+                destPath = ""
         End Select
         Return destPath
     End Function
@@ -1104,6 +1112,7 @@ Public Class ProjectTree
         ' number, which the next pass uses in createVkrcDestPath.
         Do 'Dialog for definition number
             destPath = createVkrcDestPath(aFilename, defNr)
+            If destPath = "" Then Return
             If Not isExisting(destPath) Then
                 copyFile(aFilename, destPath)
                 importSrc4ToVkrc2(destPath)
@@ -1144,6 +1153,7 @@ Public Class ProjectTree
 
         Do 'Dialog for definition number
             destPath = createVkrcDestPath(aFilename, defNr)
+            If destPath = "" Then Return
             If Not isExisting(destPath) Then
                 copyFile(aFilename, destPath)
                 importSrcToVkrc4(destPath)
@@ -1200,6 +1210,8 @@ Public Class ProjectTree
                     End If
                 End If
             End While
+            sr.Close()
+            fs1.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -1233,7 +1245,7 @@ Public Class ProjectTree
         End If
         ofd.Filter = "Text Makros (*.txt)|*.txt|Alle Dateien (*.*)|*.*"
         If ofd.ShowDialog(Me) = DialogResult.OK Then
-            Globals.mMDIParent.mSettings.LastOpenFileFolder = ofd.FileName
+            Globals.mMDIParent.mSettings.LastOpenFileFolder = System.IO.Path.GetDirectoryName(ofd.FileName)
 
             Dim makroLines As List(Of String) = prepareTxtMakroLines(ofd.FileName)
 
@@ -1331,9 +1343,14 @@ Public Class ProjectTree
                         ' rowIndex is passed ByRef and reset to the spot just after the matched
                         ' trigger unit. Ordinary rows that follow a trigger line are therefore
                         ' inserted after that trigger, not after MAKRO ANFANG.
+                        Dim prevRowIndex As Integer = rowIndex
                         Dim destTriggerUnit As SrcUnit = getTrigSrcUnit(makro.mSrcUnits, trigNo, rowIndex)
-                        sps.mSrcUnit = destTriggerUnit
-                        sps.handleTriggerRow(txtMakroLines(rowNr), trigNo)
+                        If rowIndex = -1 Then
+                            rowIndex = prevRowIndex
+                        Else
+                            sps.mSrcUnit = destTriggerUnit
+                            sps.handleTriggerRow(txtMakroLines(rowNr), trigNo)
+                        End If
                         trigNo = trigNo + 1
                     ElseIf spsType = SpsUnit.SpsTypes.makroanfang Then
                     ElseIf spsType >= 0 And spsType <> SpsUnit.SpsTypes.leerType Then
