@@ -29,7 +29,7 @@ Public Class SchrittTabPage
         If Globals.mMDIParent.mSettings._avalonedit = False AndAlso BaseTextBox.mIsHighlighting = False Then
             ' Drawing through CreateGraphics is not kept by the control, so each scroll, resize
             ' and paint draws the numbers again.
-            Dim g As Graphics = CreateGraphics()
+            Using g As Graphics = CreateGraphics()
             Dim firstPos As Single = mTextBox.getFirstCharPos()
             Dim lineHeight As Single = mTextBox.getLineHeight()
             Dim ersteZeile As Integer = CInt(-firstPos / lineHeight)
@@ -45,6 +45,7 @@ Public Class SchrittTabPage
                 g.DrawString(CStr(i + 1), mTextBox.Font, Brushes.Black, 0.0F, CSng(currentPos))
                 currentPos = CInt(currentPos + lineHeight)
             Next
+            End Using
         End If
     End Sub
 
