@@ -144,7 +144,7 @@ Public Class SchrittTextBox
 					' Steps must be numbered 1, 2, 3 in order; only the first mismatch is
 					' recorded.
 					If (mLastStep <> StepNum AndAlso mErrClass Is Nothing) Then
-						mErrClass = New ErrClass(aRowNum, "Schritt " & mLastStep & " erwartet")
+						mErrClass = New ErrClass(aRowNum - 1, "Schritt " & mLastStep & " erwartet")
 					End If
 					Dim SchrittRows As List(Of String) = aSchrittUnit.getSpsRows
 					For Each schrittRow As String In SchrittRows
@@ -185,7 +185,7 @@ Public Class SchrittTextBox
 		mPending = False
 		UpdateStatus()
 		refreshLangtexts()
-		If (Not mErrClass Is Nothing) Then
+		If (Not mErrClass Is Nothing) AndAlso mErrClass.mRowNum > 0 Then
 			' Error rows are 1-based and line indices 0-based.
 			SelectionStart = GetFirstCharIndexFromLine(mErrClass.mRowNum - 1)
 			ScrollToCaret()
@@ -231,16 +231,18 @@ Public Class SchrittTextBox
 	Private Sub clearSteps()
 		Dim rx As New Regex("VST_NR")
 		mNextSchrittIndex = 0
+		Dim firstFound As Boolean = False
 		Dim srcUnits As New List(Of SrcUnitBase)
 		Dim i As Integer = 0
 		For i = 0 To mSrcUnit.mSrcUnits.Count - 1
 			Dim aSrcUnit As SrcUnit = mSrcUnit.mSrcUnits(i)
 
 			If rx.IsMatch(aSrcUnit.mStartLine) Then
-				If mNextSchrittIndex = 0 Then
+				If Not firstFound Then
 					' No unit before the first match is removed, so i is also its position in the
 					' filtered list.
 					mNextSchrittIndex = i
+					firstFound = True
 				End If
 			Else
 				srcUnits.Add(aSrcUnit)
@@ -531,6 +533,7 @@ Public Class SchrittTextBox
 			lSpsUnit = New UserSpsUnit8(Lines(mCurrentRow), mMainForm, mSrcUnit.mArchivType, SpsUnit.SpsTypes.users)
 		Catch ex As Exception
 			MsgBox(ex.Message)
+			Exit Sub
 		End Try
 		Dim SpsUserDlg As New vw_user_spsDialog8(mMainForm.mIoSettings.mMakroUserSIniFile8, lSpsUnit)
 		If SpsUserDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -544,8 +547,9 @@ Public Class SchrittTextBox
 			str(mCurrentRow) = spsrow
 			Lines = str
 			SelectionStart = oldSelStart
-			updateAll()
-			UpdateView()
+			If updateAll() Then
+				UpdateView()
+			End If
 
 		End If
 
@@ -553,7 +557,7 @@ Public Class SchrittTextBox
 
 	Private Function handleDoubleClick() As Boolean
 
-		If mCurrentRow = -1 Then
+		If mCurrentRow = -1 OrElse mCurrentRow >= Lines.Length Then
 			Return True
 		End If
 		Dim strings As String() = Lines
@@ -688,10 +692,10 @@ Public Class SchrittTextBox
 		Loop While matchFound
 
 		Lines = str
-		mMainForm.mIoSettings.mMaxStep = Sums
+		mMainForm.mIoSettings.mMaxStep = Sums - 1
 
 		' Removes markers that were not replaced.
-		Text = Text.Replace("SCHRITT#", "SCHRITT")
+		Text = Text.Replace("SCHRITT#", "SCHRITT").Replace("Schritt#", "Schritt ")
 
 	End Sub
 
