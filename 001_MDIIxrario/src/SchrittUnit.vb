@@ -126,9 +126,9 @@ Public Class SchrittUnit
     Public Function getSchrittNo() As Integer
         Dim nos As String = "0123456789"
         ' The leading "0" makes a line without digits return 0 instead of throwing. "SCHRITT 12"
-        ' gives "012" and then 12, and '?' is not read here. This overwrites mSchrittNo, so
-        ' getDefaultSchritt would then write "012". Values beyond Integer range throw.
-        mSchrittNo = "0"
+        ' gives "012" and then 12, and '?' is not read here. The digits are collected in a local, so
+        ' mSchrittNo stays as it was. Values beyond Integer range throw.
+        Dim schrittNo As String = "0"
         Dim i = mSrcUnit.mStartLine.IndexOf("SCHRITT")
         If i = -1 Then Throw New Exception("'SCHRITT' erwartet")
 
@@ -141,9 +141,9 @@ Public Class SchrittUnit
         ' Lesen bis Zahlen enden der Schritt no
         For i = i To mSrcUnit.mStartLine.Length - 1
             If Not nos.Contains(mSrcUnit.mStartLine(i)) Then Exit For
-            mSchrittNo = mSchrittNo & mSrcUnit.mStartLine(i)
+            schrittNo = schrittNo & mSrcUnit.mStartLine(i)
         Next
-        Return Integer.Parse(mSchrittNo)
+        Return Integer.Parse(schrittNo)
 
     End Function
     Public Function getSpsRows() As List(Of String)
