@@ -74,7 +74,7 @@ Public Class SearchClass
             End If
         Next
         Dim defparams As Regex
-        defparams = New Regex("def\s+" + mSearchText.ToLower)
+        defparams = New Regex("def\s+" + Regex.Escape(mSearchText.ToLower))
         For i As Integer = 0 To lines.Length - 1
             Dim actLine As String = lines(i).ToLower
             Dim match As Match = defparams.Match(actLine, 0)
