@@ -44,6 +44,7 @@ Public Class SimTabPage
             yPosInt = yPosInt + LineHeight
 
         Next
+        txbGraphics.Dispose()
     End Sub
 
 
