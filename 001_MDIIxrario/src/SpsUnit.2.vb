@@ -321,7 +321,7 @@ Partial Public Class SpsUnit
                 Exit For
             End If
         Next
-        If stelle = aRow.Length - 1 Then Throw New Exception(MyLocals.MUIsExp)
+        If stelle >= aRow.Length Then Throw New Exception(MyLocals.MUIsExp)
         Return getLogicParas(aRow.Substring(stelle))
     End Function
     Function createMerkerSpsTrigRows() As Boolean
@@ -393,6 +393,7 @@ Partial Public Class SpsUnit
         trigRow &= createAnalogTrigPart(logicPartIndex) & ")"
         Dim t As SrcUnit = New SrcUnit(trigRow)
         mSrcUnit.mTrigRows.Add(t)
+        Return True
     End Function
     Function createCounterViewPart() As String
         Dim viewPart As String = mSpsParas(0)
@@ -460,7 +461,7 @@ Partial Public Class SpsUnit
             If Not ziffern.Contains(aRow(stelle)) Then Exit For
             s = s & aRow(stelle)
         Next
-        parseInteger(s, 1, mMainForm.mIoSettings.mMaxStep)
+        s = parseInteger(s, 1, mMainForm.mIoSettings.mMaxStep)
         mSpsParas.Add(s)
         Dim stopFe As Boolean = False
         For stelle = stelle To aRow.Length - 1
