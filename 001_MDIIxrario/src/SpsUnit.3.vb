@@ -587,8 +587,11 @@ Partial Public Class SpsUnit
         ' later checks use the normal limit.
         Dim oldLimit As Integer = AnalogLimits(0)
         If paraType = "" Then AnalogLimits(0) = 2000000000
-        validateAnaParas(strHelp.ToString, paraType.ToLower)
-        AnalogLimits(0) = oldLimit
+        Try
+            validateAnaParas(strHelp.ToString, paraType.ToLower)
+        Finally
+            AnalogLimits(0) = oldLimit
+        End Try
         mSpsParas.Add(strHelp.ToString)
 
 
