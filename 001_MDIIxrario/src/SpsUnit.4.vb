@@ -80,7 +80,7 @@ Partial Public Class SpsUnit
         getVergleichParas(aRow)
         s = createVergleichViewPart()
         If mSpsParas(4) = "!" Then
-            mSrcUnit.mStartLine = "   ;FOLD " & s & " ;%{SE}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & s & ", 3: BOASG"
+            mSrcUnit.mStartLine = "   ;FOLD " & s & " ;%{E}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & s & ", 3: BOASG"
         Else
             mSrcUnit.mStartLine = "   ;FOLD " & s & " ;%{E}%MKUKATPVW %CVW_SPS %VBOCMP %P 2:" & s & ", 3: BOCMP"
         End If
@@ -258,7 +258,7 @@ Partial Public Class SpsUnit
         para = aRow.Substring(i)
         getPulsParas(para)
         Dim s As String = createPulsViewPart()
-        mSrcUnit.mStartLine = mGap0 & "      ;FOLD 1: " & s & " ;%{SE}%MKUKATPVW %CVW_SPS %VPULS %P 2:" & s & ",3:PULS"
+        mSrcUnit.mStartLine = mGap0 & ";FOLD 1: " & s & " ;%{SE}%MKUKATPVW %CVW_SPS %VPULS %P 2:" & s & ",3:PULS"
         Return createPulsTrigRows()
     End Function
     Public Function getFbOnlParas(ByVal aRow As String) As Boolean
@@ -658,6 +658,7 @@ Partial Public Class SpsUnit
         createWarteZeit3TrigRows()
         ' The trigger rows are appended without clearing mSrcUnits first.
         mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
     End Function
     Public Function handleWarteZeit3SpsM(ByVal aRow As String) As Boolean
         Dim s As String
@@ -668,5 +669,6 @@ Partial Public Class SpsUnit
         mSrcUnit.mStartLine = "   ;FOLD " & s & " ;%{E}%MKUKATPVW %CVW_SPS %VWTASG %P 2:" & s & ", 3: WTASG"
         createWarteZeit3TrigRows()
         mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
     End Function
 End Class
