@@ -358,6 +358,7 @@ Partial Public Class SpsUnit
         End If
 
         unerwarteteZeichen(pos, aRow)
+        Return True
     End Function
     Public Function createAnaKstpTrigRow() As Boolean
         Dim line, part As String
