@@ -491,6 +491,7 @@ Partial Public Class SpsUnit
                 SpsType2 = getSpsTypeM(getShortSpsRow)
             End If
             If mSpsType <> SpsType2 Then
+                If SpsType2 = -1 Then Throw New Exception(SUSpsTyp)
                 Throw New Exception(SUSpsTyp & mSpsTypes(SpsType2))
             End If
             aRow = aRow.Trim()
