@@ -327,10 +327,11 @@ Partial Public Class SpsUnit
             End If
         Next
 
-        ' If no "=" follows, ix already equals aParaBlock.Length, so this increment makes
-        ' Substring throw ArgumentOutOfRangeException. getUpParas and getGotoParas increment only
-        ' inside the loop and pass on an empty block instead.
-        ix = ix + 1
+        ' If no "=" follows, ix already equals aParaBlock.Length, so the increment is skipped and
+        ' an empty block is passed on, as in getUpParas and getGotoParas.
+        If ix < aParaBlock.Length Then
+            ix = ix + 1
+        End If
 
         getLogicParas(aParaBlock.Substring(ix))
 
