@@ -79,7 +79,7 @@ Public Class SrcUnit
   Private Function loadFileParts(ByVal aFilename As String) As Boolean
     ' Encoding.Default is the system ANSI code page, the same one SaveMe writes with. Each line
     ' becomes a leaf unit with an empty end line.
-    Dim fStream As New FileStream(aFilename, FileMode.Open)
+    Dim fStream As New FileStream(aFilename, FileMode.Open, FileAccess.Read)
     Dim fReader As New StreamReader(fStream, Encoding.Default)
     Dim tmp As String
     Dim su As SrcUnit
