@@ -16,7 +16,8 @@ Public MustInherit Class SrcUnitBase
     ''' </summary>
     Public Function makeFoldUp(ByVal aRow As String) As String
         Dim result As String = ""
-        Dim schon As Integer = aRow.ToUpper.IndexOf("FOLD")
+        Dim foldMatch As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(aRow, "\bfold\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim schon As Integer = If(foldMatch.Success, foldMatch.Index, -1)
         Dim hatGewandelt As Boolean = False
 
         If schon > -1 Then
@@ -25,7 +26,8 @@ Public MustInherit Class SrcUnitBase
             result &= aRow.Substring(schon + 4)
         End If
 
-        schon = aRow.ToUpper.IndexOf("ENDFOLD")
+        foldMatch = System.Text.RegularExpressions.Regex.Match(aRow, "\bendfold\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        schon = If(foldMatch.Success, foldMatch.Index, -1)
         If schon > -1 Then
             hatGewandelt = True
             result = aRow.Substring(0, schon) & "ENDFOLD"
