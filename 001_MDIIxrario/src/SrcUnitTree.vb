@@ -6,6 +6,7 @@ Public Class SrcUnitTree
   Private mSrcUnit As SrcUnit
 
   Public Sub New(ByRef aSrcUnit As SrcUnit)
+    InitializeComponent()
     mSrcUnit = aSrcUnit
     Me.RefreshTree()
   End Sub
