@@ -183,7 +183,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonTStart.BackColor = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.ButtonTStart.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonTStart.Location = New System.Drawing.Point(-1, 251)
+        Me.ButtonTStart.Location = New System.Drawing.Point(-1, 253)
         Me.ButtonTStart.Name = "ButtonTStart"
         Me.ButtonTStart.Size = New System.Drawing.Size(116, 23)
         Me.ButtonTStart.TabIndex = 10
@@ -196,7 +196,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonT2T1.BackColor = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.ButtonT2T1.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonT2T1.Location = New System.Drawing.Point(-1, 253)
+        Me.ButtonT2T1.Location = New System.Drawing.Point(-1, 276)
         Me.ButtonT2T1.Name = "ButtonT2T1"
         Me.ButtonT2T1.Size = New System.Drawing.Size(116, 23)
         Me.ButtonT2T1.TabIndex = 11
@@ -209,7 +209,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonTimerStop.BackColor = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.ButtonTimerStop.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonTimerStop.Location = New System.Drawing.Point(-1, 276)
+        Me.ButtonTimerStop.Location = New System.Drawing.Point(-1, 299)
         Me.ButtonTimerStop.Name = "ButtonTimerStop"
         Me.ButtonTimerStop.Size = New System.Drawing.Size(116, 23)
         Me.ButtonTimerStop.TabIndex = 12
@@ -222,7 +222,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonTconlOn.BackColor = System.Drawing.Color.Cyan
         Me.ButtonTconlOn.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonTconlOn.Location = New System.Drawing.Point(-1, 299)
+        Me.ButtonTconlOn.Location = New System.Drawing.Point(-1, 322)
         Me.ButtonTconlOn.Name = "ButtonTconlOn"
         Me.ButtonTconlOn.Size = New System.Drawing.Size(116, 23)
         Me.ButtonTconlOn.TabIndex = 13
@@ -235,7 +235,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonTconlM.BackColor = System.Drawing.Color.Cyan
         Me.ButtonTconlM.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonTconlM.Location = New System.Drawing.Point(-1, 322)
+        Me.ButtonTconlM.Location = New System.Drawing.Point(-1, 345)
         Me.ButtonTconlM.Name = "ButtonTconlM"
         Me.ButtonTconlM.Size = New System.Drawing.Size(116, 23)
         Me.ButtonTconlM.TabIndex = 14
@@ -248,7 +248,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonWaitDi.BackColor = System.Drawing.Color.Cyan
         Me.ButtonWaitDi.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonWaitDi.Location = New System.Drawing.Point(-1, 345)
+        Me.ButtonWaitDi.Location = New System.Drawing.Point(-1, 368)
         Me.ButtonWaitDi.Name = "ButtonWaitDi"
         Me.ButtonWaitDi.Size = New System.Drawing.Size(116, 23)
         Me.ButtonWaitDi.TabIndex = 15
@@ -261,7 +261,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonWaitSec.BackColor = System.Drawing.Color.Cyan
         Me.ButtonWaitSec.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonWaitSec.Location = New System.Drawing.Point(-1, 368)
+        Me.ButtonWaitSec.Location = New System.Drawing.Point(-1, 391)
         Me.ButtonWaitSec.Name = "ButtonWaitSec"
         Me.ButtonWaitSec.Size = New System.Drawing.Size(116, 23)
         Me.ButtonWaitSec.TabIndex = 16
@@ -274,7 +274,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonPsDi.BackColor = System.Drawing.Color.Cyan
         Me.ButtonPsDi.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonPsDi.Location = New System.Drawing.Point(-1, 391)
+        Me.ButtonPsDi.Location = New System.Drawing.Point(-1, 414)
         Me.ButtonPsDi.Name = "ButtonPsDi"
         Me.ButtonPsDi.Size = New System.Drawing.Size(116, 23)
         Me.ButtonPsDi.TabIndex = 17
@@ -287,7 +287,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonPsOff.BackColor = System.Drawing.Color.Cyan
         Me.ButtonPsOff.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonPsOff.Location = New System.Drawing.Point(-1, 414)
+        Me.ButtonPsOff.Location = New System.Drawing.Point(-1, 437)
         Me.ButtonPsOff.Name = "ButtonPsOff"
         Me.ButtonPsOff.Size = New System.Drawing.Size(116, 23)
         Me.ButtonPsOff.TabIndex = 18
@@ -300,7 +300,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonKomment.BackColor = System.Drawing.Color.MediumAquamarine
         Me.ButtonKomment.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonKomment.Location = New System.Drawing.Point(-1, 437)
+        Me.ButtonKomment.Location = New System.Drawing.Point(-1, 460)
         Me.ButtonKomment.Name = "ButtonKomment"
         Me.ButtonKomment.Size = New System.Drawing.Size(116, 23)
         Me.ButtonKomment.TabIndex = 19
@@ -313,7 +313,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonJmp.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(128, Byte), Integer))
         Me.ButtonJmp.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonJmp.Location = New System.Drawing.Point(-1, 460)
+        Me.ButtonJmp.Location = New System.Drawing.Point(-1, 483)
         Me.ButtonJmp.Name = "ButtonJmp"
         Me.ButtonJmp.Size = New System.Drawing.Size(116, 25)
         Me.ButtonJmp.TabIndex = 20
@@ -326,7 +326,7 @@ Partial Class ToolboxDlgF
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonLbl.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(128, Byte), Integer))
         Me.ButtonLbl.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.ButtonLbl.Location = New System.Drawing.Point(-1, 483)
+        Me.ButtonLbl.Location = New System.Drawing.Point(-1, 506)
         Me.ButtonLbl.Name = "ButtonLbl"
         Me.ButtonLbl.Size = New System.Drawing.Size(116, 23)
         Me.ButtonLbl.TabIndex = 21
@@ -350,7 +350,7 @@ Partial Class ToolboxDlgF
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(113, 507)
+        Me.ClientSize = New System.Drawing.Size(113, 530)
         Me.Controls.Add(Me.ButtonCallUser)
         Me.Controls.Add(Me.ButtonLbl)
         Me.Controls.Add(Me.ButtonJmp)
