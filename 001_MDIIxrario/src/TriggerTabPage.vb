@@ -49,6 +49,7 @@ Public Class TriggerTabPage
                 myGraphics.DrawString(i + 1, mTextBox.Font, Brushes.Black, 0, posY)
                 posY = posY + lineHeight
             Next
+            myGraphics.Dispose()
         End If
     End Sub
 
