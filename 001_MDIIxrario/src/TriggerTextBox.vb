@@ -185,8 +185,8 @@ Public Class TriggerTextBox
         Dim aSrcUnit As SrcUnit = Nothing
         Dim regex As New Regex("Trigger " & trigNo & ".*%VTRIGGER")
         For i As Integer = 0 To mSrcUnit.mSrcUnits.Count - 1
-            aSrcUnit = mSrcUnit.mSrcUnits(i)
-            If regex.IsMatch(aSrcUnit.mStartLine) Then
+            If regex.IsMatch(mSrcUnit.mSrcUnits(i).mStartLine) Then
+                aSrcUnit = mSrcUnit.mSrcUnits(i)
                 ' The following rows are inserted after the trigger unit. The index stays -1 when
                 ' no unit matches.
                 trigUnitIndex = i + 1
@@ -232,6 +232,9 @@ Public Class TriggerTextBox
                 End If
                 If sptype = SpsUnit.SpsTypes.trigger Then
                     Dim aSrcUnit As SrcUnit = getTrigSrcUnit(trigNo, insertIndex)
+                    If aSrcUnit Is Nothing Then
+                        Throw New Exception(FTBUnknownSps)
+                    End If
                     mSpsUnit.mSrcUnit = aSrcUnit
                     mSpsUnit.handleTriggerRow(lines(currentRow), trigNo)
                     trigNo += 1
@@ -314,6 +317,7 @@ Public Class TriggerTextBox
             aUserSpsUnit8 = New UserSpsUnit8(Me.Lines(mCurrentRow), mMainForm, mSrcUnit.mArchivType, SpsUnit.SpsTypes.users)
         Catch ex As Exception
             MsgBox(ex.Message)
+            Exit Sub
         End Try
         Dim aUserSpsDialog8 As New vw_user_spsDialog8(mMainForm.mIoSettings.mMakroUserSIniFile8, aUserSpsUnit8)
 
@@ -329,8 +333,9 @@ Public Class TriggerTextBox
             lines(mCurrentRow) = newText
             Me.Lines = lines
             Me.SelectionStart = savePos
-            updateAll()
-            UpdateView()
+            If updateAll() Then
+                UpdateView()
+            End If
         End If
 
 
@@ -342,7 +347,7 @@ Public Class TriggerTextBox
     ''' its checkbox is ticked.
     ''' </summary>
     Private Function handleDoubleClick() As Boolean
-        If mCurrentRow <> -1 Then
+        If mCurrentRow <> -1 AndAlso mCurrentRow < Lines.Length Then
             Dim lines As String() = Me.Lines
             Select Case mSpsUnit.getSpsTypeM(lines(mCurrentRow))
                 Case SpsUnit.SpsTypes.users
