@@ -41,8 +41,9 @@ Public Class UserIniFile
     End Sub
 
     Public Sub Init()
-        Dim fs As New FileStream(mUserIniFilenameLong, FileMode.Open)
+        Dim fs As New FileStream(mUserIniFilenameLong, FileMode.Open, FileAccess.Read)
         Dim sr As New StreamReader(fs)
+        Try
         mHauptGruppen.Clear()
 
         Dim j As Integer, i As Integer = 0
@@ -79,8 +80,8 @@ Public Class UserIniFile
                 ' subgroup in the file.
                 mParaCount = 0
                 Do
-                    aLine = sr.ReadLine.Trim
-                Loop While aLine = ""
+                    aLine = If(sr.ReadLine, "").Trim
+                Loop While aLine = "" AndAlso sr.Peek() <> -1
                 ' The name is the value on the next non-blank line, whatever its key; without = no
                 ' subgroup is created and later parameters go to the previous one.
                 i = aLine.IndexOf("=")
@@ -113,9 +114,10 @@ Public Class UserIniFile
                 i = aLine.IndexOf("=")
                 If i = -1 Then
                     Throw New Exception(MyLocals.UIParaErr + vbNewLine + aLine)
-                ElseIf aHauptGruppe.mUnterGruppen.Count = 0 Then
-                    aHauptGruppe.mUnterGruppen.Add(aUnterGruppe)
                 Else
+                    If aHauptGruppe.mUnterGruppen.Count = 0 Then
+                        aHauptGruppe.mUnterGruppen.Add(aUnterGruppe)
+                    End If
                     aUserPara.mName = aLine.Substring(i + 1).Trim
                 End If
 
@@ -159,8 +161,10 @@ Public Class UserIniFile
                 End If
             End If
         End While
-        sr.Close()
-        fs.Close()
+        Finally
+            sr.Close()
+            fs.Close()
+        End Try
 
         If mHauptGruppen.Count = 0 Then Throw New System.Exception(MyLocals.UIInvalid)
 
