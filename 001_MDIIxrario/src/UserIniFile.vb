@@ -151,7 +151,7 @@ Public Class UserIniFileF
     Public Overridable Sub Init()
         Dim parCanRegEx As New System.Text.RegularExpressions.Regex("^(V|N|B)\d+")
 
-        Dim infilestream As New IO.FileStream(mUserIniFilename, IO.FileMode.Open)
+        Dim infilestream As New IO.FileStream(mUserIniFilename, IO.FileMode.Open, IO.FileAccess.Read)
         Dim textreader As New IO.StreamReader(infilestream)
 
         ' Cleared so that running Init again does not append the same groups twice.
@@ -245,7 +245,7 @@ Public Class UserIniFileF
             Else
                 tempStr = tempStrArray(0)
             End If
-            If "DODIFMR".Contains(tempStr) = False Then
+            If Array.IndexOf(New String() {"DO", "DI", "F", "M", "R"}, tempStr) < 0 Then
                 Throw New Exception("'DO', 'DI', 'M', 'R' erwartet")
             End If
             tempStr = ""
@@ -264,7 +264,7 @@ Public Class UserIniFileF
                 Throw New Exception("']' erwartet")
             End If
         Else
-            If "ONOFF01".Contains(apara) = False Then
+            If Array.IndexOf(New String() {"ON", "OFF", "0", "1"}, apara) < 0 Then
                 Throw New Exception("'ON', 'OFF', '0', '1' erwartet")
             End If
         End If
@@ -476,8 +476,9 @@ Public Class UserIniFileF2
 
         Dim parCanRegEx As New System.Text.RegularExpressions.Regex("^(V|N|B)\d+")
 
-        Dim infilestream As New IO.FileStream(mUserIniFilename, IO.FileMode.Open)
+        Dim infilestream As New IO.FileStream(mUserIniFilename, IO.FileMode.Open, IO.FileAccess.Read)
         Dim textreader As New IO.StreamReader(infilestream)
+        Try
 
         mHauptGruppen.Clear()
         Dim curHg As Integer = 0
@@ -557,8 +558,10 @@ Public Class UserIniFileF2
             End If
         End While
 
-        textreader.Close()
-        infilestream.Close()
+        Finally
+            textreader.Close()
+            infilestream.Close()
+        End Try
 
     End Sub
 
