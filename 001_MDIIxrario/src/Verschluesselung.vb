@@ -98,12 +98,17 @@ Public Class Verschluesselung
                     End If
                     Dim aesDecryptor As ICryptoTransform = AESCryptoService.CreateDecryptor(DirectCast(RijndaelManagedKey.Clone(), Byte()), DirectCast(RijndaelManagedIV.Clone(), Byte()))
                     Dim cs As New CryptoStream(decStream, aesDecryptor, CryptoStreamMode.Read)
-                    cs.Read(dec, 0, dec.Length)
+                    Dim total As Integer = 0
+                    Dim n As Integer = cs.Read(dec, 0, dec.Length)
+                    While n > 0
+                        total += n
+                        n = cs.Read(dec, total, dec.Length - total)
+                    End While
                     decStream.Close()
                     cs.Close()
                     aesDecryptor.Dispose()
                     AESCryptoService.Clear()
-                    RetVal = ASCIIEncoding.ASCII.GetString(dec)
+                    RetVal = ASCIIEncoding.ASCII.GetString(dec, 0, total)
                 Catch ex As Exception
 
                 End Try
