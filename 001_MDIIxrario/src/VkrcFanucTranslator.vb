@@ -58,7 +58,7 @@ Public Class VkrcFanucTranslator
         ' "--" the result is "".
         f = aLine.IndexOf("--")
         l = aLine.LastIndexOf("--")
-        If f >= 0 And l > 0 Then
+        If f >= 0 And l > f Then
             f += 2
             res.Append("!")
             res.Append(aLine.Substring(f, l - f))
@@ -116,8 +116,8 @@ Public Class VkrcFanucTranslator
             ' "-" is caught here before the digit test, so a minus sign never ends up in nums. Any
             ' operator or space makes the whole result get wrapped in parentheses.
             If "+-*/ ".Contains(aLine(i)) Then
-                result.Append(aLine(i))
                 If i_chars_parsed Then result.Append(translateExp(chars, nums))
+                result.Append(aLine(i))
                 bracketscolorming = True
                 i_chars_parsed = False
                 Continue For
@@ -315,6 +315,8 @@ Public Class VkrcFanucTranslator
         zeit = zeit / 10                 'Double Wert durch 10
         s = String.Format("{0:0.0}", zeit).Replace(",", ".")
         If s.EndsWith(".0") Then s = s.Substring(0, s.Length - 2)
+        mTimes.RemoveAll(Function(tt) tt.timer = nums)
+        mTimes.Add(New timertime With {.timer = nums, .time = s})
         Return "TIMER[" & nums & "]=((" & s & "))"
     End Function
 
@@ -466,6 +468,7 @@ Public Class VkrcFanucTranslator
         ' resLines is a field and is cleared on every call. A list returned by an earlier call is
         ' therefore emptied and refilled by the next one.
         resLines.Clear()
+        mTimes.Clear()
         Dim resLines2 As List(Of String)
         resLines2 = getLines()
 
@@ -557,7 +560,7 @@ Public Class VkrcFanucTranslator
         For Each aSrcUnit As SrcUnit In mSrcUnit.mSrcUnits
             If aSrcUnit.mStartLine.Trim.StartsWith(comment) Then
                 ' 9 skips the 8-character "&COMMENT" key plus the one character after it.
-                Return aSrcUnit.mStartLine.Substring(9)
+                Return aSrcUnit.mStartLine.TrimStart.Substring(Math.Min(9, aSrcUnit.mStartLine.TrimStart.Length))
             End If
         Next
         Return MyLocals.EBNoComment
