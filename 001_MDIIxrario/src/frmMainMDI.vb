@@ -77,6 +77,7 @@ Public Class FolgeTextBox85
             ' If the SPS count in the dat file differs from the last case of the fold units,
             ' the tab is marked dirty.
             If Me.mMaxSps <> lSps Then
+                Me.mMaxSps = lSps
                 Me.mDatFile.setMaxSps(Me.mMaxSps)
                 Me.setDirtyFlag()
             End If
