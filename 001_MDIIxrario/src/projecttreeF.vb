@@ -109,13 +109,11 @@ Public Class ProjectTreeF
 					allFiles &= lFileInfo.Name & vbCrLf
 				End If
 			Next lFileInfo
-			' Splitting on CR alone leaves a leading LF on every entry but the first and one empty
-			' last entry. The Trim below removes the LF, and the empty check skips the blank
-			' entry.
-			Dim filesSortedFolge() As String = allFilesFolge.Split(CChar(vbCr))
-			Dim filesSortedUp() As String = allFilesUp.Split(CChar(vbCr))
-			Dim filesSortedMakro() As String = allFilesMakro.Split(CChar(vbCr))
-			Dim filesSorted() As String = allFiles.Split(CChar(vbCr))
+			' Splitting on CR LF leaves one empty last entry, which the empty check below skips.
+			Dim filesSortedFolge() As String = allFilesFolge.Split(New String() {vbCrLf}, StringSplitOptions.None)
+			Dim filesSortedUp() As String = allFilesUp.Split(New String() {vbCrLf}, StringSplitOptions.None)
+			Dim filesSortedMakro() As String = allFilesMakro.Split(New String() {vbCrLf}, StringSplitOptions.None)
+			Dim filesSorted() As String = allFiles.Split(New String() {vbCrLf}, StringSplitOptions.None)
 			Array.Sort(filesSortedFolge, New NaturalComparer(NaturalComparerOptions.None))
 			Array.Sort(filesSortedUp, New NaturalComparer(NaturalComparerOptions.None))
 			Array.Sort(filesSortedMakro, New NaturalComparer(NaturalComparerOptions.None))
@@ -261,7 +259,7 @@ Public Class ProjectTreeF
 				allFiles &= lFileInfo.Name & vbCrLf
 			Next lFileInfo
 
-			Dim filesSorted() As String = allFiles.Split(CChar(vbCr))
+			Dim filesSorted() As String = allFiles.Split(New String() {vbCrLf}, StringSplitOptions.None)
 			Array.Sort(filesSorted, New NaturalComparer(NaturalComparerOptions.None))
 
 			For Each File As String In filesSorted
@@ -391,9 +389,8 @@ Public Class ProjectTreeF
 				Return 2
 			End If
 
-			' EndsWith is case-sensitive, so an open tab is closed only for a lower-case ".ls"
-			' name.
-			If NewFileName.EndsWith(".ls") Then
+			' An open tab is closed for a ".ls" name in any case.
+			If NewFileName.ToLower.EndsWith(".ls") Then
 				Me.mMainForm.removeTab(NewFileName)
 			End If
 			retVal = 1
@@ -403,12 +400,15 @@ Public Class ProjectTreeF
 		' The upper-cased base name of the new file is written into the /PROG and FILE_NAME lines.
 		' The COMMENT line gets newComment.
 		Dim UprogName As String = IO.Path.GetFileNameWithoutExtension(NewFileName).ToUpper
+		Dim ifs As FileStream = Nothing
+		Dim isr As StreamReader = Nothing
+		Dim ofs As FileStream = Nothing
 		Try
-			Dim ifs As New FileStream(aFilename, System.IO.FileMode.Open)
-			Dim isr As New StreamReader(ifs)
+			ifs = New FileStream(aFilename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+			isr = New StreamReader(ifs, System.Text.Encoding.Default)
 
-			Dim ofs As New FileStream(NewFileName, System.IO.FileMode.Create)
-			Dim osr As New StreamWriter(ofs)
+			ofs = New FileStream(NewFileName, System.IO.FileMode.Create)
+			Dim osr As New StreamWriter(ofs, System.Text.Encoding.Default)
 
 			While isr.Peek <> -1
 				Dim lLine As String
@@ -427,6 +427,15 @@ Public Class ProjectTreeF
 			osr.Close()
 			ofs.Close()
 		Catch lE As Exception
+			If isr IsNot Nothing Then
+				isr.Close()
+			End If
+			If ifs IsNot Nothing Then
+				ifs.Close()
+			End If
+			If ofs IsNot Nothing Then
+				ofs.Close()
+			End If
 			MsgBox(lE.Message)
 		End Try
 		Return retVal
@@ -490,7 +499,7 @@ Public Class ProjectTreeF
 		Try
 			'Open ifstream
 			ifs = New FileStream(aFilename, System.IO.FileMode.Open)
-			isr = New StreamReader(ifs)
+			isr = New StreamReader(ifs, System.Text.Encoding.Default)
 			While isr.Peek <> -1
 				line = isr.ReadLine
 				If line.StartsWith(commentStr) Then
@@ -503,10 +512,15 @@ Public Class ProjectTreeF
 							Exit For
 						End If
 					Next i
+					Dim lEnd As Integer = i
+					While lEnd < line.Length AndAlso Ziffern.Contains(line.Chars(lEnd))
+						lEnd += 1
+					End While
+					Dim lRest As String = line.Substring(lEnd)
 					'Copy all chars until first digit
 					line = line.Substring(0, i)
 					'Append newNo
-					line &= newNo
+					line &= newNo & lRest
 				End If
 
 				If line.StartsWith("FILE_NAME") Then
@@ -568,7 +582,7 @@ Public Class ProjectTreeF
 
 		Try
 			Dim ifs As FileStream
-			ifs = New FileStream(aFilename, System.IO.FileMode.Open)
+			ifs = New FileStream(aFilename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 			Dim isr As New StreamReader(ifs, System.Text.Encoding.Default)
 			Dim Comment As Boolean
 			While isr.Peek <> -1 And Not Comment
@@ -625,10 +639,12 @@ Public Class ProjectTreeF
 				Dim lnewFilename As String
 				lnewFilename = aFilename.Substring(0, aFilename.Length - lShortFilename.Length) & nFilename
 
+				Dim lClash As Boolean = False
 				Try
 					Dim lfs As Object
 					lfs = New FileStream(lnewFilename, FileMode.Open)
 					lfs.Close()
+					lClash = True
 					If MsgBox(MyLocals.PTFileExists1 & vbCrLf & lnewFilename & vbCrLf & MyLocals.PTFileExists2, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
 						Return 2
 					End If
@@ -638,12 +654,15 @@ Public Class ProjectTreeF
 					File.Delete(lnewFilename)
 					Exit Try
 				Catch lE As Exception
-
+					If lClash Then
+						MsgBox(lE.Message)
+						Return 2
+					End If
 				End Try
 			End If
 			' The header is rewritten in the old file first, and the file is renamed only when
 			' that succeeds. RenameFile takes a bare name, not a path. The result is 1 unless the
-			' user cancels (2).
+			' user cancels or the existing target cannot be deleted (2).
 			If Me.setComment(aFilename, newNumbers, newComment) Then
 				Try
 					If Not cFilename.Contains(nFilename) Then
@@ -672,7 +691,7 @@ Public Class ProjectTreeF
 		filedlg.Filter = "VKRC Makros (*.src)|*.src|Alle Dateien (*.*)|*.*"
 
 		If filedlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-			Globals.mMDIParent.mSettings.LastOpenFileFolder = filedlg.FileName
+			Globals.mMDIParent.mSettings.LastOpenFileFolder = Path.GetDirectoryName(filedlg.FileName)
 			Dim lMakroIn As New VkrcFanucTranslator(filedlg.FileName)
 			Dim NewFileDlg As New NewFileDlgF(Me.mMainForm)
 			NewFileDlg.Text = "Import Fanuc Makro from VKRC"
