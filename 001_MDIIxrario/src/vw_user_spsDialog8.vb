@@ -277,7 +277,7 @@ Public Class vw_user_spsDialog8
         Next
 
         tbP7.Text = mUserSpsUnit8.mSpsParas(mUserSpsUnit8.mSpsParas.Count - 1)
-        Return False
+        Return True
     End Function
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
