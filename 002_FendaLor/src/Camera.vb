@@ -133,7 +133,8 @@ Public Class Camera
         Dim mMatLookAt As Matrix
         mMatLookAt = Matrix.LookAtLH(vFrom, vTo, vUp)
         mVectPosition = vFrom
-        mQuatOrientation = Quaternion.RotationMatrix(mMatLookAt)
+        Dim qLook As Quaternion = Quaternion.RotationMatrix(mMatLookAt)
+        mQuatOrientation = New Quaternion(-qLook.X, -qLook.Y, -qLook.Z, qLook.W)
         mNeedUpdated = True
     End Sub
 
