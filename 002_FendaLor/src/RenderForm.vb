@@ -389,6 +389,7 @@ Public Class RenderForm
             'the device is ready now
 
             Me.m_Device.Reset(New PresentParameters(0) {mPresentParameters})
+            Me.setupContent()
 
         End If
 
@@ -857,8 +858,8 @@ Public Class RenderForm
     End Sub
 
     Public Sub loadFile(ByVal aFilename As String)
-        Dim fstr As IO.FileStream
-        Dim Reader As IO.StreamReader
+        Dim fstr As IO.FileStream = Nothing
+        Dim Reader As IO.StreamReader = Nothing
         Dim sLine As String
 
         ' The list is cleared first, so a failed read leaves only the points parsed before the
@@ -884,6 +885,9 @@ Public Class RenderForm
             fstr.Close()
         Catch e As Exception
             MsgBox(e.Message)
+        Finally
+            If Reader IsNot Nothing Then Reader.Close()
+            If fstr IsNot Nothing Then fstr.Close()
         End Try
 
     End Sub
@@ -1159,9 +1163,11 @@ Public Class RenderForm
 
         End Select
 
-        ' Every key reaches this line, so at least one point must be loaded or the index is
-        ' out of range.
-        Me.LabelPunktNr.Text = "Aktueller Punkt/Current: " + Me.mPointData(Me.miSelected).n.ToString()
+        ' Every key reaches this line; the label is only updated while the selection is a
+        ' valid index.
+        If Me.miSelected >= 0 And Me.miSelected < Me.mPointData.Count Then
+            Me.LabelPunktNr.Text = "Aktueller Punkt/Current: " + Me.mPointData(Me.miSelected).n.ToString()
+        End If
 
         Me.Invalidate()
     End Sub
