@@ -141,6 +141,12 @@ Public Class ImportTests
         Assert.Contains("$OUT[100] = TRUE", String.Join(vbLf, lBox.mSrcUnit.mSrcUnits.Cast(Of SrcUnit).SelectMany(Function(u) u.GetLines.Cast(Of String))))
     End Sub
 
+    <Fact>
+    Public Sub FanucTimerStartMitZeitDesVergleichs()
+        Dim lQuelle As String = datei("MAKRO008.LS", "/PROG  MAKRO008	  Macro", "/ATTR", "COMMENT		= ""Timer"";", "/MN", "   1:  TIMER[1]=START ;", "   2:  WAIT (TIMER[1]>100) ;", "/POS", "/END")
+        Assert.Contains("t1 ( EIN ) = 1000[1/10Sek]", New FanucVkrcTranslator(lQuelle).translate)
+    End Sub
+
     <Theory>
     <InlineData("RbFolge", "KRC/R1/Folgen/Folge4", GetType(FolgeTabPage83))>
     <InlineData("RbUp", "KRC/R1/UPs/Up4", GetType(FolgeTabPage83))>
