@@ -67,6 +67,14 @@ Public Class FanucAbbTests
     End Sub
 
     <Fact>
+    Public Sub FanucIfMitZweiBedingungen()
+        Dim m As MainFormExt = oeffne(archiv("FOLGE2.LS", "/PROG  FOLGE2|/ATTR|COMMENT = ""Test"";|/MN|   1:  IF R[1]=1 AND R[2]=2 THEN ;|   2:  ENDIF ;|/POS|/END"))
+        Assert.True(m.mActiveMainTabControl.addTab(Path.Combine(m.mUnzippedPath, "FOLGE2.LS")))
+        Dim tb As FolgeTextBoxF = CType(CType(m.mActiveMainTabControl.SelectedTab, FolgeTabPageF).mTextBox, FolgeTextBoxF)
+        Assert.True(tb.updateAll(), If(tb.mErrClass Is Nothing, "", tb.mErrClass.GetErrText))
+    End Sub
+
+    <Fact>
     Public Sub AbbDefinitionUndNeuerBefehl()
         Dim m As MainFormExt = oeffne(archiv("RAPID/TASK1/PROGMOD/Main.mod", "MODULE Main|  PROC main()|    rGreifen;|  ENDPROC|ENDMODULE",
                                              "RAPID/TASK1/PROGMOD/Greifer.mod", "MODULE Greifer|  CONST robtarget pAuf:=[[1,2,3],[1,0,0,0],[0,0,0,0],[9E9,9E9,9E9,9E9,9E9,9E9]];|  PROC rGreifen()|    MoveJ pAuf,v100,fine,tool0;|  ENDPROC|ENDMODULE"))
