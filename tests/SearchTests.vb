@@ -85,6 +85,10 @@ Public Class SearchTests
         Assert.Equal(1, lItems.Count)
         Assert.Equal("up12.src", lItems(0).Text)
         Assert.Equal("&COMMENT Greifer pruefen", lItems(0).SubItems(2).Text)
+        CType(feld(lDlg, "CbRegex"), CheckBox).Checked = True
+        CType(feld(lDlg, "CoSearchText"), ComboBox).Text = "Greifer["
+        CType(feld(lDlg, "OK_Button"), Button).PerformClick()
+        Assert.Contains(Meldungen, Function(m) m.Contains("greifer["))
         CType(lDlg, Form).Close()
     End Sub
 
