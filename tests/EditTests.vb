@@ -211,6 +211,13 @@ Public Class EditTests
         lBox.BewegungUmdrehen()
         Assert.Contains("von-bis nichts zu drehen", Meldungen)
         Assert.Equal({"X 10", "X 12", "X 11"}, {0, 1, 2}.Select(Function(p) lBox.mDatFile.getCoordSrcUnitOfPoint(p).mStartLine.Split("{,".ToCharArray)(1)))
+        ' With two units after the reversed moves, the moves are written once.
+        lBox = oeffneFolge(";FOLD ;%{H}" & vbLf & ";ENDFOLD" & vbLf & ";FOLD ;%{H}" & vbLf & ";ENDFOLD" & vbLf, 3)
+        Antworten("UmdrehDlg") = Sub(f) f.AcceptButton.PerformClick()
+        markiere(lBox, 0, 0)
+        Dim lAnzahl As Integer = bewegungen(lBox)
+        lBox.BewegungUmdrehen()
+        Assert.Equal(lAnzahl, bewegungen(lBox))
     End Sub
 
     ''' <summary>
