@@ -10,7 +10,7 @@ Public Class KrcTests
 
     Private Const cWeld As String = "={PRG_NO 1,VELOCITY 0.600000024,START_TIME 0.0120000001,WEAVFIG_MECH 0,WEAVLEN_MECH 4.0,WEAVAMP_MECH 1.5,WEAVANG_MECH 0.0,END_TIME 0.0}"
 
-    Private Shared Function oeffneProgramm() As FolgeTextBoxKrc
+    Private Shared Function oeffneProgramm(Optional ByVal aEndung As String = ".src") As FolgeTextBoxKrc
         Dim lMdi As MDIParent1 = Hauptfenster()
         lMdi.Show()
         Dim lArchiv As String = Path.Combine(Path.GetTempPath, "krctests" & Guid.NewGuid.ToString("N"))
@@ -18,7 +18,7 @@ Public Class KrcTests
         Directory.CreateDirectory(lProg)
         Directory.CreateDirectory(Path.Combine(lArchiv, "KRC/R1/System"))
         File.WriteAllLines(Path.Combine(lArchiv, "KRC/R1/System/$config.dat"), {"DEFDAT $CONFIG", "INT MAX_BASE=32", "TOOL_NAME[1,]=""Brenner""", "BASE_NAME[1,]=""UG10""", "ENDDAT"})
-        File.WriteAllLines(Path.Combine(lProg, "Prog1.src"), {"&ACCESS RVP", "&REL 1", "DEF Prog1( )", _
+        File.WriteAllLines(Path.Combine(lProg, "Prog1" & aEndung), {"&ACCESS RVP", "&REL 1", "DEF Prog1( )", _
             ";FOLD PTP P1 CONT Vel=100 % PDAT1 Tool[1] Base[0];%{PE}%R 5.5.32,%MKUKATPBASIS,%CMOVE,%VPTP,%P 1:PTP, 2:P1, 3:C_PTP, 5:100, 7:PDAT1", _
             "$BWDSTART=FALSE", "PDAT_ACT=PPDAT1", "FDAT_ACT=FP1", "BAS(#PTP_PARAMS,100)", "PTP XP1 C_PTP", ";ENDFOLD", "END"})
         File.WriteAllLines(Path.Combine(lProg, "Prog1.dat"), {"&ACCESS RVP", "&REL 1", "DEFDAT  PROG1", _
@@ -31,7 +31,7 @@ Public Class KrcTests
         Next
         lMdi.openFile(lArchiv)
         Dim lMain As MainFormExt = lMdi.MdiChildren.OfType(Of MainFormExt).Last
-        Dim lKnoten As New TreeNode("KRC\R1\Program\Prog1.src")
+        Dim lKnoten As New TreeNode("KRC\R1\Program\Prog1" & aEndung)
         lMain.mProjectTree.Nodes.Add(New TreeNode(lArchiv, {lKnoten}))
         lMain.mProjectTree.SelectedNode = lKnoten
         lMain.addTab(FileTypes.fileTypeElse)
@@ -61,6 +61,8 @@ Public Class KrcTests
         Assert.Contains("DECL E6POS XP5={", lDat)
         Assert.Contains("DECL FDAT FS1={", lDat)
         Assert.Contains("POINT2[] ""P5 ", lDat)
+        ' A program whose extension is written in upper case reads its own .dat.
+        Assert.Equal("DEFDAT  PROG1", oeffneProgramm(".SRC").mDatFileKrc.mLines(2))
     End Sub
 
     <Fact>
