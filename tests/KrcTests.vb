@@ -78,6 +78,19 @@ Public Class KrcTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' LIN and CIRC with ARC_ON: velocity and PDAT stay separate fields, the A20 call takes the bare program number.
+    ''' </summary>
+    <Fact>
+    Public Sub A20LichtbogenEin()
+        Dim lBox As FolgeTextBoxKrc = oeffneProgramm()
+        einfuegen(lBox, MovUnitKrc.movTypes.LinA20, MovUnitKrc.movTypes.CircA20)
+        Dim lZeilen As String = String.Join(vbLf, lBox.mFolgeUnit.mSrcUnit.mSrcUnits.Cast(Of SrcUnitKrc).Select(Function(u) u.mStartLine & vbLf & String.Join(vbLf, u.mSrcUnits.Cast(Of SrcUnitKrc).Select(Function(z) z.mStartLine))))
+        Assert.Matches(", 5:[0-9.]+, 7:CPDAT", lZeilen)
+        Assert.Matches(", 6:[0-9.]+, 8:CPDAT", lZeilen)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(lZeilen, "A20\(ARC_ON,A\w+,MDEFAULT,\d+\)").Count)
+    End Sub
+
     <Fact>
     Public Sub LinDialogSchreibtLdat()
         Dim lBox As FolgeTextBoxKrc = oeffneProgramm()
