@@ -294,4 +294,22 @@ Public Class EditTests
         Assert.Equal("DEFDAT Folge12", File.ReadAllLines(Path.ChangeExtension(lZiel, ".dat"))(0))
     End Sub
 
+    ''' <summary>
+    ''' A .dat whose point lacks its parameter line is rebuilt on open without an error, and the
+    ''' point list shows every point.
+    ''' </summary>
+    <Fact>
+    Public Sub DatOhneParameterzeileWirdBereinigt()
+        Dim lBox As FolgeTextBox = oeffneFolge()
+        Dim lDat As String = Path.ChangeExtension(lBox.mFilename, ".dat")
+        File.WriteAllLines(lDat, File.ReadAllLines(lDat).Where(Function(l) Not l.StartsWith("DECL VW_MPARA_TYP P1_")))
+        Hauptfenster().MdiChildren(0).Close()
+        Meldungen.Clear()
+        Hauptfenster().openFile(lBox.mFilename)
+        Application.DoEvents()
+        Assert.Empty(Meldungen)
+        lBox = CType(finde(Hauptfenster().MdiChildren(0)), FolgeTextBox)
+        Assert.Equal(2, CType(lBox.mDatListCtrl, DatListCtrl).Items.Count)
+    End Sub
+
 End Class
