@@ -202,6 +202,7 @@ Public Class SearchTests
         Dim lMada As MadaTabPage = Assert.IsType(Of MadaTabPage)(lMain.mActiveMainTabControl.SelectedTab)
         Assert.Equal({"#KR16 C2", "4711", "V5.6"}, {lMada.mTBTyp.Text, lMada.mTBRoboterSN.Text, lMada.mTBSoftwareVer.Text})
         Assert.Equal("6", lMada.mMadaAllgTabPage.mMadaAllgPropertyClass.Intern)
+        Assert.Equal("12", lMada.mSoftEndTabPage.mSoftEndPropertyClass.SOFTP_END12)
         Assert.Equal("Greifer", lMada.mToolTabPage.mToolPropertyClass.mToolDatas(1).mToolName)
         Assert.Equal("17", lMada.mBinTabPage.mBinPropertyClass.mBinOutDatas(1).fbit)
         Assert.Equal("123", CType(feld(lMada.mMadaCalTabPage, "mFevAchse1Tb"), TextBox).Text)
