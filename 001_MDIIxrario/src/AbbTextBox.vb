@@ -144,7 +144,7 @@ Public Class AbbTextBox
     Public Sub openFile()
 
         Try
-            Dim fs1 As New FileStream(mFilename, FileMode.Open)
+            Dim fs1 As New FileStream(mFilename, FileMode.Open, FileAccess.Read)
             Dim s1 As New StreamReader(fs1, System.Text.Encoding.Default)
             mText = s1.ReadToEnd()
             s1.Close()

@@ -88,7 +88,7 @@ Public Class DatFileKrc
         ' If the open fails, mLines keeps its earlier content. If reading fails part way, it holds
         ' the lines read so far.
         Try
-            Dim aStream As New System.IO.FileStream(mdatFilenameLong, System.IO.FileMode.Open)
+            Dim aStream As New System.IO.FileStream(mdatFilenameLong, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim sr As New System.IO.StreamReader(aStream)
             mLines.Clear()
             ' Peek returns -1 at the end of the stream. Line endings are not kept in mLines.

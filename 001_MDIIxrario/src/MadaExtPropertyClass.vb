@@ -83,7 +83,7 @@ Public Class MadaExtPropertyClass
         Dim configFileName As String = unzippedFolder + "\KRC\R1\System\$config.dat"
         Dim machineFileName As String = unzippedFolder + "\KRC\Steu\MADA\$machine.dat"
         Try
-            fileStream = New FileStream(configFileName, FileMode.Open)
+            fileStream = New FileStream(configFileName, FileMode.Open, FileAccess.Read)
             streamReader = New StreamReader(fileStream)
             ' Each line is tested against the keys in array order and feeds only the first key
             ' found anywhere in it. Digits are appended, so a key present on two lines gets both
@@ -116,7 +116,7 @@ Public Class MadaExtPropertyClass
             Return False
         End Try
         Try
-            fileStream = New FileStream(machineFileName, FileMode.Open)
+            fileStream = New FileStream(machineFileName, FileMode.Open, FileAccess.Read)
             streamReader = New StreamReader(fileStream)
             Do While streamReader.Peek <> -1
                 lLine = streamReader.ReadLine

@@ -174,7 +174,7 @@ Public Class MadaTabPage
         Try
             ' Both files are read from fixed backslash paths relative to the unpacked backup.
             Dim lFilename As String = unzippedFolder & "\KRC\R1\MADA\$robcor.dat"
-            Dim lFileStream As FileStream = New FileStream(lFilename, FileMode.Open)
+            Dim lFileStream As FileStream = New FileStream(lFilename, FileMode.Open, FileAccess.Read)
             Dim lStreamReader As StreamReader = New StreamReader(lFileStream)
             Dim lZeile As String
             Dim lRead As Boolean = False
@@ -210,7 +210,7 @@ Public Class MadaTabPage
             lFileStream.Close()
 
             lFilename = unzippedFolder + "\am.ini"
-            lFileStream = New FileStream(lFilename, FileMode.Open)
+            lFileStream = New FileStream(lFilename, FileMode.Open, FileAccess.Read)
             lStreamReader = New StreamReader(lFileStream)
             Dim lReadDatenstand As Boolean = False
             Dim lSearchDatenstand As String = "Date="

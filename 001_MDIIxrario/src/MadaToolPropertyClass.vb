@@ -118,7 +118,7 @@ Public Class MadaToolPropertyClass
         ' The whole file is read into memory first because each key is searched in its own pass
         ' over all lines.
         Try
-            Dim aStream As New FileStream(mToolFileName, FileMode.Open)
+            Dim aStream As New FileStream(mToolFileName, FileMode.Open, FileAccess.Read)
             Dim aReader As New StreamReader(aStream)
             Do While aReader.Peek <> -1
                 lines.Add(aReader.ReadLine())

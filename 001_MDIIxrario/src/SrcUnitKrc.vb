@@ -26,7 +26,7 @@ Public Class SrcUnitKrc
 
 
     Private Sub loadFileParts(ByVal aFilename As String)
-        Dim file As New System.IO.FileStream(aFilename, IO.FileMode.Open)
+        Dim file As New System.IO.FileStream(aFilename, IO.FileMode.Open, IO.FileAccess.Read)
         ' Encoding.Default is the system ANSI code page.
         Dim sr As New System.IO.StreamReader(file, System.Text.Encoding.Default)
         Dim row As String
