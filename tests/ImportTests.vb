@@ -105,6 +105,9 @@ Public Class ImportTests
         lBox.Commit()
         Assert.Contains("Trigger 1 : Wenn E5", lBox.Text)
         Assert.Contains("A10 = EIN", lBox.Text)
+        lBox = textMakro(lMain, "Makrotrigger13", "Trigger 1 : Wenn E1 dann", "Trigger 2 : Wenn E2 dann", "Trigger 3 : Wenn E3 dann", "Trigger 4 : Wenn E4 dann", "A11 = EIN")
+        Assert.Contains("Trigger 3 : Wenn E3", lBox.Text)
+        Assert.Contains("A11 = EIN", lBox.Text)
     End Sub
 
     <Fact>
