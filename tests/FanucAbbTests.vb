@@ -66,6 +66,19 @@ Public Class FanucAbbTests
         Assert.Equal("3:  WAIT DI[1]=ON ;", tb.Lines(2).Trim)
     End Sub
 
+    ''' <summary>
+    ''' Project tree: umbenennen gives a Fanuc program its new number and comment; the subtype after
+    ''' the name in /PROG stays.
+    ''' </summary>
+    <Fact>
+    Public Sub FanucUmbenennen()
+        Dim m As MainFormExt = oeffne(archiv(FanucGrund.Concat({"UP12.LS", "/PROG  UP12  Macro|/ATTR|COMMENT = ""Alt"";|FILE_NAME = UP12;|/MN|/POS|/END"}).ToArray))
+        Assert.True(m.mProjectTree.rename2(m.mUnzippedPath & "\UP12.LS", "34", "Neu") < 2)
+        Dim zeilen() As String = File.ReadAllLines(Path.Combine(m.mUnzippedPath, "up34.ls"))
+        Assert.Contains("/PROG  UP34  Macro", zeilen)
+        Assert.Contains("COMMENT" & vbTab & vbTab & "= ""Neu"";", zeilen)
+    End Sub
+
     <Fact>
     Public Sub FanucIfMitZweiBedingungen()
         Dim m As MainFormExt = oeffne(archiv("FOLGE2.LS", "/PROG  FOLGE2|/ATTR|COMMENT = ""Test"";|/MN|   1:  IF R[1]=1 AND R[2]=2 THEN ;|   2:  ENDIF ;|/POS|/END"))
