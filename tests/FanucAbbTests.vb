@@ -64,6 +64,8 @@ Public Class FanucAbbTests
         tb.SelectionStart = tb.GetFirstCharIndexFromLine(1)
         tb.insertFanucRow(ProgUnit.WaitSps(1))
         Assert.Equal("3:  WAIT DI[1]=ON ;", tb.Lines(2).Trim)
+        Assert.True(m.mActiveMainTabControl.addTab(Path.Combine(m.mUnzippedPath, "folge1.ls")))
+        Assert.Same(seite, m.mActiveMainTabControl.SelectedTab)
     End Sub
 
     ''' <summary>
