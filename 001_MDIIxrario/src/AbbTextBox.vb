@@ -1569,7 +1569,7 @@ Public Class AbbTextBox
         mRtf = Me.Rtf
     End Sub
     Public Overrides Sub saveRedo()
-        mRedoBuffer.LimitedPush(Me.mRtf)
+        mRedoBuffer.LimitedPush(Me.Rtf)
         mRtf = Me.Rtf
     End Sub
     ''' <summary>
@@ -1588,7 +1588,7 @@ Public Class AbbTextBox
             SendMessage(Handle, WM_SETREDRAW, 0, 0)
             Rtf = mRtf
 
-            If SetScrollPos(Handle, SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536 * scrollPos), 0)
+            If SetScrollPos(Handle, SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536L * scrollPos), 0)
             If mySelectStart >= Text.Length Then mySelectStart = Text.Length
             Me.SelectionStart = mySelectStart
             SendMessage(Handle, WM_SETREDRAW, 1, 0)
@@ -1615,7 +1615,7 @@ Public Class AbbTextBox
             Rtf = mRtf
 
 
-            If SetScrollPos(Handle, SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536 * scrollPos), 0)
+            If SetScrollPos(Handle, SB_VERT, scrollPos, True) <> -1 Then PostMessageA(Handle, WM_VSCROLL, CUInt(4 + 65536L * scrollPos), 0)
             If mySelectStart >= Text.Length Then mySelectStart = Text.Length
             Me.SelectionStart = mySelectStart
             SendMessage(Handle, WM_SETREDRAW, 1, 0)

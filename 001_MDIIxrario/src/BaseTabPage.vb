@@ -47,14 +47,15 @@ Public MustInherit Class BaseTabPage
     End Sub
 
     ''' <summary>
-    ''' Reserves a left gutter as wide as aRowNum drawn in the text box font and fills the rest with
-    ''' the text box. Example: a 24 px gutter in a 400 px panel gives x=24 and width 376.
+    ''' Reserves a left gutter as wide as the row number aRowNum + 1 in the text box font and fills
+    ''' the rest with the text box. Example: a 24 px gutter in a 400 px panel gives x=24 and width
+    ''' 376.
     ''' </summary>
     Public Sub handleSizeChanged(ByVal gc As Graphics, ByVal aRowNum As Integer)
         If mTextBox IsNot Nothing Then
             Dim mainRectangle As Rectangle
             mainRectangle = Me.DisplayRectangle
-            Dim rowNumTextWidth As SizeF = gc.MeasureString(aRowNum, mTextBox.Font)
+            Dim rowNumTextWidth As SizeF = gc.MeasureString((aRowNum + 1).ToString, mTextBox.Font)
             If rowNumTextWidth.Width <> mTextWidth.Width Then
                 mTextWidth = rowNumTextWidth
             End If

@@ -1472,9 +1472,9 @@ Public Class DatFileKrc
     End Function
     Public Function getCoordSrcUnitOfPoint(ByVal aPoint As String) As String
         ' "x*" allows zero or more x between the keyword and the name, so "P44" matches both "pos
-        ' p44" and "pos xp44". There is no \b at the end, so "P4" also matches an "XP44" line, and
-        ' the first such line in mLines wins. Returns Nothing when no line matches.
-        Dim aRegEx As New System.Text.RegularExpressions.Regex("(axis|pos) x*" & aPoint.ToLower)
+        ' p44" and "pos xp44". The \b at the end keeps "P4" from matching an "XP44" line; the first
+        ' matching line in mLines wins. Returns Nothing when no line matches.
+        Dim aRegEx As New System.Text.RegularExpressions.Regex("(axis|pos) x*" & aPoint.ToLower & "\b")
         For Each aLine As String In mLines
             If aRegEx.IsMatch(aLine.ToLower) Then
                 Return aLine
