@@ -27,16 +27,16 @@ Partial Public Class MDIParent1
         Dim i As Integer = mSettings.MDIParentSetting.IndexOf(";")
         If (mSettings.FensterMerken) AndAlso i <> -1 Then
             i = i + 1
-            Dim xxx As String = ""
+            Dim aChildSetting As String = ""
             For i = i To mSettings.MDIParentSetting.Length - 1
                 If mSettings.MDIParentSetting(i) <> ";" Then
-                    xxx &= mSettings.MDIParentSetting(i)
+                    aChildSetting &= mSettings.MDIParentSetting(i)
                 End If
                 ' A segment ends at each ";" or at the last character, so the final child needs no
                 ' trailing ";". Two adjacent ";" pass an empty string to openChildren.
                 If mSettings.MDIParentSetting(i) = ";" Or i = mSettings.MDIParentSetting.Length - 1 Then
-                    openChildren(xxx)
-                    xxx = ""
+                    openChildren(aChildSetting)
+                    aChildSetting = ""
                 End If
             Next
         End If
@@ -134,13 +134,13 @@ Partial Public Class MDIParent1
         End If
         ' Writes the same comma layout the Load parser reads back. Child settings are appended
         ' with ";" as separator, so getWindowSettings output must not itself contain ";".
-        Dim xxx As String = Me.Location.X & "," & Me.Location.Y & ","
-        xxx &= Me.Size.Width & "," & Me.Size.Height & ","
-        xxx &= CInt(Me.WindowState)
+        Dim aSetting As String = Me.Location.X & "," & Me.Location.Y & ","
+        aSetting &= Me.Size.Width & "," & Me.Size.Height & ","
+        aSetting &= CInt(Me.WindowState)
         For Each frm As Form In Me.MdiChildren
             If TypeOf (frm) Is MainFormExt Then
                 Dim aWork As String = (TryCast(frm, MainFormExt)).getWindowSettings
-                xxx &= ";" & aWork
+                aSetting &= ";" & aWork
                 ' Only a child titled MyLocals.StrKeinArchiv supplies the text source and user ini
                 ' file names. If several match, the last one in MdiChildren wins.
                 If frm.Text = MyLocals.StrKeinArchiv Then
@@ -151,7 +151,7 @@ Partial Public Class MDIParent1
             End If
         Next
 
-        mSettings.MDIParentSetting = xxx
+        mSettings.MDIParentSetting = aSetting
         mSettings.saveall()
 
     End Sub
@@ -443,14 +443,14 @@ Partial Public Class MDIParent1
         ByVal e As System.EventArgs) Handles CutToolStripMenuItem.Click, BtCut.Click
         ' EditorBase is tested before BaseTextBox. An editor then gets unit-level cut and returns
         ' before the plain text cut.
-        Dim xxx As Control = getActiveForm(Me)
+        Dim aActive As Control = getActiveForm(Me)
 
-        Dim edb As EditorBase = TryCast(xxx, EditorBase)
+        Dim edb As EditorBase = TryCast(aActive, EditorBase)
         If edb IsNot Nothing Then
             edb.cutUnits()
             Exit Sub
         End If
-        Dim bs As BaseTextBox = TryCast(xxx, BaseTextBox)
+        Dim bs As BaseTextBox = TryCast(aActive, BaseTextBox)
         If bs IsNot Nothing Then
 
             bs.Cut()
@@ -511,12 +511,12 @@ Partial Public Class MDIParent1
 
     Private Sub PasteToolStripMenuItem_Click(ByVal sender As System.Object, _
         ByVal e As System.EventArgs) Handles PasteToolStripMenuItem.Click, BtPaste.Click
-        Dim xxx As Control = getActiveForm(Me)
-        Dim edb As EditorBase = TryCast(xxx, EditorBase)
+        Dim aActive As Control = getActiveForm(Me)
+        Dim edb As EditorBase = TryCast(aActive, EditorBase)
         If edb IsNot Nothing Then
             edb.pasteUnits()
         Else
-            Dim bs As BaseTextBox = TryCast(xxx, BaseTextBox)
+            Dim bs As BaseTextBox = TryCast(aActive, BaseTextBox)
             If bs IsNot Nothing Then
 
                 ' After a text paste the box is marked dirty so the change is offered for saving.
@@ -524,11 +524,11 @@ Partial Public Class MDIParent1
                 bs.setDirtyFlag()
 
             Else
-                Dim dcb As DatListCtrl = TryCast(xxx, DatListCtrl)
+                Dim dcb As DatListCtrl = TryCast(aActive, DatListCtrl)
                 If dcb IsNot Nothing Then
                     dcb.paste()
                 Else
-                    Dim mtb As MyTextBox = TryCast(xxx, MyTextBox)
+                    Dim mtb As MyTextBox = TryCast(aActive, MyTextBox)
                     If mtb IsNot Nothing Then
                         mtb.Paste()
 
@@ -847,13 +847,13 @@ Partial Public Class MDIParent1
 
     Private Sub SelectAllToolStripMenuItem_Click(ByVal sender As System.Object, _
       ByVal e As System.EventArgs) Handles SelectAllToolStripMenuItem.Click
-        Dim xxx As Control = getActiveForm(Me)
-        Dim pr As PrinterClass = TryCast(xxx, PrinterClass)
+        Dim aActive As Control = getActiveForm(Me)
+        Dim pr As PrinterClass = TryCast(aActive, PrinterClass)
         If pr IsNot Nothing Then
             pr.SelectAll()
         Else
 
-            Dim dcb As DatListCtrl = TryCast(xxx, DatListCtrl)
+            Dim dcb As DatListCtrl = TryCast(aActive, DatListCtrl)
             If dcb IsNot Nothing Then dcb.selectAll()
         End If
     End Sub

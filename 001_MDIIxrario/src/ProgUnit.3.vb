@@ -405,13 +405,13 @@ Partial Public Class ProgUnit
     Private Function parseIfCompare(ByRef i As Integer, ByVal aRow As String, ByRef ifThen As Boolean) As String
         'xxxx = xxxx, AND xxxx > xxxx,xxxx< xxxx OR xxxx=xxxx THEN
         Dim res As New StringBuilder(30)
-        Dim più As Boolean = False
+        Dim moreConditions As Boolean = False
         Dim reachedLogOp As Boolean = False
         Do
             Dim li As New StringBuilder(20)
             Dim lj As New StringBuilder(20)
             Dim firstLeftIsLog As Boolean = False
-            più = False
+            moreConditions = False
             reachedLogOp = False
             res.Append(getLeftIfPara(i, aRow, firstLeftIsLog))
             ' Logical or read-out left sides need an operator matching rxLogOp and a right side
@@ -449,10 +449,10 @@ Partial Public Class ProgUnit
                 res.Append(",")                  'siehe If firLeftIsLog above!!!!!!
             ElseIf lj.ToString = "AND" Then             '<> gültige Zeichen
                 res.Append(" AND ")
-                più = True
+                moreConditions = True
             ElseIf lj.ToString = "OR" Then
                 res.Append(" OR ")
-                più = True
+                moreConditions = True
             ElseIf lj.ToString = "THEN" Then
                 'Regex: IF [0-9][0-9]? xxx THEN
                 If mIfThenCount > 0 Then Throw New Exception("'IF-THEN' of Line " & mIfThenRowNum & " without 'ENDIF'")
@@ -466,7 +466,7 @@ Partial Public Class ProgUnit
             Else
                 Throw New Exception(PUUnexp)
             End If
-        Loop While più
+        Loop While moreConditions
         Return res.ToString
     End Function
 

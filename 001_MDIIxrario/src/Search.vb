@@ -214,10 +214,10 @@ Public Class SearchClass
                 Return a.Anzahl
             End If
         Next
-        Dim nueu As New WortEintrag
-        nueu.Wort = aWort
-        nueu.Anzahl = 1
-        mWortListe.Add(nueu)
-        Return nueu.Anzahl
+        Dim neu As New WortEintrag
+        neu.Wort = aWort
+        neu.Anzahl = 1
+        mWortListe.Add(neu)
+        Return neu.Anzahl
     End Function
 End Class

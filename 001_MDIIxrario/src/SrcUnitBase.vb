@@ -17,21 +17,21 @@ Public MustInherit Class SrcUnitBase
     Public Function makeFoldUp(ByVal aRow As String) As String
         Dim result As String = ""
         Dim foldMatch As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(aRow, "\bfold\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Dim schon As Integer = If(foldMatch.Success, foldMatch.Index, -1)
+        Dim foldPos As Integer = If(foldMatch.Success, foldMatch.Index, -1)
         Dim hatGewandelt As Boolean = False
 
-        If schon > -1 Then
+        If foldPos > -1 Then
             hatGewandelt = True
-            result = aRow.Substring(0, schon) & "FOLD"
-            result &= aRow.Substring(schon + 4)
+            result = aRow.Substring(0, foldPos) & "FOLD"
+            result &= aRow.Substring(foldPos + 4)
         End If
 
         foldMatch = System.Text.RegularExpressions.Regex.Match(aRow, "\bendfold\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        schon = If(foldMatch.Success, foldMatch.Index, -1)
-        If schon > -1 Then
+        foldPos = If(foldMatch.Success, foldMatch.Index, -1)
+        If foldPos > -1 Then
             hatGewandelt = True
-            result = aRow.Substring(0, schon) & "ENDFOLD"
-            result &= aRow.Substring(schon + 7)
+            result = aRow.Substring(0, foldPos) & "ENDFOLD"
+            result &= aRow.Substring(foldPos + 7)
         End If
 
         If hatGewandelt Then

@@ -67,11 +67,11 @@ Public Class TriggerTextBox
                 ' The low word 4 is SB_THUMBPOSITION and the high word is the position. For
                 ' example, position 12 gives &HC0004. Posting WM_VSCROLL (&H115) makes the content
                 ' follow the scrollbar.
-                Dim lParam As UInt32 = (&H4 + &H10000 * firstVisibleIndex)
+                Dim wParam As UInt32 = (SB_THUMBPOSITION + &H10000 * firstVisibleIndex)
 
                 Me.SelectionStart = selectionStart
                 If SetScrollPos(Me.Handle, SB_VERT, firstVisibleIndex, True) <> -1 Then
-                    BaseTextBox.PostMessageA(Me.Handle, &H115, lParam, 0)
+                    BaseTextBox.PostMessageA(Me.Handle, WM_VSCROLL, wParam, 0)
                 End If
 
             End If
