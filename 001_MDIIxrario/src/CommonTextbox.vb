@@ -55,7 +55,7 @@ Public Class CommonTextBox
         ' high word. For example, position 3 gives SB_THUMBPOSITION + 196608.
         Dim wscr As UInteger = CUInt(SB_THUMBPOSITION + &H10000L * scrollpos)
         If SetScrollPos(Handle, SB_VERT, CInt(scrollpos), True) <> -1 Then
-            PostMessageA(Handle, WM_VSCROLL, wscr, CUInt(0))
+            PostMessageA(Handle, WM_VSCROLL, wscr, 0)
         End If
 
         SelectionStart = selStart

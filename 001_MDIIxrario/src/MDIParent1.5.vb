@@ -359,7 +359,7 @@ Partial Public Class MDIParent1
     Private Function findStrKeinArchivWindow() As MainFormExt
         Dim child As MainFormExt = Nothing
         For Each child In MdiChildren
-            If child.Text = MyLocals.StrKeinArchiv Then Return CType(child, MainFormExt)
+            If child.Text = MyLocals.StrKeinArchiv Then Return child
         Next
         Return Nothing
     End Function

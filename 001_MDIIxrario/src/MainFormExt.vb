@@ -151,7 +151,7 @@ Partial Public Class MainFormExt
         'The turn of first MainTabControl happens at ProjectTree_AfterSelect
         Globals.mMDIParent.ToolStripStatusCursorPos.Text = "..."
         If TypeOf Me.mStructTree Is TreeView Then
-            CType(Me.mStructTree, TreeView).Font = aFont
+            Me.mStructTree.Font = aFont
         End If
     End Sub
 
@@ -589,7 +589,7 @@ Partial Public Class MainFormExt
                     ' throws, and the Catch ends the read, so the lines after it are never seen.
                     Me.mMaxBase = CType(s.Substring(aStartPos + 1), Integer)
                 ElseIf aTmRex.IsMatch(t) Then
-                    Me.mTM0 = CType(s, String)
+                    Me.mTM0 = s
                 ElseIf aIbusRex.IsMatch(t) Then
                     ' A segment is skipped when the text after "=" is exactly "0". Otherwise the
                     ' digits right after the first "[" are kept: IBUS_SEGMENT[3]=1 adds "3". A

@@ -194,7 +194,6 @@ Public Class MakroTextBox
         Dim lMakroSrcUnit As SrcUnit = Nothing
 
         Try
-            Dim tmp As String = Rtf '2.3.9.22
             Dim Lines As String() = Me.getLines
             If Lines Is Nothing Then Return False
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor

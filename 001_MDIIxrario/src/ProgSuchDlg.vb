@@ -832,7 +832,7 @@ Public Class ProgSuchDlg
             Dim actPage As BaseTabPage
             actPage = mMainForm.getActiveBaseTabPage()
             If TypeOf actPage Is BaseTabPage Then
-                inReiterSuchen(CType(actPage, BaseTabPage).mFileName)
+                inReiterSuchen(actPage.mFileName)
             End If
         End If
 
@@ -877,7 +877,7 @@ Public Class ProgSuchDlg
             Dim actPage As BaseTabPage
             actPage = mMainForm.getActiveBaseTabPage()
             If TypeOf actPage Is BaseTabPage Then
-                inReiterSuchen(CType(actPage, BaseTabPage).mFileName)
+                inReiterSuchen(actPage.mFileName)
             End If
         Else
             If mMainForm.mArchivType = Globals.ArchivTypes.Fanuc Then

@@ -543,7 +543,7 @@ Partial Public Class SpsUnit
         Dim trigLine As String
         Dim varnum As Integer
 
-        varnum = CInt(2)
+        varnum = 2
 
         ' Unlike the timer row there is no ",0," argument, and negative values are never wrapped.
         trigLine = mGap1 + "VW(#BINOUT,"

@@ -518,8 +518,7 @@ Public Class UserIniFileF2
                         Dim tempUgName As String = getGrName(row, i)
                         newUg = New UserUnterGrF
                         newUg.mName = tempUgName
-                        Dim dings As String = getNum(row, i)
-                        newUg.mNumber = dings
+                        newUg.mNumber = getNum(row, i)
                         ' The n-th V02 row supplies the subgroups of the n-th main group on the
                         ' V01 row.
                         mHauptGruppen.Item(curHg).mUnterGruppen.Add(newUg)
