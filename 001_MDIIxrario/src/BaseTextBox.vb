@@ -360,7 +360,7 @@ Public MustInherit Class BaseTextBox
 
         mMainForm.mGoBackStack.LimitedPush(New EditLocation(mLastFilename, mScrollPosAlt, mEditPosAlt))
         mLastFilename = mFilename
-        mScrollPosAlt = GetScrollPos(Me.Handle, 1)
+        mScrollPosAlt = GetScrollPos(Me.Handle, SB_VERT)
         mEditPosAlt = SelectionStart
     End Function
 
@@ -408,7 +408,7 @@ Public MustInherit Class BaseTextBox
     Private Sub BaseTextBox_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
         mMainForm.mGoBackStack.LimitedPush(New EditLocation(mLastFilename, mScrollPosAlt, mEditPosAlt))
         mLastFilename = mFilename
-        mScrollPosAlt = GetScrollPos(Me.Handle, 1)
+        mScrollPosAlt = GetScrollPos(Me.Handle, SB_VERT)
         mEditPosAlt = Me.SelectionStart
         OnLineChanged()
     End Sub
@@ -445,7 +445,7 @@ Public MustInherit Class BaseTextBox
 
                 Try
                     MDIParent1.missyncscroll = True
-                    GetScrollInfo(Me.Handle, 1, aScrollInfo)
+                    GetScrollInfo(Me.Handle, SB_VERT, aScrollInfo)
                     Dim abaseTextBoxHeigth As Single = mLineHeight * Me.Lines.Length
                     If abaseTextBoxHeigth > targetHeight Then
                         Dim faktor As Single = targetHeight / abaseTextBoxHeigth

@@ -413,7 +413,7 @@ Public Class FolgeTextBox
             Exit Sub
         End If
         mTick = My.Computer.Clock.TickCount
-        lScrollPos = GetScrollPos(Me.Handle, 1)
+        lScrollPos = GetScrollPos(Me.Handle, SB_VERT)
         mText = ""
         If mFolgeUnit Is Nothing Then
             Me.Text = FTBUngFolge
@@ -434,7 +434,7 @@ Public Class FolgeTextBox
             ' WM_VSCROLL's low word 4 requests a thumb position and the high word carries the
             ' position. Example: position 12 gives 4 + 786432 = 786436.
             Dim lKeyParam As UInteger = 4 + ((65536 * lScrollPos))
-            If SetScrollPos(Me.Handle, 1, lScrollPos, True) <> -1 Then
+            If SetScrollPos(Me.Handle, SB_VERT, lScrollPos, True) <> -1 Then
                 PostMessageA(Me.Handle, WM_VSCROLL, lKeyParam, 0)
             End If
         End If
@@ -2138,7 +2138,7 @@ Public Class FolgeTextBox
         Dim lFoundOnl As Integer = 0
         Dim lSpsIndex As Integer = -1
         ' First visible row, restored after the text is replaced.
-        Dim lFirstVisibleRow As Integer = GetScrollPos(Me.Handle, 1)
+        Dim lFirstVisibleRow As Integer = GetScrollPos(Me.Handle, SB_VERT)
         Try
             mLines = getLines()
             ' VKRC3 and VKRC34 archives use the "3" variant of the wait-time instruction.
@@ -2202,7 +2202,7 @@ Public Class FolgeTextBox
             mDatListCtrl.updateView()
             setDirtyFlag()
             Dim lKeyParam As UInteger = 4 + (65536L * lFirstVisibleRow)
-            If SetScrollPos(Me.Handle, 1, lFirstVisibleRow, True) <> -1 Then
+            If SetScrollPos(Me.Handle, SB_VERT, lFirstVisibleRow, True) <> -1 Then
                 PostMessageA(Me.Handle, WM_VSCROLL, lKeyParam, 0)
             End If
             Me.Select()
@@ -3163,7 +3163,7 @@ Public Class FolgeTextBox
     Sub insertSpsBst(ByVal aSrcUnit As SrcUnit)
         Dim lFoundOnl As Integer = 0
         Dim lSpsIndex As Integer = -1
-        Dim lFirstVisibleRow As Integer = GetScrollPos(Me.Handle, 1)
+        Dim lFirstVisibleRow As Integer = GetScrollPos(Me.Handle, SB_VERT)
         mLines = getLines()
         Try
             Dim lMovSrcUnitIndex As Integer
@@ -3211,7 +3211,7 @@ Public Class FolgeTextBox
             mDatListCtrl.updateView()
             setDirtyFlag()
             Dim lKeyParam As UInteger = 4 + (65536L * lFirstVisibleRow)
-            If SetScrollPos(Me.Handle, 1, lFirstVisibleRow, True) <> -1 Then
+            If SetScrollPos(Me.Handle, SB_VERT, lFirstVisibleRow, True) <> -1 Then
                 PostMessageA(Me.Handle, WM_VSCROLL, lKeyParam, 0)
             End If
             Me.Select()

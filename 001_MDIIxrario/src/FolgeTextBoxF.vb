@@ -296,7 +296,7 @@ Public Class FolgeTextBoxF
     Overrides Sub fillLTMakros()
         Dim value As String = ""
         Dim s As String = ""
-        For n As Integer = 0 To 4095
+        For n As Integer = 0 To maxIo
             If mLTMakros(n) Then
                 value = getLangtext("MAKRO", n)
                 s = "MAKRO" & itostring(n) & vbTab & value
@@ -312,28 +312,28 @@ Public Class FolgeTextBoxF
     Private Sub fillCurrentLangtexts()
         mMainForm.mLangTexteList.Items.Clear()
         Dim n As Integer = 0
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTDigitAusgaenge(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(0), n))
         Next
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTDigitEingaenge(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(1), n))
         Next
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTDigitMerker(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(2), n))
         Next
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTDigitFlags(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(3), n))
         Next
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTAnalogEingaenge(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(4), n))
         Next
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTAnalogAusgaenge(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(5), n))
         Next
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTBinAusgaenge(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(6), n))
         Next
-        For n = 0 To 4095
+        For n = 0 To maxIo
             If mLTBinEingaenge(n) Then mMainForm.mLangTexteList.Items.Add(getLangtextForList(Globals.mEngIo(7), n))
         Next
         fillLTMakros()
@@ -1836,7 +1836,7 @@ Public Class FolgeTextBoxF
 
         Dim hWnd As IntPtr = FindWindow(vbNullString, winText)
         Dim iPoint As Integer = apoint
-        SendMessage(hWnd, 1025, iPoint, 0)
+        SendMessage(hWnd, WM_USER + 1, iPoint, 0)
 
     End Sub
 

@@ -219,7 +219,7 @@ Public Class FolgeTextBoxKrc
             ' the high word, so position 7 gives wParam = SB_THUMBPOSITION + &H70000.
             Dim maxScrollPos As Integer = SetScrollPos(Me.Handle, SB_VERT, mCurrentScrollPos, True)
             If maxScrollPos <> -1 Then
-                PostMessageA(Me.Handle, &H115, SB_THUMBPOSITION + &H10000L * mCurrentScrollPos, 0)
+                PostMessageA(Me.Handle, WM_VSCROLL, SB_THUMBPOSITION + &H10000L * mCurrentScrollPos, 0)
             End If
         End If
 

@@ -799,7 +799,7 @@ Public Class KrcTextBox
         ' The low word 4 is SB_THUMBPOSITION and the high word is the target position. Example:
         ' tPos 37 gives 4 + 65536 * 37 = 2424836. SetScrollPos only moves the scrollbar thumb; the
         ' posted WM_VSCROLL makes the content follow it.
-        Dim wParam As UInteger = 4 + &H10000& * tPos
+        Dim wParam As UInteger = SB_THUMBPOSITION + &H10000& * tPos
         If SetScrollPos(Handle, SB_VERT, tPos, True) <> -1 Then
             PostMessageA(Handle, WM_VSCROLL, wParam, 0)
         End If
@@ -1204,7 +1204,7 @@ Public Class KrcTextBox
             Rtf = mRtf
             If SetScrollPos(Handle, SB_VERT, tPos, True) <> -1 Then
                 ' Same scroll message encoding as in UpdateView.
-                PostMessageA(Handle, WM_VSCROLL, 4 + &H10000& * tPos, 0)
+                PostMessageA(Handle, WM_VSCROLL, SB_THUMBPOSITION + &H10000& * tPos, 0)
             End If
             ' The restored text may be shorter than the current one. Example: a caret at 120 in an
             ' 80-character text moves to 80.
@@ -1231,7 +1231,7 @@ Public Class KrcTextBox
             Rtf = mRtf
 
             If SetScrollPos(Handle, SB_VERT, tPos, True) <> -1 Then
-                PostMessageA(Handle, WM_VSCROLL, 4 + &H10000& * tPos, 0)
+                PostMessageA(Handle, WM_VSCROLL, SB_THUMBPOSITION + &H10000& * tPos, 0)
             End If
             If lPos >= Text.Length() Then
                 lPos = Text.Length

@@ -169,7 +169,7 @@ Public Class SchrittTextBox
 
 		' Low word 4 is SB_THUMBPOSITION and the high word is the saved position, for the
 		' WM_VSCROLL (&H115) message below.
-		Dim wParam As UInt32 = 4 + &H10000 * p
+		Dim wParam As UInt32 = SB_THUMBPOSITION + &H10000 * p
 
 		' A Static local is kept per instance, so the first view of each editor keeps its initial
 		' caret and scroll position.
@@ -177,7 +177,7 @@ Public Class SchrittTextBox
 		If mPending = False Then
 			SelectionStart = curselStart
 			If BaseTextBox.SetScrollPos(Handle, SB_VERT, p, True) <> -1 Then
-				BaseTextBox.PostMessageA(Handle, &H115&, wParam, 0&)
+				BaseTextBox.PostMessageA(Handle, WM_VSCROLL, wParam, 0&)
 			End If
 		End If
 		SendMessage(Handle, WM_SETREDRAW, 1, New IntPtr(0))
