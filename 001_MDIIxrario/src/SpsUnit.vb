@@ -1,956 +1,676 @@
+Imports System.Text.RegularExpressions
 Partial Public Class SpsUnit
-    '
+
+    Public mSrcUnit As New SrcUnit("dummy")
+
+    Public ziffern As String = "0123456789"
+
+    ''' <summary>
+    ''' Characters of a leading step number such as "12: ", which the handle methods strip.
+    ''' </summary>
+    Private nummerierungsZeichen As String = " :0123456789"
+
+    Public aziffern As String = "-0123456789"
+    Public gZeichen As String = "!abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ"
+    Public ioZeichen As String = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ"
+    Public kZeichen As String = "_abcdefghijklmnopqrstuvwxyzT"
+    Private rZeichen As String = "+-*/"
+
+    Private mOpenBrackets As Integer = 0
+
+
+    Public mSpsType As Integer = -1
+    Public mSpsParas As List(Of String) = New List(Of String)
+    Public mGap1 As String = "            "
+    Public mGap0 As String = "      "
+    Public mCycTimer As String = "31"
+    Public mIsMakroTrigger As Boolean = False
+    Public mIsMakroStep As Boolean = False
+
+    Public mSpsRx As New ArrayList
+    Public mSpsTypes() As String = _
+    {"Out", "bsSps", "bsAnaBinSps", "Flag", "FBSps", "WarteBisSps", "TimerSps", _
+    "RepeatUpSps", "UpSps", "BinSps", "GotoSps", "RepeatMakroSps", "CommentSps", _
+     "Makro", "UserSps", "LabelSps", "TStopSps", "LeerSps", "MerkerSps", _
+     "CounterSps", "ZangeSps", "PosFlagSps", "VergleichSps", _
+     "PulsSps", "FBOnlSps", "WarteOnlSps", "WarteZeitSps", "VerrigelungEinSps", _
+     "anaKonstSps", "anaVpropDelaySps", "anaVpropSps", "anaKstpSps", "pendelnSps", "verriegelungAusSps", "IBusAlternativ", _
+      "MakroAnfang", "Servozange", "WarteZeit3", "SchrittIst", "Schritt", "Ibgn", "Trigger", _
+      "UserS", "UserR", "ExpertFold", "Endfold"}
+    ''' <summary>
+    ''' Parallel to mSpsTypes: pattern i detects type i. This array, mSpsTypes, mInsertOrder and
+    ''' mSpsRx must keep the same 46 entries in the same order. The lookbehind (?&lt;!--.*) rejects
+    ''' a match that comes after "--" on the row, so commented text is not classified. The patterns
+    ''' are built without a case option.
+    ''' </summary>
+    Public mSpsRxStrings() As String = { _
+    "^(?<!--.*)a\d+\s*=", "(?<!--.*)bs (a|f)\d+", "(?<!--.*)bs (ana|bin)", "^(?<!--.*)f\d+\s*=", "^(?<!--.*)fb psps", _
+            "(?<!--.*)(?<!(verr).*)warte bis", "^(?<!--.*)t\s*\d+.+\[\s*1/10sek\s*\]", "(?<!--.*)repeat up\d+ n=", _
+            "(?<!--.*)(?<!(repeat)\s)up\d+\s*=", "^(?<!--.*)(?<!(bs)\s*)bin\d+\s*\(.+\)\s*=", "(?<!--.*)goto", "(?<!--.*)repeat makro", _
+            "^(\d+:\s+)*--.+--", "(?<!--.*)spsmakro\d+", "(?<!--.*).*p1.*p2.*p3.*p4.*p5.*p6.*p7.*", "(?<!--.*)spslabel", _
+            "^(?<!--.*)t\s*\d+.+stop", "^\s*(\d+:)*\s*($|;%{se})", "^(?<!--.*)m\d+\s*=", "^(?<!--.*)i\s*\d+\s*\(.+\)\s*=", "(?<!--.*)zange\d+", _
+            "^(?<!--.*)f\d+\s*=\s*(AXIS_|EXAX_)", "^(?<!--.*)f\d+\s*= .+(<|>|=| ! |<=|>=)", "(?<!--.*)puls", "(?<!--.*)fb onl", _
+            "(?<!--.*)warte onl", "(?<!--.*)warte\s*(!|\().+zeit", "(?<!--.*)verr.+prio", "(?<!--.*)ana\d+.+konst:", _
+            "(?<!--.*)ana\d+.+vprop:.+delay:", "(?<!--.*)ana\d+.+vprop:", "(?<!--.*)ana\d+.+(kst\+p):.+(pendel):", "(?<!--.*)pendeln.+figur.+amplitude.+periode", _
+            "(?<!--.*)verr.+aus", "(?<!--.*)ibg\s*\d+", "makro anfang", "(?<!--.*)servozange", "(?<!--.*)warte\s+zeit", _
+            "(?<!--.*)schritt\s*(\d+|\?)\s*=", "(?<!--.*)schritt\s*(\d+|\?)\s*$", "(?<!--.*)ibgn", "(?<!--.*)trigger\s*\d+\s*:", "users", "userr", "vexpert", "endfold"}
+
+    ''' <summary>
+    ''' Rebuilds mSpsRx from mSpsRxStrings in the same order. Call it again after changing the
+    ''' pattern strings; mSpsRx is not refreshed otherwise.
+    ''' </summary>
+    Public Sub renewRx()
+        mSpsRx.Clear()
+        For i As Integer = 0 To mSpsRxStrings.Length - 1 Step 1
+            Dim r As New Regex(mSpsRxStrings(i))
+            mSpsRx.Add(r)
+        Next
+    End Sub
+    Private mRxVergleich As New Regex("(<|>|=| ! |<=|>=)")
+    Private mRxPosFlag As New Regex("(AXIS_|EXAX_)\d")
+    ''' <summary>
+    ''' One entry per mSpsTypes entry, at the same index.
+    ''' </summary>
+    Public mInsertOrder() As Integer = {5, 2, 2, 5, 5, 5, 5, 7, 7, 5, 5, 5, 5, 5, 5, 5, 5, _
+                        0, 5, 5, 5, 5, _
+                        5, 5, 1, 3, 5, 4, 5, 5, _
+                        5, 5, 6, 5, 5, _
+                        0, 5, 5, 5, 5, 8, 5, 5, 5, 5, 5}
+
+    ''' <summary>
+    ''' AnalogTypes, AnalogVariable and AnalogLimits share indexes; "{0}" in a template takes the
+    ''' number.
+    ''' </summary>
+    Public AnalogTypes() As String = {"", "i", "bin", "t", "ana", "anain", "binin", "p", "ana_vprop", "ana_offs"}
+    Public AnalogVariable() As String = {"", "$COUNT_I[{0}]", "$B_OUT[{0}]", "$TIMER[{0}]*0.01", "$ANOUT[{0}]*10000", "$ANIN[{0}]*10000", "$B_IN[{0}]", "PROCPAR[{0}]"}
+    Public AnalogLimits() As Integer = {99999, 22, 20, 30, 16, 16, 20, 256, 16, 16}
+    Private CompareOps() As String = {">", "<", "=", "!", ">=", "<="}
+    ''' <summary>
+    ''' LogicTypes, LogicVariable and LogicLimits share indexes. EIN and AUS take no number, so
+    ''' their limit is -1.
+    ''' </summary>
+    Public LogicTypes() As String = {"EIN", "AUS", "E", "A", "M", "F", "T", "S"}
+    Public LogicVariable() As String = {"TRUE", "FALSE", "$IN[{0}]", "$OUT[{0}]", "$CYCFLAG[{0}]", "$FLAG[{0}]", "$TIMER_FLAG[{0}]", "S[{0}]"}
+    Public SprungTypeBackValues() As String = {"1", "2", "3", "4", "5", "6", "7", "8"}
+    Public LogicNot As String = "NOT"
+    Public LogicLimits() As Integer = {-1, -1, 2048, 2048, 200, 999, 30, 32}
+    Private mWarteBis As String = "WARTE BIS "
+
+    Public Sub New(ByVal aSrcUnit As SrcUnit, ByVal aMainForm As MainFormExt, ByVal aKRCType As ArchivTypes)
+        renewRx()
+        mArchivType = aKRCType
+        ' mCycTimer is the timer index tested in the FB trigger rows: 61 from krc2Arc on, 15 below
+        ' krc1Arc, otherwise 31. Archives below krc1Arc also drop the indentation gaps.
+        If mArchivType >= ArchivTypes.krc2Arc Then
+            mCycTimer = "61"
+            mWarteBis = "Warte bis "
+        Else
+            If mArchivType < ArchivTypes.krc1Arc Then
+                mCycTimer = "15"
+                mGap1 = ""
+                mGap0 = ""
+            End If
+        End If
+        mSrcUnit = aSrcUnit
+        mMainForm = aMainForm
+        ' Limit indexes follow AnalogTypes and LogicTypes: 1 i, 2 bin, 3 t, 6 binin; 2 E, 3 A, 6
+        ' T. Without a main form the defaults stay.
+        If mMainForm IsNot Nothing Then
+            AnalogLimits(1) = mMainForm.mIoSettings.mILimit
+            AnalogLimits(2) = mMainForm.mIoSettings.mBinLimit
+            AnalogLimits(3) = mMainForm.mIoSettings.mTLimit
+            AnalogLimits(6) = mMainForm.mIoSettings.mBinInLimit
+            LogicLimits(2) = mMainForm.mIoSettings.mIoLimit
+            LogicLimits(3) = mMainForm.mIoSettings.mIoLimit
+            LogicLimits(6) = mMainForm.mIoSettings.mTLimit
+        End If
+    End Sub
+
+    Public Function getShortUserRow() As String
+        Dim ziel As String = ""
+        Dim ziffer As String = ""
+        Dim nummer As String = ""
+        Dim sb As New System.Text.StringBuilder
+        Dim i As Integer = 0
+        ' Skips ";FOLD " (6 characters) and collects the step number made of spaces, colons and
+        ' digits, e.g. "3: ". The line needs a character after ";FOLD ", or the indexing throws.
+        i = mSrcUnit.mStartLine.IndexOf(";FOLD") + 6
+        If nummerierungsZeichen.Contains(mSrcUnit.mStartLine(i)) Then
+            For i = i To mSrcUnit.mStartLine.Length - 1 Step 1
+                If Not nummerierungsZeichen.Contains(mSrcUnit.mStartLine(i)) Then
+                    Exit For
+                End If
+                nummer &= mSrcUnit.mStartLine(i)
+            Next
+        End If
+        For i = i To mSrcUnit.mStartLine.Length - 1 Step 1
+            If Not mSrcUnit.mStartLine(i) = " " Then Exit For
+        Next
+
+        For i = i To mSrcUnit.mStartLine.Length - 1 Step 1
+            If mSrcUnit.mStartLine(i) = ";" Then Exit For
+            ziel &= mSrcUnit.mStartLine(i)
+        Next
+        For i = i To mSrcUnit.mStartLine.Length - 1 Step 1
+            If mSrcUnit.mStartLine(i) = ":" Then Exit For
+        Next
+        ' Steps over the colon. If none was found, i is already past the end and ziffer stays
+        ' empty.
+        i += 1
+        For i = i To mSrcUnit.mStartLine.Length - 1 Step 1
+            If mSrcUnit.mStartLine(i) = "," Then Exit For
+            ziffer &= mSrcUnit.mStartLine(i)
+        Next
+        ' For ";FOLD 3: Ziel ;%VUSER %P 2:17,3:x" this gives "     3: 17     [Ziel ]".
+        Return "     " & nummer & ziffer & "     [" & ziel & "]"
+    End Function
+
+    ''' <summary>
+    ''' Replaces only the visible part before ";%" and keeps the rest, always with a three-space
+    ''' indent. When ";%" is missing or at position 0, the line stays unchanged.
+    ''' </summary>
+    Public Sub setShortSpsRow(ByVal aRow As String)
+        Dim posVK As Integer = -1
+        posVK = mSrcUnit.mStartLine.IndexOf(";%")
+
+        If posVK > 0 Then
+            mSrcUnit.mStartLine = "   ;FOLD " & aRow & mSrcUnit.mStartLine.Substring(posVK)
+        End If
+    End Sub
 
 
     ''' <summary>
-    ''' Generation checks compare ArchivTypes with &lt; and &gt;, so the declared value order
-    ''' decides which format is written.
+    ''' Inserts the long text, quoted, after every IO name with a number, e.g. "A12 = E5" becomes
+    ''' "A12'...' = E5'...'". A lookup happens at each of " ()[" and once at the end of the row.
+    ''' Other characters such as "=" neither trigger nor reset it.
     ''' </summary>
-    Public mArchivType As Globals.ArchivTypes
-
-    '=========================================================================================
-    '=================================================================================================
-    Public Function handleFbSps(ByVal aRow As String) As Boolean
-        Dim ix As Integer
-        ' If every character is a numbering character, ix ends at aRow.Length and Substring
-        ' returns an empty string.
-        For ix = 0 To aRow.Length - 1
-            If nummerierungsZeichen.Contains(aRow.Chars(ix)) = False Then
-                Exit For
-            End If
-        Next
-        Dim afterPointRow As String = aRow.Substring(ix)
-        getFbParas(afterPointRow)
-        Dim anaViewPart As String = createFbViewPart()
-        mSrcUnit.mStartLine = mGap0 + ";FOLD 1: " + anaViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VFBPSPS %P 2:" + anaViewPart + ",3:FBPSPS"
-        ' The view text appears twice in the header, as fold title and as parameter 2. Only
-        ' generations after VKRC2 use createFbTrigRows.
-        If mArchivType > Globals.ArchivTypes.VKRC2 Then
-            Return createFbTrigRows()
-        Else
-            Return createFbTrigRows3()
-        End If
-
-    End Function
-    '=======================================================================================================
-    Public Function getWarteParas(ByVal aParaBlock As String) As Boolean
-        mSpsParas.Clear()
-        mSpsParas.Add("WARTE")
-        mSpsParas.Add("BIS")
-        ' Drops a fixed 10-character prefix, so a shorter block throws
-        ' ArgumentOutOfRangeException. The logic part then starts at index 2, after WARTE and BIS.
-        Return getLogicParas(aParaBlock.Substring(10))
-
-
-    End Function
-    '============================================================================================================
-    Public Function createWarteSpsTrigRows() As Boolean
-
-
-        ' Cleared first so repeated calls do not pile up rows.
-        mSrcUnit.mTrigRows.Clear()
-
-
-
-        Dim trigLine As String
-        trigLine = mGap1 + "$LOOP_MSG[]="""
-        ' The same 10-character prefix is dropped, so the message shows only the text after it.
-        trigLine = trigLine + getBackParaBlock.Substring(10)
-        trigLine = trigLine + """"
-
-        Dim newUnit As SrcUnit = New SrcUnit(trigLine)
-        mSrcUnit.mTrigRows.Add(newUnit)
-        ' $LOOP_CONT is set TRUE before the WAIT. If it were still FALSE outside #EX mode, the
-        ' second alternative would end the wait at once.
-        newUnit = New SrcUnit(mGap1 + "$LOOP_CONT=TRUE")
-        mSrcUnit.mTrigRows.Add(newUnit)
-
-        trigLine = mGap1 + "WAIT FOR ("
-
-        trigLine = trigLine + getLogicTrigPart(2)
-        trigLine = trigLine + ") OR (NOT $LOOP_CONT AND ($MODE_OP<>#EX))"
-        newUnit = New SrcUnit(trigLine)
-        mSrcUnit.mTrigRows.Add(newUnit)
-        ' Once the wait ends, the message is overwritten with spaces.
-        newUnit = New SrcUnit(mGap1 + "$LOOP_MSG[]=""                                                                                                                                """)
-        mSrcUnit.mTrigRows.Add(newUnit)
-
-        Return True
-    End Function
-    'Zorgen dat deze public wordt zonder ook alle andere methoden in SPS.vb op public te zetten
-    Public Function createWarteViewPart() As String
-        Dim retVal As String
-
-        retVal = mWarteBis
-
-        retVal = retVal + getLogicViewPart(2, 0)
-
-        Return retVal
-
-    End Function
-    '==============================================================================================================
-    Public Function handleWarteSpsS(ByVal aRow As String) As Boolean
-
-        getWarteParas(aRow)
-
-        Dim anaViewPart As String = createWarteViewPart()
-        mSrcUnit.mStartLine = "      ;FOLD " + anaViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VWBOASG %P 2:" + anaViewPart + ", 3: WBOASG"
-        createWarteSpsTrigRows()
-        ' The unit's children are replaced by the rows just built. The S and M variants differ
-        ' only in indent and the %{SE} or %{E} flag.
-        mSrcUnit.mSrcUnits.Clear()
-        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
-
-        Return True
-    End Function
-    '==============================================================================================================
-    Public Function handleWarteSpsM(ByVal aRow As String) As Boolean
-
-        getWarteParas(aRow)
-
-        Dim anaViewPart As String = createWarteViewPart()
-        mSrcUnit.mStartLine = "   ;FOLD " + anaViewPart + " ;%{E}%MKUKATPVW %CVW_SPS %VWBOASG %P 2:" + anaViewPart + ", 3: WBOASG"
-        createWarteSpsTrigRows()
-        mSrcUnit.mSrcUnits.Clear()
-        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
-
-        Return True
-    End Function
-
-    '==============================================================================================================
-    Public Function handleWarteSps(ByVal aRow As String) As Boolean
-        Dim ix As Integer
-        For ix = 0 To aRow.Length - 1
-            If nummerierungsZeichen.Contains(aRow.Chars(ix)) = False Then
-                Exit For
-            End If
-        Next
-        Dim afterPointRow As String = aRow.Substring(ix)
-        getWarteParas(afterPointRow)
-        Dim anaViewPart As String = createWarteViewPart()
-        mSrcUnit.mStartLine = mGap0 + ";FOLD 1: " + anaViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VWBOASG %P 2:" + anaViewPart + ",3:WBOASG"
-        Return createWarteSpsTrigRows()
-
-    End Function
-    '=========================================================================================
-    Public Function createTimerTrigRows() As Boolean
-        mSrcUnit.mTrigRows.Clear()
-        Dim varnum As String = CStr(2)
-        Dim trigLine As String = mGap1 + "VW(#SET_TIME,"
-        trigLine = trigLine + getLogicTrigPart(varnum)
-        trigLine = trigLine + "," + mSpsParas(1)
-        trigLine = trigLine + ",0,"
-
-        Dim secondPart As String = createAnalogTrigPart(varnum)
-        ' Only before Rc6_40Z is a negative analog part wrapped in parentheses. "-5" gives
-        ' "...,0,(-5))" and "5" gives "...,0,5)". The last ")" closes VW(.
-        If mArchivType < Globals.ArchivTypes.Rc6_40Z Then
-            If secondPart.StartsWith("-") Then
-                trigLine = trigLine + "(" + secondPart + "))"
-            Else
-                trigLine = trigLine + secondPart + ")"
-            End If
-        Else
-            trigLine = trigLine + secondPart + ")"
-        End If
-
-        Dim newUnit As SrcUnit = New SrcUnit(trigLine)
-
-        mSrcUnit.mTrigRows.Add(newUnit)
-        Return True
-
-    End Function
-    '=========================================================================================
-    Public Function createTimerViewPart() As String
-        Dim retVal As String
-        retVal = mSpsParas(0)
-        retVal = retVal + mSpsParas(1) + " ( "
-
-        ' A "!" at index 2 pushes the logic operand one slot on, so the analog part starts at
-        ' index 5 instead of 4.
-        Dim paraZaehler As Integer = 4
-        retVal = retVal + mSpsParas(2) + mSpsParas(3)
-        If mSpsParas(2) = "!" Then
-            retVal = retVal + mSpsParas(paraZaehler)
-            paraZaehler = paraZaehler + 1
-        End If
-
-
-        retVal = retVal + " ) = "
-
-
-        retVal = retVal + getAnaViewPart(paraZaehler, 0)
-
-        retVal = retVal + "[1/10Sek]"
-        Return retVal
-    End Function
-    '=========================================================================================
-    Public Function getTimerParas(ByVal aRow As String) As Boolean
-
-        ' Without "[" IndexOf returns -1 and Substring(0, -1) throws ArgumentOutOfRangeException.
-        Dim klamIx As Integer = aRow.IndexOf("[")
-
-        mSpsParas.Clear()
-
-
-        getAnaLogicAnaParas(aRow.Substring(0, klamIx))
-
-        Dim Wert10s As String = ""
-
-        Dim ix As Integer
-        For ix = klamIx To aRow.Length - 1
-            If aRow.Chars(ix) = Chr(32) Then
-                Exit For
-            End If
-            Wert10s = Wert10s + aRow.Chars(ix)
-        Next
-
-        ' The text from "[" up to the first space must be exactly "[1/10Sek]", with matching case.
-        If Wert10s <> "[1/10Sek]" Then
-            Throw New Exception(MyLocals.SU10sExp)
-        End If
-
-        unerwarteteZeichen(ix, aRow)
-
-        Return True
-    End Function
-    '=======================================================================================================
-    Public Function handleTimerSpsS(ByVal aRow As String) As Boolean
-
-        ' Unlike getTimerParas, the S and M handlers do not check the text from "[" on.
-        Dim klamIx As Integer = aRow.IndexOf("[")
-
-        mSpsParas.Clear()
-
-
-        getAnaLogicAnaParas(aRow.Substring(0, klamIx))
-        Dim longLine As String = createTimerViewPart()
-        mSrcUnit.mStartLine = "      ;FOLD " + longLine + " ;%{SE}%MKUKATPVW %CVW_SPS %VTASG %P 2:" + longLine + ", 3: TASG"
-        createTimerTrigRows()
-        mSrcUnit.mSrcUnits.Clear()
-        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
-
-        Return True
-    End Function
-    '=======================================================================================================
-    Public Function handleTimerSpsM(ByVal aRow As String) As Boolean
-
-        Dim klamIx As Integer = aRow.IndexOf("[")
-
-        mSpsParas.Clear()
-
-
-        getAnaLogicAnaParas(aRow.Substring(0, klamIx))
-        Dim longLine As String = createTimerViewPart()
-        mSrcUnit.mStartLine = "   ;FOLD " + longLine + " ;%{E}%MKUKATPVW %CVW_SPS %VTASG %P 2:" + longLine + ", 3: TASG"
-        createTimerTrigRows()
-        mSrcUnit.mSrcUnits.Clear()
-        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
-
-        Return True
-    End Function
-    '=======================================================================================================
-    Public Function handleTimerSps(ByVal aRow As String) As Boolean
-        Dim ix As Integer
-        For ix = 0 To aRow.Length - 1
-            If nummerierungsZeichen.Contains(aRow.Chars(ix)) = False Then
-                Exit For
-            End If
-        Next
-        Dim afterPointRow As String = aRow.Substring(ix)
-        getTimerParas(afterPointRow)
-        Dim anaViewPart As String = createTimerViewPart()
-        mSrcUnit.mStartLine = mGap0 + ";FOLD 1: " + anaViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VTASG %P 2:" + anaViewPart + ",3:TASG"
-        Return createTimerTrigRows()
-
-    End Function
-    Public Function getRepeatUpParas(ByVal aParaBlock As String) As Boolean
-        'UP1-2 Z W : Count=(DI1|4#C4 | #P4|#I1|#I3[D4|4#C4])
-
-        mSpsParas.Clear()
-
-
-        Dim ix As Integer
-
-        mSpsParas.Add("REPEAT")
-        mSpsParas.Add("UP")
-
-        Dim varField As String = ""
-        Dim kField As String = ""
-
-
-
-        ' The counter number is read from index 9 on. parseInteger gets the bounds 1 and 999.
-        For ix = 9 To aParaBlock.Length - 1
-            If ziffern.Contains(aParaBlock.Chars(ix)) = False Then
-                Exit For
-            End If
-            varField = varField + aParaBlock.Chars(ix)
-        Next
-        varField = parseInteger(varField, 1, 999)
-        mSpsParas.Add(varField)
-
-        varField = ""
-
-        ' Each scan continues where the previous one stopped.
-        For ix = ix To aParaBlock.Length - 1
-            If kZeichen.Contains(aParaBlock.Chars(ix)) Or ziffern.Contains(aParaBlock.Chars(ix)) Then
-                Exit For
-            End If
-
-        Next
-
-        For ix = ix To aParaBlock.Length - 1
-            If kZeichen.Contains(aParaBlock.Chars(ix)) = False Then
-                Exit For
-            End If
-            kField += aParaBlock.Chars(ix)
-        Next
-        mSpsParas.Add(kField)
-
-        For ix = ix To aParaBlock.Length - 1
-            If ziffern.Contains(aParaBlock.Chars(ix)) = False Then
-                Exit For
-            End If
-            varField = varField + aParaBlock.Chars(ix)
-        Next
-        ' Index 4 is added only when validateAnaParas accepts the digits. createRepeatUpViewPart
-        ' reads index 4 and takes the logic part from index 5. varField was emptied above, so only
-        ' the digits after the k characters are checked.
-        If validateAnaParas(varField, kField) Then
-            mSpsParas.Add(varField)
-        End If
-
-        For ix = ix To aParaBlock.Length - 1
-            If aParaBlock.Chars(ix) = "=" Then
-                Exit For
-            End If
-        Next
-
-        ' If no "=" follows, ix already equals aParaBlock.Length, so the increment is skipped and
-        ' an empty block is passed on, as in getUpParas and getGotoParas.
-        If ix < aParaBlock.Length Then
-            ix = ix + 1
-        End If
-
-        getLogicParas(aParaBlock.Substring(ix))
-
-        Return True
-    End Function
-    '================================================================================================
-
-    Public Function createRepeatParaLine() As String
-        Dim neueZeile As String
-
-        Dim Analogglieder() As String = {"#NUM", "#COUNT", "#BIN" _
-                                          , "#TIMER", "#ANA", "#ANAIN", "#BININ", "#PROCPAR"}
-        neueZeile = ""
-        Dim iy As Integer = 2
-
-        neueZeile = neueZeile + mSpsParas(iy) + ",TRUE,"  'replace (
-        iy = iy + 1
-
-
-        Dim prozPar As Boolean
-        prozPar = False
-        Dim ix As Integer
-        ' Analogglieder(ix) is the keyword for AnalogTypes(ix). The loop is bounded by
-        ' Analogglieder, so AnalogTypes needs at least eight entries. Without a match iy stays at
-        ' 3 and no keyword or comma is written.
-        For ix = 0 To Analogglieder.Length - 1
-            If mSpsParas(iy) = AnalogTypes(ix) Then
-                neueZeile = neueZeile + Analogglieder(ix)
-                iy = iy + 1
-                prozPar = True
-                Exit For
-            End If
-        Next
-        If prozPar = True Then
-            neueZeile = neueZeile + ","
-        End If
-
-
-        ' After a match, iy - 1 points at the matched type and ix still holds its position, so
-        ' AnalogVariable(ix) is the template filled with the following parameter.
-        If mSpsParas(iy - 1) = "binin" Then
-
-            neueZeile = neueZeile + String.Format(AnalogVariable(ix), mSpsParas(iy))
-
-        Else
-            neueZeile = neueZeile + mSpsParas(iy)
-        End If
-        iy = iy + 1
-        neueZeile = neueZeile + ",#"
-        If mSpsParas(iy) = "!" Then
-            neueZeile = neueZeile + "NOT_"
-            iy = iy + 1
-        End If
-        neueZeile = neueZeile + mSpsParas(iy)
-        neueZeile = neueZeile + ","
-        ' Logic types 0 and 1 carry no number, so "0" fills that slot. Other types use the
-        ' parameter after the type.
-        If mSpsParas(iy) = LogicTypes(0) Or mSpsParas(iy) = LogicTypes(1) Then
-            neueZeile = neueZeile + "0"
-        Else
-            neueZeile = neueZeile + mSpsParas(iy + 1)
-        End If
-
-        ' Before Rc6_40Z the SELECT closes after the logic part. From Rc6_40Z on an extra FALSE
-        ' argument is added.
-        If mArchivType < Globals.ArchivTypes.Rc6_40Z Then
-            neueZeile = neueZeile + ")"
-        Else
-            neueZeile = neueZeile + ",FALSE)"
-        End If
-        Return neueZeile
-
-    End Function
-    '================================================================================================
-    Public Function createRepeatUpParaLine() As SrcUnit
-        Dim neueZeile As String
-
-        neueZeile = "         SEL_RES=SELECT(#CYC_UP,"
-
-        ' From Rc6_40Z on the SELECT result is assigned to SEL_RES. Older generations call SELECT
-        ' as a statement, so the default line is replaced here.
-        If mArchivType < Globals.ArchivTypes.Rc6_40Z Then
-            neueZeile = "         SELECT(#CYC_UP,"
-        End If
-
-        neueZeile = neueZeile + createRepeatParaLine()
-
-
-        Dim newUnit As SrcUnit = New SrcUnit(neueZeile)
-        Return (newUnit)
-    End Function
-    '======================================================================================================
-    Public Function createRepeatUpViewPart() As String
-        Dim retVal As String
-
-        retVal = "REPEAT UP" + mSpsParas(2) + " N= " + mSpsParas(3) + mSpsParas(4) + " STOP= "
-        retVal = retVal + getLogicViewPart(5, 0)
-
-        Return retVal
-    End Function
-    '========================================================================================================================
-    Public Function handleRepeatUpSps() As Boolean
-        ' Only parses the back parameter block. The start line stays as it is.
-        Return getRepeatUpParas(getBackParaBlock())
-    End Function
-    '=================================================================================================
-    Public Function handleRepeatUpSps(ByVal aRow As String) As Boolean
-        getRepeatUpParas(aRow)
-        Dim repeatViewPart As String = createRepeatUpViewPart()
-        mSrcUnit.mStartLine = "      ;FOLD " + repeatViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VCYCUP %P 2:" + repeatViewPart + ",3:CYCUP"
-
-    End Function
-    '========================================================================================================================
-    Public Function getUpParas(ByVal aParaBlock As String) As Boolean
-
-        'UP1-27 I3000 = WA2(I3001+1000)
-        mSpsParas.Clear()
-
-
-        Dim ix As Integer
-
-        mSpsParas.Add("UP")
-
-        Dim tmpParaText As String = "0123456789"
-        Dim varField As String = ""
-
-        ' Digits after the two-character "UP" prefix. Only 0-9 count here, whatever ziffern holds.
-        For ix = 2 To aParaBlock.Length - 1
-            If tmpParaText.Contains(aParaBlock.Chars(ix)) = False Then
-                Exit For
-            End If
-            varField = varField + aParaBlock.Chars(ix)
-        Next
-        varField = parseInteger(varField, 1, 999)
-
-
-        mSpsParas.Add(varField)
-        ' Without "=" ix ends at the length and the logic block is empty.
-        For ix = ix To aParaBlock.Length - 1
-            If aParaBlock.Chars(ix) = "=" Then
-                ix = ix + 1
-                Exit For
-            End If
-        Next
-
-        ' Only leading spaces are skipped. Trailing text is passed on unchanged.
-        For ix = ix To aParaBlock.Length - 1
-            If aParaBlock.Chars(ix) <> " " Then
-                Exit For
-            End If
-        Next
-
-        Dim notTrimmedBackParablock As String = aParaBlock.Substring(ix)
-        getLogicParas(notTrimmedBackParablock)
-
-
-        Return True
-    End Function
-    '=========================================================================================
-    Public Function createUpParaLine() As SrcUnit
-
-        Dim neueZeile As String
-
-        neueZeile = "         SEL_RES=SELECT(#UP,"
-        ' Same generation rule as createRepeatUpParaLine: only from Rc6_40Z on is SEL_RES
-        ' assigned.
-        If mArchivType < Globals.ArchivTypes.Rc6_40Z Then
-            neueZeile = "         SELECT(#UP,"
-        End If
-
-        neueZeile = neueZeile + mSpsParas(1) + ","
-
-
-        neueZeile = neueZeile + getLogicTrigPart(2)
-
-        neueZeile = neueZeile + ")"
-
-        Dim newUnit As SrcUnit = New SrcUnit(neueZeile)
-
-        Return newUnit
-    End Function
-    '=======================================================================================
-    Public Function createUpViewPart() As String
-        Dim retVal As String
-
-        retVal = "UP" + mSpsParas(1) + " = " + getLogicViewPart(2, 0)
-
-        Return retVal
-    End Function
-    '=========================================================================================
-    Public Function handleUpSps() As Boolean
-        Return getUpParas(getBackParaBlock())
-    End Function
-    '================================================================================================
-    Public Function handleUpSps(ByVal aRow As String) As Boolean
-
-        getUpParas(aRow)
-        Dim upViewPart As String = createUpViewPart()
-        mSrcUnit.mStartLine = "      ;FOLD " + upViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VUP %P 2:" + upViewPart + ",3:UP"
-
-        Return True
-
-    End Function
-    '================================================================================================
-    Public Function createBinTrigRows() As Boolean
-
-        mSrcUnit.mTrigRows.Clear()
-
-        Dim trigLine As String
-        Dim varnum As Integer
-
-        varnum = 2
-
-        ' Unlike the timer row there is no ",0," argument, and negative values are never wrapped.
-        trigLine = mGap1 + "VW(#BINOUT,"
-        trigLine = trigLine + getLogicTrigPart(varnum)
-        trigLine = trigLine + "," + mSpsParas(1)
-        trigLine = trigLine + ","
-        trigLine = trigLine + createAnalogTrigPart(varnum) + ")"
-
-        Dim newUnit As SrcUnit = New SrcUnit(trigLine)
-        mSrcUnit.mTrigRows.Add(newUnit)
-
-        Return True
-
-    End Function
-    '======================================================================================================
-    Public Function createBinViewPart() As String
-        Dim retVal As String
-        retVal = "bin"
-        retVal = retVal + mSpsParas(1) + " ( "
-
-        ' Same index shift as in createTimerViewPart: after "!" the analog part starts at 5.
-        Dim paraZaehler As Integer = 4
-
-        retVal = retVal + mSpsParas(2) + mSpsParas(3)
-        If mSpsParas(2) = "!" Then
-            retVal = retVal + mSpsParas(paraZaehler)
-            paraZaehler = paraZaehler + 1
-        End If
-
-        retVal = retVal + " ) = "
-
-
-        retVal = retVal + getAnaViewPart(paraZaehler, 0)
-
-        Return retVal
-    End Function
-    '=========================================================================================================================
-    Public Function handleBinSpsS(ByVal aRow As String) As Boolean
-
-        mSpsParas.Clear()
-
-
-        getAnaLogicAnaParas(aRow)
-        Dim anaViewPart As String = createBinViewPart()
-        mSrcUnit.mStartLine = "      ;FOLD " + anaViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VARIASG %P 2:" + anaViewPart + ", 3: ARIASG"
-        createBinTrigRows()
-        mSrcUnit.mSrcUnits.Clear()
-        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
-
-        Return True
-    End Function
-    '=========================================================================================================================
-    Public Function handleBinSpsM(ByVal aRow As String) As Boolean
-
-        mSpsParas.Clear()
-
-
-        getAnaLogicAnaParas(aRow)
-        Dim anaViewPart As String = createBinViewPart()
-        mSrcUnit.mStartLine = "   ;FOLD " + anaViewPart + " ;%{E}%MKUKATPVW %CVW_SPS %VARIASG %P 2:" + anaViewPart + ", 3: ARIASG"
-        createBinTrigRows()
-        mSrcUnit.mSrcUnits.Clear()
-        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
-
-        Return True
-    End Function
-    '=========================================================================================================================
-    Public Function handleBinSps(ByVal aRow As String) As Boolean
-        ' Cleared first, as in every caller of getAnaLogicAnaParas, because the builders read
-        ' fixed indexes.
-        mSpsParas.Clear()
-        Dim ix As Integer
-        For ix = 0 To aRow.Length - 1
-            If nummerierungsZeichen.Contains(aRow.Chars(ix)) = False Then
-                Exit For
-            End If
-        Next
-        Dim afterPointRow As String = aRow.Substring(ix)
-        getAnaLogicAnaParas(afterPointRow)
-        Dim anaViewPart As String = createBinViewPart()
-        mSrcUnit.mStartLine = mGap0 + ";FOLD 1: " + anaViewPart + " ;%{SE}%MKUKATPVW %CVW_SPS %VARIASG %P 2:" + anaViewPart + ",3:ARIASG"
-        Return createBinTrigRows()
-    End Function
-    '================================================================================================
-    Public Function createGotoTrigRows(ByVal aSpsTrigNo As String) As Boolean
-
-        mSrcUnit.mTrigRows.Clear()
-
-        Dim trigLine As String
-        trigLine = mGap1 + "IF "
-        If mSpsParas(3) = LogicTypes(0) Then
-            trigLine = trigLine + LogicVariable(0)
-        ElseIf mSpsParas(3) = LogicTypes(1) Then
-            trigLine = trigLine + LogicVariable(1)
-        Else
-            ' Types 0 and 1 map to fixed variables. From index 2 on, LogicVariable entries are
-            ' format strings filled with mSpsParas(4).
-            For ix As Integer = 2 To LogicVariable.Length - 1
-                If mSpsParas(3) = LogicTypes(ix) Then
-                    trigLine = trigLine + String.Format(LogicVariable(ix), mSpsParas(4))
-                    Exit For
+    Private Function getRowWithComment(ByVal aRow As String) As String
+        Dim myAllScanner = New AllScanner(mMainForm)
+        Dim mysb = New System.Text.StringBuilder(40)
+        Dim ioName = ""
+        Dim zahlText = ""
+        Dim vergleichsZeichen = False
+        Dim i = 0
+        Dim ioTyp As String
+        Dim langText As String
+
+        For i = 0 To aRow.Length - 1
+            If Me.ioZeichen.Contains(aRow(i)) Then
+                ' A letter after a separator starts a new name. The old name survives the
+                ' separator itself, so "A 12" is still looked up as A12.
+                If vergleichsZeichen Then
+                    vergleichsZeichen = False
+                    ioName = ""
                 End If
-            Next
+                ioName &= aRow(i)
+            ElseIf Me.ziffern.Contains(aRow(i)) Then
+                zahlText &= aRow(i)
+            ElseIf " ()[".Contains(aRow(i)) Then
+                vergleichsZeichen = True
+
+                If (ioName <> "") And (zahlText <> "") Then
+                    Dim intValue As Integer = 0
+                    ' A number too large for Int32 fails TryParse and gets no text.
+                    If Int32.TryParse(zahlText, intValue) Then
+                        ioTyp = ioName
+                        langText = myAllScanner.getLangtext(ioTyp, intValue)
+
+                        If langText <> "" Then
+                            mysb.Append("'")
+                            mysb.Append(langText)
+                            mysb.Append("'")
+                        End If
+                    End If
+                    ioName = ""
+                End If
+                zahlText = ""
+            End If
+            mysb.Append(aRow(i))
+        Next
+
+        If (ioName <> "") And (zahlText <> "") Then
+            Dim intValue As Integer = 0
+            If Int32.TryParse(zahlText, intValue) Then
+                ioTyp = ioName
+                langText = myAllScanner.getLangtext(ioTyp, intValue)
+                If langText <> "" Then
+                    mysb.Append("'")
+                    mysb.Append(langText)
+                    mysb.Append("'")
+                End If
+            End If
         End If
-
-        trigLine = trigLine + " THEN"
-
-        Dim newUnit As SrcUnit = New SrcUnit(trigLine)
-        mSrcUnit.mTrigRows.Add(newUnit)
-
-
-        ' Number "12" with aSpsTrigNo "3" gives "GOTO SPSLabel12_C3".
-        trigLine = "               GOTO SPSLabel"
-        trigLine = trigLine + mSpsParas(1) + "_C"
-        trigLine = trigLine + aSpsTrigNo
-        newUnit = New SrcUnit(trigLine)
-
-        mSrcUnit.mTrigRows.Add(newUnit)
-
-        newUnit = New SrcUnit("            ENDIF")
-        mSrcUnit.mTrigRows.Add(newUnit)
-
-
-        Return True
+        Return mysb.ToString
     End Function
-    '================================================================================================
-    Public Function createGotoTrigRowsM() As Boolean
 
-        mSrcUnit.mSrcUnits.Clear()
-
-        ' The IF and jump go into a hidden fold (%{H}) that replaces all existing children. The
-        ' target is "Label" plus the number, without the _C suffix used in createGotoTrigRows.
-        Dim newUnit As SrcUnit = New SrcUnit("      ;FOLD  ;%{H}")
-        newUnit.mEndLine = "      ;ENDFOLD"
-        Dim tmpSrcUnit As SrcUnit
-        tmpSrcUnit = New SrcUnit("         CONTINUE")
-        newUnit.mSrcUnits.Add(tmpSrcUnit)
-
-        Dim trigLine As String
-        trigLine = "         IF "
-        Dim tmpTrigPart As String
-        tmpTrigPart = getLogicTrigPart(3)
-        trigLine = trigLine + tmpTrigPart
-
-        trigLine = trigLine + " THEN"
-
-        tmpSrcUnit = New SrcUnit(trigLine)
-        newUnit.mSrcUnits.Add(tmpSrcUnit)
-
-
-        tmpSrcUnit = New SrcUnit("            CONTINUE")
-        newUnit.mSrcUnits.Add(tmpSrcUnit)
-
-        trigLine = "            GOTO Label"
-        trigLine = trigLine + mSpsParas(1)
-
-        tmpSrcUnit = New SrcUnit(trigLine)
-        newUnit.mSrcUnits.Add(tmpSrcUnit)
-
-
-        tmpSrcUnit = New SrcUnit("         ENDIF")
-        newUnit.mSrcUnits.Add(tmpSrcUnit)
-
-        mSrcUnit.mSrcUnits.Add(newUnit)
-
-        Return True
+    Private Function getShortVexpertRow() As String
+        Dim fehlerText As String = ""
+        Dim i1 As Integer = mSrcUnit.mStartLine.IndexOf("FOLD")
+        Dim i2 As Integer = mSrcUnit.mStartLine.IndexOf(";%")
+        If i2 > -1 Then
+            fehlerText = mSrcUnit.mStartLine.Substring(i1 + 4, i2 - i1 - 4).Trim
+        End If
+        Return fehlerText
     End Function
-    '================================================================================================
-    Public Function createGotoViewPart() As String
-        Dim retVal As String = "GOTO SPSLabel "
 
-        retVal = retVal + mSpsParas(1) + " = "
-        retVal = retVal + mSpsParas(3)
-        ' With five parameters the view reads "GOTO SPSLabel 12 = A B". With six it reads "... =
-        ' AB C", so index 4 joins the type without a space. With four it stops after the type.
-        If mSpsParas.Count = 5 Then
-            retVal = retVal + " "
+    ''' <summary>
+    ''' User rows return before the long-text step. VEXPERT rows keep their text without the
+    ''' five-space indent and without long texts.
+    ''' </summary>
+    Public Function getShortSpsRow() As String
+        Dim fehlerText As String = ""
+        If mSrcUnit.mStartLine.Contains("%VUSER") Then
+            fehlerText = getShortUserRow()
+            Return fehlerText
         End If
-        If mSpsParas.Count >= 5 Then
-            retVal = retVal + mSpsParas(4)
-        End If
-        If mSpsParas.Count = 6 Then
-            retVal = retVal + " " + mSpsParas(5)
-        End If
+        If mSrcUnit.mStartLine.Contains("VEXPERT") Then
+            fehlerText = getShortVexpertRow()
+        Else
+            Dim i1 As Integer = mSrcUnit.mStartLine.IndexOf("FOLD")
 
-        Return retVal
-
+            ' With no ";%" the result is "". Otherwise it is the text between "FOLD" and ";%",
+            ' trimmed.
+            Dim i2 As Integer = mSrcUnit.mStartLine.IndexOf(";%")
+            If i2 > -1 Then
+                fehlerText = "     " & mSrcUnit.mStartLine.Substring(i1 + 4, i2 - i1 - 4).Trim
+            End If
+            If Globals.mMDIParent.mSettings.UebersetzenLang Then
+                fehlerText = getRowWithComment(fehlerText)
+            End If
+        End If
+        Return fehlerText
     End Function
-    '================================================================================================
-    Public Function createGotoViewPartM83() As String
-        Dim retVal As String = "GOTO Label " + mSpsParas(1) + " = " + getLogicViewPart(3, 0)
+    ''' <summary>
+    ''' Returns the text after "%P 2:" up to the first comma, or "" when the marker is missing. The
+    ''' handle methods write the view part into that slot followed by a comma, so a view part that
+    ''' itself contains a comma comes back cut off.
+    ''' </summary>
+    Public Function getBackParaBlock() As String
+        Dim bstF As Integer = mSrcUnit.mStartLine.IndexOf("%P 2:")
+        Dim pbs As New System.Text.StringBuilder(50)
+        Dim searchendsign As String = ","
+        If bstF = -1 Then Return ""
 
-        Return retVal
+        For i As Integer = bstF + 5 To mSrcUnit.mStartLine.Length - 1
+            If mSrcUnit.mStartLine(i) = searchendsign Then Exit For
+            pbs.Append(mSrcUnit.mStartLine(i))
+        Next
+        Return pbs.ToString
     End Function
-    '================================================================================================
-    Public Function createGotoViewPartM() As String
-        Dim retVal As String = "GOTO Label "
 
-        retVal = retVal + mSpsParas(1) + " = "
-        retVal = retVal + mSpsParas(3)
-        If mSpsParas.Count = 5 Then
-            retVal = retVal + " "
-        End If
-        If mSpsParas.Count >= 5 Then
-            retVal = retVal + mSpsParas(4)
-        End If
-        If mSpsParas.Count = 6 Then
-            retVal = retVal + " " + mSpsParas(5)
-        End If
-
-        Return retVal
-
-    End Function
-    '=============================================================================================
-    Public Function getGotoParas(ByVal aRow As String) As Boolean
-
+    Public Function getMakroParas(ByVal aParaBlock As String) As Boolean
         mSpsParas.Clear()
-
-        Dim ix As Integer
-        Dim bevore As String = ""
-        Dim ab As String
-        ' Layout: 0 is the text before the first digit, trimmed; 1 is the number in 1..32000; 2 is
-        ' a literal "="; the logic part starts at 3.
-        For ix = 0 To aRow.Length - 1
-            If ziffern.Contains(aRow.Chars(ix)) = True Then
-                Exit For
-            End If
-            bevore = bevore + aRow.Chars(ix)
+        mSpsParas.Add("SPSMAKRO")
+        ' Starts after the 8 characters of "SPSMAKRO"; the digits that follow are the macro
+        ' number. mSpsParas then holds "SPSMAKRO", the number, and the logic terms from index 2
+        ' on, which the trigger and view builders read.
+        Dim i As Integer = 8
+        Dim makroNummer As String = ""
+        For i = i To aParaBlock.Length - 1
+            If Not ziffern.Contains(aParaBlock(i)) Then Exit For
+            makroNummer &= aParaBlock(i)
         Next
-
-        bevore = bevore.Trim
-        mSpsParas.Add(bevore)
-
-        bevore = ""
-
-        For ix = ix To aRow.Length - 1
-            If ziffern.Contains(aRow.Chars(ix)) = False Then
-                Exit For
-            End If
-            bevore = bevore + aRow.Chars(ix)
+        makroNummer = parseInteger(makroNummer, 0, 999)
+        mSpsParas.Add(makroNummer)
+        For i = i To aParaBlock.Length - 1
+            If aParaBlock(i) = "=" Then Exit For
         Next
-        bevore = parseInteger(bevore, 1, 32000)
-        mSpsParas.Add(bevore)
-
-        mSpsParas.Add("=")
-
-        For ix = ix To aRow.Length - 1
-            If aRow.Chars(ix) = "=" Then
-                ix = ix + 1
-                Exit For
-            End If
-        Next
-
-
-        For ix = ix To aRow.Length - 1
-            If aRow.Chars(ix) <> " " Then
-                Exit For
-            End If
-        Next
-
-        ab = aRow.Substring(ix)
-
-        getLogicParas(ab)
-
-
-        Return True
-
-    End Function
-    '================================================================================================
-    Public Function handleGotoSps() As Boolean
-        Dim backParaBlock As String
-        backParaBlock = getBackParaBlock()
-        Return getGotoParas(backParaBlock)
-
-    End Function
-    ''=================================================================================================
-    Public Function setGotoValuesOfSrcUnit83() As Boolean
-        If mSpsParas.Count = 0 Then
-            Return True
-        End If
-        Dim ix As Integer
-        ' Same truncation rule as setGotoValuesOfSrcUnit. With number "12" and at least three
-        ' parameters the line ends in "%P 1:GOTO Label, 2:12, 3:=, 4:" followed by the logic view
-        ' from index 3.
-        ix = mSrcUnit.mStartLine.IndexOf("1:")
-        If ix = -1 Then
-            Throw New Exception("Goto Paras not found")
-        End If
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine.Substring(0, ix + 2)
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + "GOTO Label, 2:"
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + mSpsParas(1)
-
-        If mSpsParas.Count < 3 Then
-            Return True
-        End If
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + ", 3:=, 4:"
-        Dim logicViewPart As String
-        logicViewPart = getLogicViewPart(3, 0)
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + logicViewPart
-
-
+        ' Skips the "=". A block without "=" leaves i past the end and Substring throws.
+        i += 1
+        getLogicParas(aParaBlock.Substring(i))
         Return True
     End Function
-    ''=================================================================================================
-    Public Function setGotoValuesOfSrcUnit() As Boolean
-        If mSpsParas.Count = 0 Then
-            Return True
-        End If
-        Dim ix As Integer
-        ' Everything after the first "1:" is cut off and rebuilt, so the caller must already have
-        ' written a start line ending in "%P 1:". The view text ahead of it must not contain "1:".
-        ' A missing "1:" throws.
-        ix = mSrcUnit.mStartLine.IndexOf("1:")
-        If ix = -1 Then
-            Throw New Exception("1: Para not found")
-        End If
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine.Substring(0, ix + 2)
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + mSpsParas(0) + ", "
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + "2:"
-        ' "Label " goes in front of the number only for VKRC8 with UPauto_Goto_Comfort. Both
-        ' operands of And are always evaluated.
-        If mArchivType = Globals.ArchivTypes.VKRC8 And mSpsType = Globals.SpsTypen.UPauto_Goto_Comfort Then
-            mSrcUnit.mStartLine = mSrcUnit.mStartLine + "Label "
-        End If
 
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + mSpsParas(1)
-        If mSpsParas.Count < 3 Then
-            Return True
-        End If
-        mSrcUnit.mStartLine = mSrcUnit.mStartLine + ", 3:=, 4:"
-        Dim valueString As String
-        valueString = mSpsParas(2)
-        Dim typeIx As Integer
-        ' LogicTypes and SprungTypeBackValues are paired by position, so SprungTypeBackValues
-        ' needs at least as many entries. Parameter 5 is "1" for back values "1" or "2" and
-        ' mSpsParas(4) otherwise. Without a matching type the line ends after "4:".
-        For typeIx = 0 To LogicTypes.Length - 1
-            If mSpsParas(3) = LogicTypes(typeIx) Then
-                valueString = SprungTypeBackValues(typeIx)
-                mSrcUnit.mStartLine = mSrcUnit.mStartLine + valueString
-                mSrcUnit.mStartLine = mSrcUnit.mStartLine + ", 5:"
-                If valueString = "1" Or valueString = "2" Then
-                    mSrcUnit.mStartLine = mSrcUnit.mStartLine + "1"
+    ''' <summary>
+    ''' Always returns False, which handleMakroSps passes on.
+    ''' </summary>
+    Public Function createMakroTrigRows() As Boolean
+        mSrcUnit.mTrigRows.Clear()
+        Dim tr As String = mGap1 & "SEL_RES=SELECT(#MAKRO,"
+        tr &= mSpsParas(1) & ","
+        tr &= getLogicTrigPart(2)
+        tr &= ",,,,,FALSE)"
 
+        Dim tr2 As New SrcUnit(tr)
+        mSrcUnit.mTrigRows.Add(tr2)
+
+        Return False
+    End Function
+
+
+    ''' <summary>
+    ''' Used below krc1Arc: a plain SELECT without the SEL_RES assignment and without the trailing
+    ''' ",,,,,FALSE" arguments.
+    ''' </summary>
+    Public Function createMakroTrigRows3() As Boolean
+        mSrcUnit.mTrigRows.Clear()
+        Dim tr As String = mGap1 & "SELECT(#MAKRO,"
+        tr &= mSpsParas(1) & ","
+        tr &= getLogicTrigPart(2) & ")"
+        Dim tr2 As New SrcUnit(tr)
+        mSrcUnit.mTrigRows.Add(tr2)
+        Return False
+    End Function
+
+    Public Function createMakroViewPart() As String
+        Dim vp As String = "SPSMAKRO" & mSpsParas(1) & " = "
+        vp &= getLogicViewPart(2, 0)
+        Return vp
+    End Function
+
+    Public Function handleMakroSps() As Boolean
+        getMakroParas(getBackParaBlock)
+        If mArchivType < ArchivTypes.krc1Arc Then
+            Return createMakroTrigRows3()
+        Else
+            Return createMakroTrigRows()
+        End If
+    End Function
+    ''' <summary>
+    ''' The S variant writes a six-space indent and %{SE}, the M variant a three-space indent and
+    ''' %{E}. Both then copy the trigger rows into mSrcUnits as the unit's body.
+    ''' </summary>
+    Public Function handleMakroSpsS(ByVal aRow As String) As Boolean
+        getMakroParas(aRow)
+        Dim viewPart As String = createMakroViewPart()
+        mSrcUnit.mStartLine = "      ;FOLD " & viewPart & " ;%{SE}%MKUKATPVW %CVW_SPS %VMAKRO %P 2:" & viewPart & ", 3: MAKRO"
+        If mArchivType < ArchivTypes.krc1Arc Then
+            createMakroTrigRows3()
+        Else
+            createMakroTrigRows()
+        End If
+        mSrcUnit.mSrcUnits.Clear()
+        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
+    End Function
+    Public Function handleMakroSpsM(ByVal aRow As String) As Boolean
+        getMakroParas(aRow)
+        Dim viewPart As String = createMakroViewPart()
+        mSrcUnit.mStartLine = "   ;FOLD " & viewPart & " ;%{E}%MKUKATPVW %CVW_SPS %VMAKRO %P 2:" & viewPart & ", 3: MAKRO"
+        If mArchivType < ArchivTypes.krc1Arc Then
+            createMakroTrigRows3()
+        Else
+            createMakroTrigRows()
+        End If
+        mSrcUnit.mSrcUnits.Clear()
+        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
+    End Function
+    ''' <summary>
+    ''' Strips a leading step number such as "12: " first and always writes "1:". Unlike the S and M
+    ''' variants, it leaves mSrcUnits as it is.
+    ''' </summary>
+    Public Function handleMakroSps(ByVal aRow As String) As Boolean
+        Dim i As Integer
+        For i = 0 To aRow.Length - 1 Step 1
+            If Not nummerierungsZeichen.Contains(aRow(i)) Then Exit For
+        Next
+        Dim sRow As String = aRow.Substring(i)
+        getMakroParas(sRow)
+        Dim viewPart As String = createMakroViewPart()
+        mSrcUnit.mStartLine = mGap0 & ";FOLD 1: " & viewPart & " ;%{SE}%MKUKATPVW %CVW_SPS %VMAKRO %P 2:" & viewPart & ",3:MAKRO"
+        If mArchivType < ArchivTypes.krc1Arc Then
+            Return createMakroTrigRows3()
+        Else
+            Return createMakroTrigRows()
+        End If
+    End Function
+
+    Public Function createOutSpsTrigRow() As Boolean
+        mSrcUnit.mTrigRows.Clear()
+        ' Index 1 holds the output number; the logic terms start at index 2.
+        Dim tr As String = mGap1 & "$OUT[" & mSpsParas(1) & "] = "
+        tr &= getLogicTrigPart(2)
+        Dim tr2 As New SrcUnit(tr)
+        mSrcUnit.mTrigRows.Add(tr2)
+        Return True
+    End Function
+
+    Public Function createOutViewPart() As String
+        Dim vp As String = "A" & mSpsParas(1) & " = "
+        vp &= getLogicViewPart(2, 0)
+        Return vp
+    End Function
+
+    Public Function getOutParas(ByVal aRow As String) As Boolean
+        mSpsParas.Clear()
+        Dim i As Integer = 0
+        getLogicPara(i, aRow)
+        ' After this loop i points one past the "=". With no "=" it equals aRow.Length and the
+        ' logic part is empty.
+        For i = i To aRow.Length - 1
+            If aRow(i) = "=" Then
+                i += 1
+                Exit For
+            End If
+        Next
+        If i = aRow.Length - 1 Then
+            Throw New Exception(MyLocals.MUIsExp)
+        End If
+        Return (getLogicParas(aRow.Substring(i)))
+    End Function
+
+    Public Function handleOutSpsS(ByVal aRow As String) As Boolean
+        getOutParas(aRow)
+        Dim viewPart As String = createOutViewPart()
+        mSrcUnit.mStartLine = "      ;FOLD " & viewPart & " ;%{SE}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & viewPart & ", 3: BOASG"
+        createOutSpsTrigRow()
+        mSrcUnit.mSrcUnits.Clear()
+        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
+    End Function
+    Public Function handleOutSpsM(ByVal aRow As String) As Boolean
+        getOutParas(aRow)
+        Dim viewPart As String = createOutViewPart()
+        mSrcUnit.mStartLine = "   ;FOLD " & viewPart & " ;%{E}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & viewPart & ", 3: BOASG"
+        createOutSpsTrigRow()
+        mSrcUnit.mSrcUnits.Clear()
+        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
+    End Function
+
+    Public Function handleOutSps(ByVal aRow As String) As Boolean
+        Dim i As Integer
+        For i = 0 To aRow.Length - 1 Step 1
+            If Not nummerierungsZeichen.Contains(aRow(i)) Then Exit For
+        Next
+        Dim sRow As String = aRow.Substring(i)
+        getOutParas(sRow)
+        Dim viewPart As String = createOutViewPart()
+        mSrcUnit.mStartLine = mGap0 & ";FOLD 1: " & viewPart & " ;%{SE}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & viewPart & ",3:BOASG"
+        Return createOutSpsTrigRow()
+    End Function
+
+    Public Function getFlagParas(ByVal aRow As String) As Boolean
+        mSpsParas.Clear()
+        Dim i As Integer = 0
+        getLogicPara(i, aRow)
+        For i = i To aRow.Length - 1
+            If aRow(i) = "=" Then
+                i += 1
+                Exit For
+            End If
+        Next
+        If i = aRow.Length - 1 Then
+            Throw New Exception(MyLocals.MUIsExp)
+        End If
+        Return (getLogicParas(aRow.Substring(i)))
+    End Function
+
+
+    Public Function createFlagTrigRows() As Boolean
+        mSrcUnit.mTrigRows.Clear()
+        Dim tr As String = mGap1 & "$FLAG[" & mSpsParas(1) & "] = "
+        tr &= getLogicTrigPart(2)
+        Dim tr2 As New SrcUnit(tr)
+        mSrcUnit.mTrigRows.Add(tr2)
+        Return True
+    End Function
+
+    Public Function createFlagViewPart() As String
+        Dim vp As String = "F" & mSpsParas(1) & " = "
+        vp &= getLogicViewPart(2, 0)
+        Return vp
+    End Function
+
+    Public Function isPosFlag(ByVal aRow As String) As Boolean
+        Return (mRxPosFlag.IsMatch(aRow))
+    End Function
+
+    ''' <summary>
+    ''' Looks only at the text after the first "=". Any match of mRxVergleich there counts,
+    ''' including a second "=". Once a "!" is present, only isAnaPara on the text after it decides.
+    ''' A row without "=" makes Substring throw, because i ends one past the length.
+    ''' </summary>
+    Public Function isVergleichSps(ByVal aRow As String) As Boolean
+        Dim i As Integer
+        For i = 0 To aRow.Length - 1 Step 1
+            If aRow(i) = "=" Then Exit For
+        Next
+        i += 1
+        Dim s As String = aRow.Substring(i)
+        If mRxVergleich.IsMatch(s) Then
+            i = s.IndexOf("!")
+            If i > -1 Then
+                If isAnaPara(i + 1, s) Then
+                    Return True
                 Else
-                    mSrcUnit.mStartLine = mSrcUnit.mStartLine + mSpsParas(4)
+                    Return False
                 End If
-                Exit For
-
+            Else
+                Return True
             End If
+        Else
+            Return False
+        End If
+    End Function
 
+
+    Public Function handleFlagSpsS(ByVal aRow As String) As Boolean
+        If isVergleichSps(aRow) Then
+            Return handleVergleichSpsS(aRow)
+        End If
+        getFlagParas(aRow)
+        Dim viewPart As String = createFlagViewPart()
+        mSrcUnit.mStartLine = "      ;FOLD " & viewPart & " ;%{SE}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & viewPart & ", 3: BOASG"
+        createFlagTrigRows()
+        mSrcUnit.mSrcUnits.Clear()
+        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
+    End Function
+
+    Public Function handleFlagSpsM(ByVal aRow As String) As Boolean
+        ' Position flags are tested before comparisons, so a row passing both tests becomes a
+        ' position flag here. The S and plain variants make no position-flag test.
+        If isPosFlag(aRow) Then
+            Return handlePositionsFlagM(aRow)
+        End If
+        If isVergleichSps(aRow) Then
+            Return handleVergleichSpsM(aRow)
+        End If
+        getFlagParas(aRow)
+        Dim viewPart As String = createFlagViewPart()
+        mSrcUnit.mStartLine = "   ;FOLD " & viewPart & " ;%{E}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & viewPart & ", 3: BOASG"
+        createFlagTrigRows()
+        mSrcUnit.mSrcUnits.Clear()
+        mSrcUnit.mSrcUnits.AddRange(mSrcUnit.mTrigRows)
+        Return True
+    End Function
+
+    Public Function handleFlagSps(ByVal aRow As String) As Boolean
+        If isVergleichSps(aRow) Then
+            Return handleVergleichSps(aRow)
+        End If
+        Dim i As Integer
+        For i = 0 To aRow.Length - 1 Step 1
+            If Not nummerierungsZeichen.Contains(aRow(i)) Then Exit For
         Next
+        Dim sRow As String = aRow.Substring(i)
+        getFlagParas(sRow)
+        Dim viewPart As String = createFlagViewPart()
+        mSrcUnit.mStartLine = mGap0 & ";FOLD 1: " & viewPart & " ;%{SE}%MKUKATPVW %CVW_SPS %VBOASG %P 2:" & viewPart & ",3:BOASG"
+        Return createFlagTrigRows()
+    End Function
+
+    Public Function getFbParas(ByVal aParaBlock As String) As Boolean
+        mSpsParas.Clear()
+        ' "FB" and "PSPS" fill indexes 0 and 1 so the logic terms start at index 2, as for the
+        ' other types. The search for "=" starts at index 6 to skip the prefix.
+        mSpsParas.Add("FB") : mSpsParas.Add("PSPS")
+        Dim i As Integer
+        For i = 6 To aParaBlock.Length - 1
+            If aParaBlock(i) = "=" Then
+                i += 1
+                Exit For
+            End If
+        Next
+        For i = i To aParaBlock.Length - 1
+            If Not aParaBlock(i) = " " Then Exit For
+        Next
+        getLogicParas(aParaBlock.Substring(i))
+        Return True
+    End Function
+
+    Public Function createFbTrigRows3() As Boolean
+        mSrcUnit.mTrigRows.Clear()
+        Dim zeitString As String = ""
+        ' The text between the first "=" of the start line and the next ";" becomes the $CYC_DEF30
+        ' string. It is trimmed unless it contains EIN or AUS. With no "=" after position 0 the
+        ' string stays empty.
+        Dim i As Integer = mSrcUnit.mStartLine.IndexOf("=")
+        Dim tr As SrcUnit
+        Dim fb As String
+        If i > 0 Then
+            For i = i + 1 To mSrcUnit.mStartLine.Length - 1 Step 1
+                If mSrcUnit.mStartLine(i) = ";" Then Exit For
+                zeitString &= mSrcUnit.mStartLine(i)
+            Next
+            Dim r As New Regex("EIN|AUS")
+            If Not r.IsMatch(zeitString) Then
+                zeitString = zeitString.Trim
+            End If
+        End If
+        tr = New SrcUnit(mGap1 & "$CYC_DEF30[]= """ & zeitString & """")
+        mSrcUnit.mTrigRows.Add(tr)
+        ' The old $CYCFLAG[30] value is saved before the flag is redefined below.
+        tr = New SrcUnit(mGap1 & "VALCYCFL30=$CYCFLAG[30]")
+        mSrcUnit.mTrigRows.Add(tr)
+        fb = mGap1 & "$CYCFLAG[30]=("
+        fb &= getLogicTrigPart(2)
+        ' The timer number depends on the archive type; see the constructor.
+        fb &= ") AND $CYCFLAG[31] OR ($TIMER[" & mCycTimer & "]<0)"
+        tr = New SrcUnit(fb)
+        mSrcUnit.mTrigRows.Add(tr)
+        tr = New SrcUnit(mGap1 & "VW(#FB_CHECK,TRUE)")
+        mSrcUnit.mTrigRows.Add(tr)
 
         Return True
     End Function
-    '=============================================================================================================================
-    Public Function handleGotoSpsS(ByVal aRow As String) As Boolean
 
-        getGotoParas(aRow)
+    ''' <summary>
+    ''' Same as createFbTrigRows3, but with $CYCFLAG[254] and [255] instead of 30 and 31 and no
+    ''' $CYC_DEF line. The saved value still goes to VALCYCFL30.
+    ''' </summary>
+    Public Function createFbTrigRows() As Boolean
+        mSrcUnit.mTrigRows.Clear()
+        Dim tr As New SrcUnit(mGap1 & "VALCYCFL30=$CYCFLAG[254]")
+        mSrcUnit.mTrigRows.Add(tr)
+        Dim fb As String = mGap1 & "$CYCFLAG[254]=("
+        fb &= getLogicTrigPart(2)
+        fb &= ") AND $CYCFLAG[255] OR ($TIMER[" & mCycTimer & "]<0)"
+        tr = New SrcUnit(fb)
+        mSrcUnit.mTrigRows.Add(tr)
 
-        Dim anaViewPart As String = createGotoViewPartM()
-        ' The start line is written before setGotoValuesOfSrcUnit because that call truncates it
-        ' after "%P 1:" and then appends the parameters.
-        mSrcUnit.mStartLine = "      ;FOLD " + anaViewPart + " ;%{SE}%MKUKATPVW,%CCONTROL,%VJUMP,%P 1:"
-        setGotoValuesOfSrcUnit()
-        createGotoTrigRowsM()
+        tr = New SrcUnit(mGap1 & "VW(#FB_CHECK,TRUE)")
+        mSrcUnit.mTrigRows.Add(tr)
 
-    End Function
-    '=============================================================================================================================
-    Public Function handleGotoSpsM(ByVal aRow As String) As Boolean
-        ' VKRC8 and later use the 83 view and parameter format. Both branches build the same
-        ' hidden fold via createGotoTrigRowsM.
-        If mArchivType >= Globals.ArchivTypes.VKRC8 Then
-            getGotoParas(aRow)
-            Dim gotoViewPart As String = createGotoViewPartM83()
-            mSrcUnit.mStartLine = "   ;FOLD " + gotoViewPart + " ;%{E}%MKUKATPVW,%CCONTROL,%VJUMP,%P 1:"
-
-            setGotoValuesOfSrcUnit83()
-            createGotoTrigRowsM()
-        Else
-
-
-            getGotoParas(aRow)
-
-            Dim anaViewPart As String = createGotoViewPartM()
-            mSrcUnit.mStartLine = "   ;FOLD " + anaViewPart + " ;%{E}%MKUKATPVW,%CCONTROL,%VJUMP,%P 1:"
-
-            setGotoValuesOfSrcUnit()
-            createGotoTrigRowsM()
-        End If
-
-    End Function
-    '================================================================================================
-    Public Function handleGotoSps(ByVal aRow As String) As Boolean
-        Dim ix As Integer
-        For ix = 0 To aRow.Length - 1
-            If nummerierungsZeichen.Contains(aRow.Chars(ix)) = False Then
-                Exit For
-            End If
-        Next
-
-        Dim afterPointRow As String = aRow.Substring(ix)
-        getGotoParas(afterPointRow)
-        Dim gotoViewPart As String = createGotoViewPart()
-        mSrcUnit.mStartLine = mGap0 + ";FOLD 1: " + gotoViewPart + " ;%{SE}%MKUKATPVW %CCONTROL %VJUMP %P 2:" + gotoViewPart + ",3:JUMP"
-
+        Return True
     End Function
 
+    Public Function createFbViewPart() As String
+        Dim vp As String = "FB PSPS = "
+        vp &= getLogicViewPart(2, 0)
+        Return vp
+    End Function
 
 End Class
