@@ -1,5 +1,5 @@
 ' Stand-in for Managed DirectX's Direct3D (namespace Microsoft.DirectX.Direct3D), only the types and
-' members the viewer (002_FendaLor) calls. It draws nothing: the device keeps the states, transforms,
+' members the viewer (FendaLor) calls. It draws nothing: the device keeps the states, transforms,
 ' lights and material it is given, and a vertex buffer holds its vertices in one array that every Lock
 ' returns, so the viewer runs without a graphics card or DirectX.
 Imports System.ComponentModel

@@ -1,5 +1,5 @@
 ' Stand-in for Managed DirectX's math types (namespace Microsoft.DirectX), only the members the viewer
-' (002_FendaLor) calls. They compute real values in Direct3D's row-vector convention: a point is a row
+' (FendaLor) calls. They compute real values in Direct3D's row-vector convention: a point is a row
 ' vector multiplied from the left (v · M), translations sit in M41..M43, and Multiply(a, b) applies a
 ' first, then b.
 Namespace Microsoft.DirectX
