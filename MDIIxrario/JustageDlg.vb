@@ -107,39 +107,6 @@ Public Class JustageDlg
     End Sub
 
     ''' <summary>
-    ''' Subtracts element by element over all sixteen entries. Two affine matrices each have M44 =
-    ''' 1, so the result has M44 = 1 - 1 = 0.
-    ''' </summary>
-    Private Function substract(mat1 As Matrix3D, mat2 As Matrix3D) As Matrix3D
-        Dim _res As Matrix3D = Matrix3D.Identity
-        '[ M11, M12, M13, M14 ]
-        '[ M21, M22, M23, M24 ]
-        '[ M31, M32, M33, M34 ]
-        '[ OffsetX, OffsetY, OffsetZ, M44 ]
-        ' M M
-        _res.M11 = mat1.M11 - mat2.M11
-        _res.M12 = mat1.M12 - mat2.M12
-        _res.M13 = mat1.M13 - mat2.M13
-        _res.M14 = mat1.M14 - mat2.M14
-        ' M M
-        _res.M21 = mat1.M21 - mat2.M21
-        _res.M22 = mat1.M22 - mat2.M22
-        _res.M23 = mat1.M23 - mat2.M23
-        _res.M24 = mat1.M24 - mat2.M24
-        ' M M
-        _res.M31 = mat1.M31 - mat2.M31
-        _res.M32 = mat1.M32 - mat2.M32
-        _res.M33 = mat1.M33 - mat2.M33
-        _res.M34 = mat1.M34 - mat2.M34
-        ' O O 44
-        _res.M44 = mat1.M44 - mat2.M44
-        _res.OffsetX = mat1.OffsetX - mat2.OffsetX
-        _res.OffsetY = mat1.OffsetY - mat2.OffsetY
-        _res.OffsetZ = mat1.OffsetZ - mat2.OffsetZ
-        Return _res
-    End Function
-
-    ''' <summary>
     ''' Any exception, such as an out-of-range row or a failed Invert, ends up in the message box,
     ''' and TbResult keeps its previous text.
     ''' </summary>
