@@ -789,10 +789,12 @@ Public Class AbbTextBox
         Dim found As Boolean = False
         Dim j1 As Integer = mRowNum
         Do While Not found And j1 < mLines.Length
-            If aRow.ToUpper.EndsWith("THEN") Then
+            ' Like getRowType, a trailing comment and blanks are not part of the row's end.
+            Dim aCode As String = aRow.Split("!"c)(0).Trim
+            If aCode.ToUpper.EndsWith("THEN") Then
                 Call putStack(rowtype.iftype)
                 found = True
-            ElseIf aRow.EndsWith(";") Then
+            ElseIf aCode.EndsWith(";") Then
                 found = True
             Else
                 j1 += 1
@@ -921,10 +923,11 @@ Public Class AbbTextBox
         Dim found As Boolean = False
         Dim j1 As Integer = mRowNum
         Do While Not found And j1 < mLines.Length
-            If aRow.ToUpper.EndsWith("DO") Then
+            Dim aCode As String = aRow.Split("!"c)(0).Trim
+            If aCode.ToUpper.EndsWith("DO") Then
                 Call putStack(rowtype.whiletype)
                 found = True
-            ElseIf aRow.EndsWith(";") Then
+            ElseIf aCode.EndsWith(";") Then
                 found = True
             Else
                 j1 += 1

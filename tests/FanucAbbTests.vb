@@ -89,6 +89,20 @@ Public Class FanucAbbTests
         Assert.True(tb.updateAll(), If(tb.mErrClass Is Nothing, "", tb.mErrClass.GetErrText))
     End Sub
 
+    ''' <summary>
+    ''' Commit indents an ABB module; a comment after THEN or DO, or blanks after a continued
+    ''' condition, still open the block.
+    ''' </summary>
+    <Fact>
+    Public Sub AbbBloeckeMitKommentarEinruecken()
+        Dim m As MainFormExt = oeffne(archiv("RAPID/TASK1/PROGMOD/Main.mod", "MODULE Main|PROC main()|IF a=1 THEN ! Kommentar|b:=1;|ENDIF|IF a=1 AND |b=2 THEN  |b:=1;|ENDIF|WHILE a=1 DO ! Kommentar|b:=1;|ENDWHILE|ENDPROC|ENDMODULE"))
+        Assert.True(m.mActiveMainTabControl.addTab(Path.Combine(m.mUnzippedPath, "RAPID/TASK1/PROGMOD/Main.mod")))
+        Dim tb As AbbTextBox = CType(CType(m.mActiveMainTabControl.SelectedTab, AbbTabPage).mTextBox, AbbTextBox)
+        tb.Commit()
+        Assert.True(tb.mErrClass Is Nothing, If(tb.mErrClass Is Nothing, "", tb.mErrClass.GetErrText))
+        Assert.Equal("      b:=1;", tb.Lines(3))
+    End Sub
+
     <Fact>
     Public Sub AbbDefinitionUndNeuerBefehl()
         Dim m As MainFormExt = oeffne(archiv("RAPID/TASK1/PROGMOD/Main.mod", "MODULE Main|  PROC main()|    rGreifen;|  ENDPROC|ENDMODULE",
