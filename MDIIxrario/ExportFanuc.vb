@@ -33,10 +33,12 @@ Partial Public Class ExportFanuc
         mProgressDlg.Update()
 
         ' Reuses a running Word instance if there is one. The exception raised when none is
-        ' running is ignored, so oWord stays Nothing.
+        ' running is ignored, so oWord stays Nothing. A reused Word is the user's and is not quit.
+        Dim lWordLief As Boolean = False
         Try
             ' Versuchen, eine laufende Instanz von Word zu starten
             oWord = System.Runtime.InteropServices.Marshal.GetActiveObject("Word.Application")
+            lWordLief = True
         Catch
         End Try
 
@@ -302,14 +304,14 @@ Partial Public Class ExportFanuc
                 oDoc.SaveAs(FileName:=FileName,
                             FileFormat:=Word.WdSaveFormat.wdFormatPDF)
             Catch exSave As Exception
-                ' A save error does not abort. Word is still closed and the file is still opened.
+                ' A save error does not abort. The document is still closed and the file still opened.
                 MsgBox("Fehler beim Speichern:" & vbCrLf & exSave.Message)
             End Try
 
             ' The Word document itself is discarded, so a file opened from DokuPath is not changed
             ' on disk.
             oDoc.Close(SaveChanges:=TriState.False)
-            oWord.Quit(SaveChanges:=TriState.False)
+            If lWordLief Then oWord.Visible = True Else oWord.Quit(SaveChanges:=TriState.False)
             Dim helper As clsProcessEx = New clsProcessEx
             helper.StartEx(FileName)
         Catch ex
