@@ -184,11 +184,13 @@ Public Class DatListCtrlKrc
             Dim lCoordsrcUnit As String = Me.mTextBox.mDatFileKrc.getCoordSrcUnitOfPoint(lPointName)
 
             ' TypeOf ... Is String is False for Nothing, so points without a declaration in
-            ' the dat file are skipped.
-            If TypeOf lCoordsrcUnit Is String Then
+            ' the dat file are skipped. Axis points are skipped too: setE6PosToSrcUnit writes
+            ' Cartesian keys.
+            If TypeOf lCoordsrcUnit Is String AndAlso Not Me.Items(selIndex).SubItems(SpaltNo.type).Text.EndsWith("AXIS") Then
                 Dim lE6pos As E6Pos = Me.getE6PosOfRow(selIndex)
                 Dim lCoordUnit As New CoordUnitKrc(lCoordsrcUnit)
                 lCoordUnit.setE6PosToSrcUnit(lE6pos)
+                Me.mTextBox.mDatFileKrc.mLines(Me.mTextBox.mDatFileKrc.mLines.IndexOf(lCoordsrcUnit)) = lCoordUnit.mLine
             End If
         End If
     End Function

@@ -133,7 +133,9 @@ Public Class CoordUnitKrc
             End If
         End If
 
-        If i = -1 Then
+        ' A type that holds both AXIS and POS, such as VW_MAXISPOS_TYP, is an AXIS line when its
+        ' values start with A1.
+        If i = -1 And Not sa.Contains("{A1 ") Then
             i = sa.IndexOf("POS")
             If i <> -1 Then
                 getAxPosOfSrcUnit.type = "POS"
@@ -149,6 +151,10 @@ Public Class CoordUnitKrc
             End If
         End If
 
+        ' The rest of the type name, such as "_TYP", is not part of the point name.
+        For i = i To aLine.Length - 1
+            If aLine(i) = " "c Then Exit For
+        Next
         For i = i To aLine.Length - 1
             If aLine(i) <> " "c Then Exit For
         Next
@@ -201,12 +207,13 @@ Public Class CoordUnitKrc
     End Function
     Public Sub setE6PosToSrcUnit(aE6Pos As E6Pos)
         ' The declaration head is kept and the body is replaced whatever the line held before.
-        ' E1 to E6 are written only when _E1 is non-empty.
+        ' E1 to E6 are written only when _E1 is non-empty. The pairs are joined by a bare comma,
+        ' the form getAxPosOfSrcUnit reads.
         Dim dts As String = Me.mLine.Split("{"c)(0)
         If aE6Pos._E1 <> "" Then
-            dts &= "{X " & aE6Pos._X & ", Y " & aE6Pos._Y & ", Z " & aE6Pos._Z & ", A " & aE6Pos._A & ", B " & aE6Pos._B & ", C " & aE6Pos._C & ", S " & aE6Pos._S & ", T " & aE6Pos._T & ", E1 " & aE6Pos._E1 & ", E2 " & aE6Pos._E2 & ", E3 " & aE6Pos._E3 & ", E4 " & aE6Pos._E4 & ", E5 " & aE6Pos._E5 & ", E6 " & aE6Pos._E6 & "}"
+            dts &= "{X " & aE6Pos._X & ",Y " & aE6Pos._Y & ",Z " & aE6Pos._Z & ",A " & aE6Pos._A & ",B " & aE6Pos._B & ",C " & aE6Pos._C & ",S " & aE6Pos._S & ",T " & aE6Pos._T & ",E1 " & aE6Pos._E1 & ",E2 " & aE6Pos._E2 & ",E3 " & aE6Pos._E3 & ",E4 " & aE6Pos._E4 & ",E5 " & aE6Pos._E5 & ",E6 " & aE6Pos._E6 & "}"
         Else
-            dts &= "{X " & aE6Pos._X & ", Y " & aE6Pos._Y & ", Z " & aE6Pos._Z & ", A " & aE6Pos._A & ", B " & aE6Pos._B & ", C " & aE6Pos._C & ", S " & aE6Pos._S & ", T " & aE6Pos._T & "}"
+            dts &= "{X " & aE6Pos._X & ",Y " & aE6Pos._Y & ",Z " & aE6Pos._Z & ",A " & aE6Pos._A & ",B " & aE6Pos._B & ",C " & aE6Pos._C & ",S " & aE6Pos._S & ",T " & aE6Pos._T & "}"
         End If
 
         Me.mLine = dts

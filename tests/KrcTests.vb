@@ -108,6 +108,21 @@ Public Class KrcTests
     End Sub
 
     ''' <summary>
+    ''' The point list writes its values back into the point's line of the .dat, in the form it reads
+    ''' again. A type that holds AXIS and POS is read by its values, without the rest of its name.
+    ''' </summary>
+    <Fact>
+    Public Sub PunktlisteSchreibtInDieDat()
+        Dim lBox As FolgeTextBoxKrc = oeffneProgramm()
+        Dim lListe As DatListCtrlKrc = CType(lBox.mDatListCtrl, DatListCtrlKrc)
+        lListe.Items(0).SubItems(DatListCtrlKrc.SpaltNo.x).Text = "1500.0"
+        lListe.updateAll()
+        Assert.Contains("DECL E6POS XP1={X 1500.0,Y 0.0,Z 1200.0,A 0.0,B 90.0,C 0.0,S 2,T 2,E1 0.0,E2 0.0,E3 0.0,E4 0.0,E5 0.0,E6 0.0}", lBox.mDatFileKrc.mLines)
+        Dim lAchsen As AxPos = New CoordUnitKrc("DECL VW_MAXISPOS_TYP P0_APOS={A1 50,A2 0,A3 0,A4 0,A5 0,A6 1}").getAxPosOfSrcUnit()
+        Assert.Equal({"AXIS", "P0_APOS", "50"}, {lAchsen.type, lAchsen.name, lAchsen.xa1})
+    End Sub
+
+    ''' <summary>
     ''' Speichern unter writes the program and its .dat under the new name, DEF and DEFDAT renamed.
     ''' </summary>
     <Fact>
