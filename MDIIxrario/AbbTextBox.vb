@@ -88,14 +88,14 @@ Public Class AbbTextBox
     End Enum
     Private mStack As New Stack(Of StackItem)
     ''' <summary>
-    ''' Order is binding: getRowType turns entry i into rowtype i + 1. ^ELSEIF must stay ahead of
-    ''' ^ELSE, because ^ELSE also matches the start of an ELSEIF row. The patterns are tested
-    ''' against the upper-cased row.
+    ''' Order is binding: getRowType turns entry i into rowtype i + 1. A keyword must stand as a
+    ''' whole word at the row's start, so a name such as testWert is no TEST. The patterns are
+    ''' tested against the upper-cased row.
     ''' </summary>
-    Private mrxTypeStrings As String() = {"^!", "^ENDPROC", "^(LOCAL )*PROC ", "FUNC ", "^ENDFUNC", "^TEST", "^CASE ", _
-                                               "^ENDTEST", "^DEFAULT", "^IF(\s|\()", "^ELSEIF(\s|\()", "^ELSE", "^ENDIF", "^FOR(\s|\()", "^ENDFOR", _
-                                               "^WHILE(\s|\()", "^ENDWHILE", "^REPEAT", "^UNTIL(\s|\()", "^MODULE(\s|\()", "^ENDMODULE", _
-                                               "^RECORD", "^ENDRECORD", "^(LOCAL )*TRAP ", "^ENDTRAP"}
+    Private mrxTypeStrings As String() = {"^!", "^ENDPROC\b", "^(LOCAL )*PROC ", "^(LOCAL )*FUNC ", "^ENDFUNC\b", "^TEST\b", "^CASE ", _
+                                               "^ENDTEST\b", "^DEFAULT\b", "^IF(\s|\()", "^ELSEIF(\s|\()", "^ELSE\b", "^ENDIF\b", "^FOR(\s|\()", "^ENDFOR\b", _
+                                               "^WHILE(\s|\()", "^ENDWHILE\b", "^REPEAT\b", "^UNTIL(\s|\()", "^MODULE(\s|\()", "^ENDMODULE\b", _
+                                               "^RECORD\b", "^ENDRECORD\b", "^(LOCAL )*TRAP ", "^ENDTRAP\b"}
 
     Sub New(ByVal aMainForm As MainFormExt, ByVal aFilename As String)
 

@@ -106,8 +106,8 @@ Public Class KrcTextBox
     ''' fallback. Reordering or inserting here without changing the enum misclassifies rows.
     ''' Patterns are tested against the trimmed, uppercased row with any trailing comment cut off.
     ''' </summary>
-    Private mrxTypeStrings() As String = {"^;", "^(GLOBAL )*DEF ", "^END$", "(GLOBAL )*DEFFCT ", "^ENDFCT", "^SWITCH", "^CASE", "^ENDSWITCH", "^DEFAULT$", "^IF(\s|\()", "^ELSE", "^ENDIF", "^FOR(\s|\()", _
-                                          "^ENDFOR", "^WHILE(\s|\()", "^ENDWHILE", "^REPEAT", "^UNTIL(\s|\()", "^DEFDAT", "^ENDDAT", "^DEFSCRIPT", "^ENDSCRIPT", "^DEFTP", "^ENDTP"}
+    Private mrxTypeStrings() As String = {"^;", "^(GLOBAL )*DEF ", "^END$", "^(GLOBAL )*DEFFCT ", "^ENDFCT\b", "^SWITCH\b", "^CASE\b", "^ENDSWITCH\b", "^DEFAULT$", "^IF(\s|\()", "^ELSE\b", "^ENDIF\b", "^FOR(\s|\()", _
+                                          "^ENDFOR\b", "^WHILE(\s|\()", "^ENDWHILE\b", "^REPEAT\b", "^UNTIL(\s|\()", "^DEFDAT\b", "^ENDDAT\b", "^DEFSCRIPT\b", "^ENDSCRIPT\b", "^DEFTP\b", "^ENDTP\b"}
 
     ''' <summary>
     ''' Stack depth and mGapLen move together: each open block adds one indent level, and popStack

@@ -91,11 +91,11 @@ Public Class FanucAbbTests
 
     ''' <summary>
     ''' Commit indents an ABB module; a comment after THEN or DO, or blanks after a continued
-    ''' condition, still open the block.
+    ''' condition, still open the block, and a name that starts with a keyword opens none.
     ''' </summary>
     <Fact>
     Public Sub AbbBloeckeMitKommentarEinruecken()
-        Dim m As MainFormExt = oeffne(archiv("RAPID/TASK1/PROGMOD/Main.mod", "MODULE Main|PROC main()|IF a=1 THEN ! Kommentar|b:=1;|ENDIF|IF a=1 AND |b=2 THEN  |b:=1;|ENDIF|WHILE a=1 DO ! Kommentar|b:=1;|ENDWHILE|ENDPROC|ENDMODULE"))
+        Dim m As MainFormExt = oeffne(archiv("RAPID/TASK1/PROGMOD/Main.mod", "MODULE Main|PROC main()|IF a=1 THEN ! Kommentar|b:=1;|ENDIF|IF a=1 AND |b=2 THEN  |b:=1;|ENDIF|WHILE a=1 DO ! Kommentar|b:=1;|ENDWHILE|testWert:=1;|repeatZahl:=b;|x:=myFunc (1);|ENDPROC|ENDMODULE"))
         Assert.True(m.mActiveMainTabControl.addTab(Path.Combine(m.mUnzippedPath, "RAPID/TASK1/PROGMOD/Main.mod")))
         Dim tb As AbbTextBox = CType(CType(m.mActiveMainTabControl.SelectedTab, AbbTabPage).mTextBox, AbbTextBox)
         tb.Commit()

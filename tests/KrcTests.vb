@@ -123,6 +123,20 @@ Public Class KrcTests
     End Sub
 
     ''' <summary>
+    ''' The KRC text editor indents its blocks; a name that starts with a keyword opens none.
+    ''' </summary>
+    <Fact>
+    Public Sub KrlBloeckeEinruecken()
+        Dim lMain As MainFormExt = oeffneProgramm().mMainForm
+        Assert.True(lMain.mActiveMainTabControl.addTab(Path.Combine(lMain.mUnzippedPath, "KRC/R1/Program/Prog1.dat")))
+        Dim lBox As KrcTextBox = CType(CType(lMain.mActiveMainTabControl.SelectedTab, KrcTabPage).mTextBox, KrcTextBox)
+        lBox.Lines = {"DEF Prog1( )", "IF a THEN", "repeatZahl=1", "caseWert=2", "ENDIF", "END"}
+        lBox.Commit()
+        Assert.True(lBox.mErrClass Is Nothing, If(lBox.mErrClass Is Nothing, "", lBox.mErrClass.GetErrText))
+        Assert.Equal("    repeatZahl=1", lBox.Lines(2))
+    End Sub
+
+    ''' <summary>
     ''' Speichern unter writes the program and its .dat under the new name, DEF and DEFDAT renamed.
     ''' </summary>
     <Fact>
